@@ -1,0 +1,25 @@
+''' <summary>
+''' Represents a <c>class</c> type object.
+''' </summary>
+Friend Class ClassCodeMember
+    Inherits CommentRule
+
+    ''' <summary>
+    ''' Gets the object's kind.
+    ''' </summary>
+    ''' <value>"class" keyword.</value>
+    Public Overrides ReadOnly Property Kind() As String
+        Get
+            Return "class"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' This type adds no state, so copying the base rule is a complete clone.
+    ''' </summary>
+    Friend Overrides Function Clone() As CommentRule
+        Dim obj As New ClassCodeMember()
+        MyBase.CopyTo(obj)
+        Return obj
+    End Function
+End Class

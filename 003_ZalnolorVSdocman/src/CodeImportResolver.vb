@@ -1,0 +1,206 @@
+''' <summary>
+''' Resolves type names for one project item, using that file's import statements.
+''' </summary>
+Friend Class CodeImportResolver
+    Implements IPathResolver
+
+    Private _projectItem As EnvDTE.ProjectItem
+    Private _imports As ImportCollection = Nothing
+
+    Friend ReadOnly Property ProjectItem() As EnvDTE.ProjectItem
+        Get
+            Return _projectItem
+        End Get
+    End Property
+
+    Friend ReadOnly Property [Imports]() As ImportCollection
+        Get
+            ' The imports are built on first access and kept, so imports edited in the file later
+            ' are not seen by this instance.
+            If _imports Is Nothing Then _imports = GetImports()
+            Return _imports
+        End Get
+    End Property
+
+    Sub New(ByVal pi As EnvDTE.ProjectItem)
+        _projectItem = pi
+    End Sub
+
+    ''' <summary>
+    ''' Resolve CodeClass type.
+    ''' </summary>
+    ''' <param name="type">Class name.</param>
+    ''' <param name="vsco">Source object.</param>
+    ''' <param name="remainder">Class name remainder after substitution using particular import.</param>
+    Friend Function ResolveOutputPath( _
+        ByVal type As String, _
+        ByVal vsco As CodeMember2, _
+        Optional ByRef remainder As String = "") As String _
+        Implements IPathResolver.ResolveOutputPath
+
+        remainder = type
+        If vsco Is Nothing Then
+            remainder = "-"
+            Return type
+        End If
+
+        Dim [global] As CommentRepository = vsco.Repository
+        'resolution using elements in the same namespace
+        Dim fullName As String
+        Try
+            ' From here on, the converted name is used for every lookup and return, while
+            ' remainder still holds the input.
+            type = CodeTypeRefInfo.ToMetadataName2(type, True)
+            If Not [global].AllItems.method_0(type) Then
+                'resolve nested class
+                fullName = vsco.ParentFullName
+                ' Walks outward from the parent. Parent A.B.C and type D tries A.B.C.D, then
+                ' A.B.D, then A.D. With no dot left, it leaves the Try.
+                Do
+                    Dim testedFullName As String = fullName & "." & type
+                    If [global].AllItems.method_0(testedFullName) Then
+                        Return testedFullName
+                    End If
+                    Dim i As Integer = fullName.LastIndexOf("."c)
+                    If i >= 0 Then fullName = fullName.Substring(0, i)
+                    If i < 0 Then Exit Try
+                Loop
+            End If
+            Return type
+        Catch
+        End Try
+
+        ' Any exception in the steps above is ignored, and resolution goes on with the known-type
+        ' check.
+        If [global].MemberResolverInstance.method_32(type) Then
+            Return type
+        End If
+
+        'resolution using imports
+        For Each codeImport As ImportEntry In [Imports]
+            If codeImport.AliasName.Length = 0 Then Continue For
+            If type.StartsWith(codeImport.AliasName) Then
+                ' The alias and the one character after it are cut from the input name. For
+                ' example, alias IO for System.IO and type IO.File return System.IO.File with
+                ' remainder File.
+                remainder = remainder.Substring(codeImport.AliasName.Length + 1)
+                Return codeImport.Value + type.Substring(codeImport.AliasName.Length)
+            End If
+        Next
+
+        'resolution by adding prefix to each import namespace
+        For Each codeImport As ImportEntry In [Imports]
+            fullName = codeImport.Value & "." & type
+            If [global].AllItems.method_0(fullName) Then Return fullName
+            If [global].MemberResolverInstance.method_32(fullName) Then Return fullName
+        Next
+
+        'unable to resolve type
+        remainder = "-"
+        Return type
+
+    End Function
+
+    ''' <summary>
+    ''' Resolve Field type.
+    ''' </summary>
+    ''' <param name="type">Field type.</param>
+    ''' <param name="vsco">Source object.</param>
+    ''' <param name="remainder">Field type remainder after substitution using particular import.</param>
+    ''' <returns>Full field type name.</returns>
+    Friend Function ResolveIncludePath( _
+        ByVal type As String, _
+        ByVal vsco As CodeMember2, _
+        Optional ByRef remainder As String = "") As String _
+        Implements IPathResolver.ResolveIncludePath
+
+        remainder = type
+        Dim arrayType As String = String.Empty
+        ' A name whose second character is ':' has its two-character prefix split off and put back
+        ' in front of each lookup result below.
+        If type.Length > 1 AndAlso type.Chars(1) = ":"c Then
+            arrayType = type.Substring(0, 2)
+            type = type.Substring(2)
+        End If
+        ' Keyword matches return the System name alone, without the split prefix. They are tested
+        ' before the '(' cut, so "Integer()" falls through to the lookups.
+        Select Case type
+            Case "Object", "object" : Return "System.Object"
+            Case "Byte", "byte" : Return "System.Byte"
+            Case "Short", "short" : Return "System.Int16"
+            Case "Integer", "int" : Return "System.Int32"
+            Case "Long", "long" : Return "System.Int64"
+            Case "Single", "float" : Return "System.Single"
+            Case "Double", "double" : Return "System.Double"
+            Case "Boolean", "bool" : Return "System.Boolean"
+            Case "Char", "char" : Return "System.Char"
+            Case "Decimal", "decimal" : Return "System.Decimal"
+            Case "String", "string" : Return "System.String"
+        End Select
+
+        ' Everything from the first '(' on is dropped, so "List(Of T)" is looked up as "List".
+        Dim parenthesisIndex As Integer = type.IndexOf("("c)
+        If parenthesisIndex >= 0 Then type = type.Substring(0, parenthesisIndex)
+
+        ' Unlike ResolveOutputPath, only the known-type check is used here, not the repository
+        ' items.
+        If Not vsco Is Nothing Then
+            Dim [global] As CommentRepository = vsco.Repository
+            If [global].MemberResolverInstance.method_32(type) Then
+                Return arrayType + type
+            End If
+
+            'resolution using imports
+            For Each ns As ImportEntry In [Imports]
+                If ns.AliasName.Length = 0 Then Continue For
+                If type.StartsWith(ns.AliasName) Then
+                    remainder = remainder.Substring(ns.AliasName.Length + 1)
+                    Return arrayType + ns.Value + type.Substring(ns.AliasName.Length)
+                End If
+            Next
+
+            'resolution by adding prefix to each import namespace
+            Dim fullName As String
+            For Each ns As ImportEntry In [Imports]
+                fullName = ns.Value & "." & type
+                If [global].MemberResolverInstance.method_32(fullName) Then
+                    Return arrayType + fullName
+                End If
+            Next
+
+            remainder = "-"
+            Return arrayType + type
+
+        Else
+            remainder = "-"
+            Return arrayType + type
+        End If
+    End Function
+
+    Private Function GetImports() As ImportCollection
+        Dim importList As New ImportCollection
+        ' Only the code model's top-level elements are scanned. An element that fails to convert
+        ' or add is skipped, and the rest are still read.
+        For Each cmElement As EnvDTE.CodeElement In DteProjectHelper.GetFileCodeModel(ProjectItem).CodeElements
+            If cmElement.Kind = EnvDTE.vsCMElement.vsCMElementImportStmt Then
+                Try
+                    Dim codeImport As EnvDTE80.CodeImport = CType(cmElement, EnvDTE80.CodeImport)
+                    Dim imp As ImportEntry = CreateImportEntry(codeImport)
+                    importList.Add(imp, imp.Value)
+                Catch
+                End Try
+            End If
+        Next
+        Return importList
+    End Function
+
+    Private Function CreateImportEntry(ByVal codeImport As EnvDTE80.CodeImport) As ImportEntry
+        Dim entry As New ImportEntry
+        If codeImport.Alias IsNot Nothing Then
+            entry.AliasName = codeImport.Alias
+        End If
+        entry.Value = codeImport.Namespace
+        Return entry
+    End Function
+
+End Class

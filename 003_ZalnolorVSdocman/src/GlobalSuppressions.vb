@@ -1,0 +1,3 @@
+Imports System.Diagnostics.CodeAnalysis
+
+<Assembly: SuppressMessage("Microsoft.Design", "CA1020:AvoidNamespacesWithFewTypes")> 

@@ -1,0 +1,275 @@
+#Region "Imports"
+
+Imports System.Runtime.InteropServices
+Imports Zalnolor.CommentEditor
+
+#End Region 'Imports
+
+#Region "Global components"
+
+Friend Enum Toggle
+    Off = 0
+    [On] = 1
+End Enum
+
+Friend Enum Level
+    Low = 0
+    Medium = 1
+    High = 2
+End Enum
+
+''' <summary>
+''' Default is 0, so an unset OutputFormat reads as Default.
+''' </summary>
+Friend Enum OutputFormat
+    [Default] = 0
+    Html = 1
+    Chm = 2
+    Pdf = 3
+End Enum
+
+''' <summary>
+''' Unknown is -1 so False and True keep 0 and 1; a variable that is never set reads as False,
+''' not Unknown.
+''' </summary>
+Friend Enum TriState
+    Unknown = -1
+    [False] = 0
+    [True] = 1
+End Enum
+
+''' <summary>
+''' A value type, so GetOptions hands back a copy and changing its fields does not change the
+''' source. OutputPath is Nothing until set.
+''' </summary>
+Friend Structure GenerationOptions
+
+#Region "Public fields"
+
+    Public SkipEmpty As Boolean
+    Public IncludeHidden As Boolean
+    Public UseFolders As Boolean
+    Public OutputPath As String
+
+#End Region 'Public fields
+
+
+End Structure
+
+''' <summary>
+''' COM-visible with a fixed Guid and DispIds; automation clients bind by these numbers, so
+''' changing the Guid or any DispId breaks existing callers.
+''' </summary>
+<Guid("F2BA2BEA-9FC5-4baf-A8CE-2176AAC9FD9F"), ComVisible(True)> _
+Public Interface ICommandLineConnector
+
+#Region "Properties"
+
+    <DispId(1)> _
+    Property CmdLineLogFile() As String
+    ''' <summary>
+    ''' Lets a command-line caller check whether the solution has finished loading before it
+    ''' starts a compile.
+    ''' </summary>
+    <DispId(2)> _
+    ReadOnly Property IsSolutionFullyLoaded() As Boolean
+
+#End Region 'Properties
+
+#Region "Methods"
+
+    <DispId(4)> _
+    Sub CompileProjectCommandLine(ByVal projectName As String, ByVal projectProfileName As String)
+    <DispId(5)> _
+    Sub CompileSolutionCommandLine(ByVal solutionProfileName As String)
+    <DispId(6)> _
+    Sub CompileSolutionToSingleDocCommandLine(ByVal solutionProfileName As String)
+    <DispId(7)> _
+    Sub LoadProject(ByVal projectPath As String)
+    <DispId(8)> _
+    Sub LoadSolution(ByVal solutionPath As String)
+    <DispId(9)> _
+    Sub ActivateProject(ByVal projectPath As String)
+
+#End Region 'Methods
+
+
+End Interface
+
+''' <summary>
+''' Supplies one project's settings and input files to documentation generation.
+''' </summary>
+Friend Interface IProjectDocumentation
+
+#Region "Properties"
+
+    Property Project() As LineList
+    Property IsEnabled() As Boolean
+    Property Profile() As CodeMember2
+
+#End Region 'Properties
+
+#Region "Methods"
+
+    Function GetDocumentRoot() As EntryCollection
+    Function GetCommentsFile() As EntryCollection
+    Function GetIndexFile() As EntryCollection
+    Function GetIncludes() As IncludeInfoCollection
+    Function GetTitle() As String
+    Function GetAuthor() As String
+    Function GetTemplateFile() As EntryCollection
+    Function GetStylesheet() As EntryCollection
+    Function GetItemList() As System.Collections.Generic.List(Of EntryCollection)
+    Function GetOutputFolder() As String
+    Function GetProjectName() As String
+    Function GetSolutionName() As String
+    Function GetVersion() As String
+    Function GetCompany() As String
+    Function GetCopyright() As String
+    Function GetFileExtension() As String
+    Function GetFooter() As String
+    Function GetHeader() As String
+
+    Function GetRootItem() As EntryCollection
+    Function GetNamespacePrefix() As String
+    Function GetDescription() As String
+    Function GetLanguage() As String
+
+
+    ''' <summary>
+    ''' Returns a structure, so every call gives a separate copy.
+    ''' </summary>
+    Function GetOptions() As GenerationOptions
+#End Region 'Methods
+
+
+End Interface
+
+''' <summary>
+''' Both methods return the resolved path. Details is Optional ByRef, so callers may omit it or
+''' read extra text from it.
+''' </summary>
+Friend Interface IPathResolver
+
+#Region "Methods"
+
+    Function ResolveOutputPath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
+    Function ResolveIncludePath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
+
+#End Region 'Methods
+
+
+End Interface
+
+Friend Interface ITextConverter
+
+#Region "Methods"
+
+    Function ConvertText(ByVal text As String) As String
+    Function ConvertItem(ByVal reference As DocReference) As String
+
+#End Region 'Methods
+
+
+End Interface
+
+Friend Interface ITextSource
+
+#Region "Methods"
+
+    Function GetName() As String
+    Function GetTitleText() As String
+
+#End Region 'Methods
+
+
+End Interface
+
+Namespace Logging
+
+    Friend Interface ILogger
+
+#Region "Methods"
+
+        Sub Write(ByVal message As String)
+        ''' <summary>
+        ''' Ties a message to a file position given by line and column.
+        ''' </summary>
+        Sub WriteEntry(ByVal message As String, ByVal fileName As String, ByVal line As Integer, ByVal column As Integer)
+        Sub WriteProfile(ByVal message As String, ByVal member As CodeMember2)
+        Sub WriteWarning(ByVal message As String)
+        Sub Flush()
+
+#End Region 'Methods
+
+
+    End Interface
+End Namespace
+
+Namespace Settings
+
+
+    ''' <summary>
+    ''' Interface which should be provides storage for profiles. 
+    ''' </summary>
+    Public Interface IProfileProvider
+
+#Region "Methods"
+
+        ''' <summary>
+        ''' Like the other methods here, returns False on failure, and ErrorMessage then holds the
+        ''' text.
+        ''' </summary>
+        Function DeleteProfile(ByVal profileName As String) As Boolean
+        ''' <summary>
+        ''' Deletes the storage for all profiles (cleanup for uninstall). 
+        ''' </summary>
+        ''' <returns>True if storage is successfully cleared.</returns> 
+        Function DeleteStorage() As Boolean
+        ''' <summary>
+        ''' Returns the enumeration of all profile names. 
+        ''' </summary>
+        ''' <returns>The list of profile names.</returns> 
+        Function GetAllProfileNames() As IEnumerable(Of String)
+        ''' <summary>
+        ''' Reads the metadata value. 
+        ''' </summary>
+        ''' <param name="metadataName"></param>
+        ''' <returns>Metadata value as string if exists.</returns> 
+        Function ReadMetadata(ByVal metadataName As String) As String
+        ''' <summary>
+        ''' Reads the profile from the storage and fills it. 
+        ''' </summary>
+        ''' <param name="profile">Profile instance to be filled with settings.</param>
+        ''' <param name="profileName">Name of the profile to read.</param>
+        ''' <param name="resetNotFoundProperties">True if the properties should be filled with default values if not found in the storage. False to leave the existing values untouched.</param>
+        ''' <returns>True for successfull reading.</returns>        
+        Function Read(ByVal profile As Profile, ByVal profileName As String, ByVal resetNotFoundProperties As Boolean) As Boolean
+        ''' <summary>
+        ''' Writes the profile to the storage. 
+        ''' </summary>
+        ''' <param name="profile">Profile instance to save.</param>
+        ''' <returns>True for successfull save.</returns>
+        Function Write(ByVal profile As Profile) As Boolean
+        ''' <summary>
+        ''' Stores a named value beside the profiles, read back with ReadMetadata.
+        ''' </summary>
+        Function WriteMetadata(ByVal metadataName As String, ByVal value As String) As Boolean
+
+#End Region 'Methods
+
+#Region "Properties"
+
+        ''' <summary>
+        ''' Explains the last False result from a method of this interface.
+        ''' </summary>
+        ReadOnly Property ErrorMessage() As String
+
+#End Region 'Properties
+
+
+    End Interface
+
+End Namespace
+
+#End Region 'Global components

@@ -1,0 +1,4 @@
+Partial Class VSdocmanMainForm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,1394 @@
+Imports EnvDTE
+Imports Zalnolor.CommentEditor
+Imports Zalnolor.VSdocman.Settings
+Imports System.Text
+Imports System.Xml
+Imports System.Xml.Xsl
+
+Friend Class XmlCommentReader
+    Implements IProjectDocumentation
+
+    Public Property IsEnabled() As Boolean Implements IProjectDocumentation.IsEnabled
+        Get
+            Return _isEnabled
+        End Get
+        Set(ByVal value As Boolean)
+            _isEnabled = value
+        End Set
+    End Property
+    Friend ReadOnly Property Repository() As CommentRepository
+        Get
+            Return _repository
+        End Get
+    End Property
+
+    '**************************************************************************
+    ' Member Variables
+    '**************************************************************************
+
+#Region " Member Variables "
+
+    Private Shared _macroTransform As XslCompiledTransform = Nothing
+    Private Shared _includeTransform As XslCompiledTransform = Nothing
+
+    Private _project As LineList
+    Private _profile As CodeMember2
+    Private _preferences As Preferences
+    Private _projectProfile As ProjectProfile
+
+    Private ReadOnly _repository As CommentRepository
+    Private ReadOnly _textConverter As ITextConverter
+
+    Private _isEnabled As Boolean = False
+    Private _xmlComment As String = Nothing
+
+#End Region
+
+    '**************************************************************************
+    ' Properties
+    '**************************************************************************
+
+#Region " Properties "
+
+    Private ReadOnly Property TextConverter() As ITextConverter
+        Get
+            Return _textConverter
+        End Get
+    End Property
+
+    Private ReadOnly Property ProjectSettings() As ProjectProfile
+        Get
+            Return _projectProfile
+        End Get
+    End Property
+
+    Private ReadOnly Property MacroTransform() As XslCompiledTransform
+        Get
+
+            If _macroTransform Is Nothing Then
+                Try
+                    Dim x As New XslCompiledTransform
+                    Dim st As System.IO.Stream = EmbeddedResources.OpenResource("xml2macro.xslt")
+                    Dim xmlRdr As New XmlTextReader(st)
+                    x.Load(xmlRdr)
+                    xmlRdr.Close()
+                    st.Close()
+                    _macroTransform = x
+                Catch
+                End Try
+            End If
+            Return _macroTransform
+        End Get
+    End Property
+
+    Private ReadOnly Property IncludeMacrosTransform() As XslCompiledTransform
+        Get
+
+            If _includeTransform Is Nothing Then
+                Try
+                    Dim x As New XslCompiledTransform
+                    Dim st As System.IO.Stream = EmbeddedResources.OpenResource("VSdocman_xml_comment_IncludeMacros.xslt")
+                    Dim xmlRdr As New XmlTextReader(st)
+                    x.Load(xmlRdr)
+                    xmlRdr.Close()
+                    st.Close()
+                    _includeTransform = x
+                Catch
+                End Try
+            End If
+            Return _includeTransform
+        End Get
+    End Property
+
+    Private ReadOnly Property XmlComment() As String
+        Get
+
+            If Me._xmlComment Is Nothing Then
+
+                ' Reuse the comment cached on the member.
+                ' If IsEnabled = true, the cached comment cannot be used because it does not include extracted HTML and the CDATA is already removed.
+                If Not IsEnabled AndAlso (Profile IsNot Nothing AndAlso Profile.PendingComment IsNot Nothing) Then
+                    Me._xmlComment = Profile.PendingComment
+                    Return Me._xmlComment
+                End If
+
+                If Me._project IsNot Nothing Then
+
+                    Me._xmlComment = "<xml_comment xml:space=""preserve"">"
+                    Me._xmlComment &= Project.Join(vbCrLf)
+                    Me._xmlComment &= "</xml_comment>"
+
+                    If IsEnabled Then
+                        ' If IsEnabled, the XML comment is extracted to HTML, so only expand the include macros.
+                        Try
+                            ' Replace "preserve" space by "default" for include macros expanding.
+                            Me._xmlComment = Me._xmlComment.Replace("<xml_comment xml:space=""preserve"">", "<xml_comment xml:space=""default"">")
+                            Dim reader As XmlReader = XmlReader.Create(New IO.StringReader(Me._xmlComment))
+                            Dim writer As New IO.StringWriter
+                            IncludeMacrosTransform.Transform(reader, Nothing, writer)
+                            writer.Flush()
+                            Me._xmlComment = writer.GetStringBuilder().ToString
+                            ' set "preserve" space again
+                            Me._xmlComment = Me._xmlComment.Replace("<xml_comment xml:space=""default"">", "<xml_comment xml:space=""preserve"">")
+                        Catch
+                        End Try
+                    End If
+
+                    If Not IsEnabled Then
+                        Try
+                            Dim includer As New DocumentIncluder
+                            Dim memberFilePath As String = String.Empty
+                            Try
+                                memberFilePath = Profile.FileNames
+                            Catch
+                                memberFilePath = DteProjectHelper.GetProjectPath(_projectProfile.Project)
+                            End Try
+                            Me._xmlComment = includer.ResolveIncludes(Me._xmlComment, memberFilePath)
+                            If Not _projectProfile.allowMacrosInComments Then
+                                Me._xmlComment = Me._xmlComment.Replace("$", "$$")
+                            End If
+                            ' Convert the XML tags to internal macros.
+                            Dim reader As XmlReader = XmlReader.Create(New IO.StringReader(Me._xmlComment))
+                            Dim writer As New IO.StringWriter
+                            MacroTransform.Transform(reader, Nothing, writer)
+                            writer.Flush()
+                            ' save processed comment
+                            Me._xmlComment = writer.GetStringBuilder().ToString
+
+                            Me._xmlComment = ExpandDiagrams(Me._xmlComment)
+
+                            Me._xmlComment = ExpandLinks(Me._xmlComment)
+                        Catch ex As Xml.XmlException
+                            If Profile IsNot Nothing Then HelpSettings.Logger.imethod_2("Wrong XML comment found at " & Profile.UniqueCrefId & "." & vbCrLf & ex.Message, Profile)
+                        Catch
+                        End Try
+                    End If
+
+                    ' Cache the processed comment on the member.
+                    ' Don't cache it if IsEnabled = true, because the comment then contains the extracted HTML
+                    ' and the CDATA sections are removed.
+                    If Not IsEnabled AndAlso Profile IsNot Nothing Then Profile.PendingComment = Me._xmlComment
+                Else
+
+                    Return String.Empty
+                End If
+            End If
+
+            Return Me._xmlComment
+        End Get
+    End Property
+
+    Public Property Project() As LineList Implements IProjectDocumentation.Project
+        Get
+            Return _project
+        End Get
+        Set(ByVal value As LineList)
+            _project = value
+            Me._xmlComment = Nothing
+        End Set
+    End Property
+
+#Region " Properties - Obsolete "
+
+    Private Property SummaryText() As String
+        Get
+            Return Me.GetOutputFolder
+        End Get
+        Set(ByVal Value As String)
+            Dim clc As New LineList
+            clc.Add(Value)
+            Me.Project = clc
+        End Set
+    End Property
+
+#End Region
+
+#End Region
+
+    '**************************************************************************
+    ' Constructors
+    '**************************************************************************
+
+#Region " Constructors "
+
+    Public Sub New(ByVal projectProfile As ProjectProfile, ByVal preferences As Preferences, ByVal repository As CommentRepository)
+        _projectProfile = projectProfile
+        _preferences = preferences
+        _repository = repository
+        _textConverter = repository.Interface5_0
+    End Sub
+
+#End Region
+
+    '**************************************************************************
+    ' Methods
+    '**************************************************************************
+
+#Region " Methods "
+
+    ''' <summary>
+    ''' Expands diagram macros.
+    ''' </summary>
+    ''' <param name="text">Original comment INCLUDING CDATA</param>
+    ''' <returns>The comment with expanded diagrams.</returns>
+    Private Function ExpandDiagrams(ByVal text As String) As String
+
+        Dim str As String = text
+        Try
+            Dim ret As String = String.Empty
+            Dim idxFrom As Integer = 0
+            Dim idxStart As Integer = text.IndexOf("$DIAGRAM$")
+            While idxStart <> -1
+                Dim idxEnd As Integer = text.IndexOf("$DIAGRAM-END$", idxStart)
+                If idxEnd = -1 Then
+                    idxStart = -1
+                Else
+                    Dim diag As String = text.Substring(idxStart, idxEnd - idxStart + "$DIAGRAM-END$".Length)
+                    diag = Me.ExpandDiagram(diag)
+                    ret &= text.Substring(idxFrom, idxStart - idxFrom)
+                    ret &= diag
+                    idxFrom = idxEnd + "$DIAGRAM-END$".Length
+                    idxStart = text.IndexOf("$DIAGRAM$", idxFrom)
+                End If
+            End While
+            ret &= text.Substring(idxFrom)
+            Return ret
+
+        Catch
+            Return str
+        End Try
+    End Function
+
+    Private Function ExpandDiagram(ByVal diagramText As String) As String
+
+        Dim externalAssembliesPaths As String = diagramText.Substring(CStr("$DIAGRAM$").Length, diagramText.Length - CStr("$DIAGRAM$").Length - CStr("$DIAGRAM-END$").Length)
+        externalAssembliesPaths = externalAssembliesPaths.Replace(vbCrLf, " ")
+        externalAssembliesPaths = externalAssembliesPaths.Replace(ChrW(13), " ")
+        externalAssembliesPaths = externalAssembliesPaths.Replace(ChrW(10), " ")
+        Dim projectNameWithOutExtension As String = externalAssembliesPaths
+
+        If _projectProfile.Project IsNot Nothing Then
+            externalAssembliesPaths = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DteProjectHelper.GetProjectPath(_projectProfile.Project)), externalAssembliesPaths)
+        End If
+
+        Dim dte As DTE = _projectProfile.Project.DTE
+        Dim str As String = Nothing
+        If dte IsNot Nothing Then
+            Try
+                Dim diag As Zalnolor.ClassDiagram.ClassDiagram = Zalnolor.ClassDiagram.ClassDiagramFactory.GetClassDiagram(dte, externalAssembliesPaths, DteProjectHelper.GetProjectPath(_projectProfile.Project))
+                diag.ExportAsPng(_projectProfile.ResolvedOutputPath)
+                str = "<![CDATA[ $DIAGRAM$" & "$IFNOTEMPTY$ $HTML-SUPPORTED$" & vbCrLf
+
+                str &= EscapeCData(diag.ExportAsHtml)
+                str &= "$ELSEIF$"
+                str &= "$IMG$" & Zalnolor.ClassDiagram.ClassDiagram.getDiagramUniqueName(externalAssembliesPaths) & ".png$GMI$"
+                str &= "$END-IFNOTEMPTY$$DIAGRAM-END$ ]]>"
+                If diag.ErrorText.Length > 0 Then HelpSettings.Logger.imethod_1("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & diag.ErrorText, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
+                diag.Dispose()
+
+            Catch ex As Exception
+                HelpSettings.Logger.imethod_1("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & ex.Message, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
+            End Try
+        Else
+            str = diagramText
+        End If
+
+        Return str
+    End Function
+
+
+    Private Function EscapeCData(ByVal html As String) As String
+
+        ' Escape the CDATA end markers inside the HTML.
+        Return html.Replace("]]>", "]]]]><![CDATA[>")
+    End Function
+
+
+    ' Expands the $LS$...$EL$ link macros.
+    Private Function ExpandLinks(ByVal text As String) As String
+
+        Dim str As String = text
+        Try
+            Dim ret As String = String.Empty
+            Dim idxFrom As Integer = 0
+            Dim idxStart As Integer = text.IndexOf("$LS$")
+            While idxStart <> -1
+                Dim idxEnd As Integer = text.IndexOf("$EL$", idxStart)
+                If idxEnd = -1 Then
+                    idxStart = -1
+                Else
+                    Dim chk As String = text.Substring(idxStart, idxEnd - idxStart + 4)
+                    chk = Me.ExpandLink(chk)
+                    chk = Me.EncodeEntities(chk)
+
+                    ret &= text.Substring(idxFrom, idxStart - idxFrom)
+                    ret &= chk
+                    idxFrom = idxEnd + 4
+                    idxStart = text.IndexOf("$LS$", idxFrom)
+                End If
+            End While
+
+            ret &= text.Substring(idxFrom)
+
+            Return ret
+
+        Catch
+            Return str
+        End Try
+
+    End Function
+
+    Private Function ExpandLink(ByVal linkText As String) As String
+
+        Dim str As String = linkText.Substring(4, linkText.Length - 8)
+        Dim idx As Integer = str.IndexOf("$LE$")
+        If idx <> -1 Then
+            Dim name As String = str.Substring(0, idx)
+            Dim content As String = str.Substring(idx + 4)
+            Return CreateLink(name, content)
+        End If
+
+        Return linkText
+
+    End Function
+
+
+    Private Function CreateLink(ByVal methodName As String, ByVal content As String) As String
+
+        If methodName.Length > 0 AndAlso methodName(0) <> "^"c Then methodName = Me.RemoveWhitespace(methodName)
+        Dim tr As DocReference
+        If (Not methodName.StartsWith("Y:")) Then
+            tr = New DocReference(Repository)
+            tr.Label = content
+            tr.CrefName = methodName
+        Else
+            tr = New DocReference(New Topic2(content, methodName.Substring(2), New LineList, False, False, _projectProfile), Repository, Profile)
+        End If
+
+        Return TextConverter.ConvertItem(tr)
+
+    End Function
+
+    Public Property Profile() As CodeMember2 Implements IProjectDocumentation.Profile
+        Get
+            Return _profile
+        End Get
+        Set(ByVal value As CodeMember2)
+            _profile = value
+        End Set
+    End Property
+
+    Private Function ReadElementText(ByVal reader As XmlTextReader, ByVal elementName As String, ByVal topLevelOnly As Boolean) As String
+        Try
+            While reader.Read
+
+                If reader.NodeType = XmlNodeType.Element And reader.Name = elementName Then
+
+                    ' Take a top-level element, or a nested one when nested elements are allowed.
+                    If reader.Depth = 1 OrElse (reader.Depth <> 1 And Not topLevelOnly) Then
+
+                        Dim s As String
+                        s = reader.ReadInnerXml
+                        s = s.Trim
+                        ' replace the encapsulating CDATA
+                        If Not IsEnabled Then s = RemoveCData(s)
+
+                        s = DecodeText(s)
+
+                        Return s
+                    End If
+                End If
+            End While
+
+        Catch
+        End Try
+
+        Return String.Empty
+
+    End Function
+
+    Private Function ReadElementInnerXml(ByVal reader As XmlTextReader, ByVal elementName As String, ByVal topLevelOnly As Boolean) As String
+
+        Try
+            While reader.Read
+
+                If reader.NodeType = XmlNodeType.Element And reader.Name = elementName Then
+
+                    ' Take a top-level element, or a nested one when nested elements are allowed.
+                    If reader.Depth = 1 OrElse (reader.Depth <> 1 And Not topLevelOnly) Then
+                        Dim s As String
+                        s = reader.ReadInnerXml
+                        Return s
+                    End If
+                End If
+            End While
+
+        Catch
+        End Try
+        Return String.Empty
+
+    End Function
+
+    Private Function RemoveCData(ByVal text As String) As String
+        Dim sb As New StringBuilder(text)
+        Dim idxFrom As Integer = 0
+        While idxFrom <> -1
+
+            idxFrom = sb.ToString.IndexOf("<![CDATA[", idxFrom)
+            If idxFrom >= 0 Then
+                sb.Remove(idxFrom, "<![CDATA[".Length)
+                idxFrom = sb.ToString.IndexOf("]]>", idxFrom)
+                If idxFrom >= 0 Then
+                    sb.Remove(idxFrom, "]]>".Length)
+                End If
+            End If
+        End While
+        Return sb.ToString
+    End Function
+
+    Private Function FindElement(ByVal reader As XmlTextReader, ByVal elementName As String) As Boolean
+
+        Dim flag As Boolean = False
+        Try
+            flag = False
+            While Not (reader.NodeType = XmlNodeType.Element And reader.Name = elementName)
+                If Not reader.Read Then Return flag
+            End While
+            flag = True
+        Catch
+        End Try
+        Return flag
+    End Function
+
+    Private Function FindAnyElement(ByVal reader As XmlTextReader, ByVal elementNames() As String) As Integer
+        Try
+            While True
+                If reader.NodeType = XmlNodeType.Element Then
+                    Dim res As Integer = IndexOfName(reader.Name, elementNames)
+                    If res >= 0 Then Return res
+                End If
+                If Not reader.Read Then
+                    Return -1
+                End If
+            End While
+
+        Catch
+        End Try
+        Return -1
+    End Function
+
+    Private Function IndexOfName(ByVal name As String, ByVal names() As String) As Integer
+        Dim i As Integer
+        For i = 0 To names.Length - 1
+            If name.Equals(names(i)) Then
+                Return i
+            End If
+        Next
+        Return -1
+    End Function
+
+    Private Function ReadCurrentElementText(ByVal reader As XmlTextReader) As String
+
+        reader.MoveToElement()
+        Dim s As String = reader.ReadInnerXml
+        s = s.Trim
+
+        ' replace the encapsulating CDATA
+        If Not IsEnabled Then
+            s = s.Replace("<![CDATA[", String.Empty)
+            s = s.Replace("]]>", String.Empty)
+        End If
+        s = DecodeText(s)
+
+        Return s
+    End Function
+
+    Private Function ReadAttribute(ByVal reader As XmlTextReader, ByVal attributeName As String) As String
+        Dim tr As String = Nothing
+        Try
+            tr = String.Empty
+            reader.MoveToElement()
+            If reader.HasAttributes Then
+                If reader.MoveToAttribute(attributeName) Then
+                    tr = reader.Value
+                    tr = DecodeText(tr)
+                End If
+            End If
+            reader.MoveToElement()
+        Catch
+        End Try
+        Return tr
+
+    End Function
+
+    Private Function RemoveWhitespace(ByVal text As String) As String
+
+        ' Remove line breaks and spaces from the reference.
+        Dim sb As StringBuilder
+        Try
+            sb = New StringBuilder(text)
+            sb.Replace(vbCr, String.Empty)
+            sb.Replace(vbLf, String.Empty)
+            sb.Replace(" ", String.Empty)
+            Return sb.ToString()
+        Catch
+            Return text
+        End Try
+
+    End Function
+
+    Public Function GetDocumentRoot() As EntryCollection Implements IProjectDocumentation.GetDocumentRoot
+        Dim clu As New EntryCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim tm1 As DocReference
+            Dim s As String
+            While Not reader.EOF
+
+                ' <seealso cref=""/>
+                If FindElement(reader, "seealso") Then
+
+                    s = ReadAttribute(reader, "cref")
+                    If s.Length > 0 Then
+                        s = RemoveWhitespace(s)
+                    Else
+                        s = ReadAttribute(reader, "href")
+                        If s.Length > 0 Then s = "^" & s
+                    End If
+                    Dim str As String
+                    str = ReadCurrentElementText(reader)
+
+                    If Not s.StartsWith("Y:") Then
+                        tm1 = New DocReference(Repository)
+                        If str.Length <> 0 Then tm1.Label = str
+                        tm1.CrefName = s
+                    Else
+                        tm1 = New DocReference(New Topic2(str, s.Substring(2), New LineList, False, False, _projectProfile), Repository, Me.Profile)
+                    End If
+
+                    If Not s.Length = 0 Then
+                        Try
+                            clu.Add(tm1)
+                        Catch
+                        End Try
+                    End If
+                Else
+
+                    Exit While
+                End If
+            End While
+        Catch
+        End Try
+
+        Return clu
+
+    End Function
+
+    Public Function GetCommentsFile() As EntryCollection Implements IProjectDocumentation.GetCommentsFile
+        Dim clu As New EntryCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim tm As DocReference
+            Dim s, str As String
+            While Not reader.EOF
+
+                ' <exception cref=""/>
+                If FindElement(reader, "exception") Then
+
+                    tm = New DocReference(Repository)
+                    s = ReadAttribute(reader, "cref")
+                    str = ReadCurrentElementText(reader)
+
+                    If Not str.Length = 0 Then tm.Label = str
+                    If s.Length = 0 Then Continue While
+
+                    tm.CrefName = RemoveWhitespace(s)
+
+                    Try
+                        clu.Add(tm)
+                    Catch
+                    End Try
+                Else
+                    Exit While
+                End If
+            End While
+        Catch
+        End Try
+
+        Return clu
+
+    End Function
+
+    Public Function GetIndexFile() As EntryCollection Implements IProjectDocumentation.GetIndexFile
+        Dim clu As New EntryCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            While Not reader.EOF
+
+                ' <permission cref=""/>
+                If FindElement(reader, "permission") Then
+
+                    Dim tm As New DocReference(Repository)
+                    Dim s As String
+                    s = ReadAttribute(reader, "cref")
+
+                    Dim str As String
+                    str = ReadCurrentElementText(reader)
+                    If Not str.Length = 0 Then tm.Label = str
+                    If s.Length = 0 Then Continue While
+                    tm.CrefName = RemoveWhitespace(s)
+
+                    Try
+                        clu.Add(tm)
+                    Catch
+                    End Try
+
+                Else
+                    Exit While
+                End If
+            End While
+        Catch
+        End Try
+        Return clu
+    End Function
+
+    Public Function GetIncludes() As IncludeInfoCollection Implements IProjectDocumentation.GetIncludes
+        Dim clu As New IncludeInfoCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim cl As IncludeInfo
+            Dim s As String
+            While Not reader.EOF
+
+                ' <include file="" path="">
+                If FindElement(reader, "include") Then
+
+                    cl = New IncludeInfo
+                    s = ReadAttribute(reader, "file")
+                    cl.File = s
+
+                    s = ReadAttribute(reader, "path")
+                    cl.Path = s
+
+                    s = ReadCurrentElementText(reader)
+
+                    Try
+                        clu.Add(cl, Nothing, Nothing, Nothing)
+                    Catch
+                    End Try
+                Else
+
+                    Exit While
+                End If
+            End While
+        Catch
+        End Try
+
+        Return clu
+    End Function
+
+    Public Function GetTitle() As String Implements IProjectDocumentation.GetTitle
+        Dim str As String = String.Empty
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "example", True)
+
+        Catch
+        End Try
+        Return str
+
+
+    End Function
+
+    Public Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
+        Dim str As String = String.Empty
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+
+            Dim nodeContent As String = ReadElementInnerXml(reader, "overloads", True)
+            If nodeContent.Length > 0 Then
+                reader.Close()
+                sr.Close()
+                sr = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
+                reader = New XmlTextReader(sr)
+                reader.WhitespaceHandling = WhitespaceHandling.All
+                str = ReadElementText(reader, "example", True)
+            End If
+            Return str
+
+        Catch
+        End Try
+        Return str
+
+    End Function
+
+    Public Function GetStylesheet() As EntryCollection Implements IProjectDocumentation.GetStylesheet
+        Dim clu As New EntryCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim tm As DocReference
+            Dim stmp, str1 As String
+            While Not reader.EOF
+
+                ' <typeparam name=""></typeparam>
+                If FindElement(reader, "typeparam") Then
+
+                    tm = New DocReference(Repository)
+                    tm.UseRawText = True
+                    stmp = ReadAttribute(reader, "name")
+
+                    str1 = ReadCurrentElementText(reader)
+                    If Not str1.Length = 0 Then tm.Label = str1
+                    If stmp.Length = 0 Then Continue While
+
+                    tm.ParameterName = stmp
+
+                    Try
+                        clu.AddWithKey(tm, tm.ParameterName)
+                    Catch
+                    End Try
+                Else
+                    Exit While
+                End If
+            End While
+
+        Catch
+            clu = New EntryCollection
+        End Try
+
+        Dim clF As TypeParamCollection
+
+        ' Combine the documented type parameters with those declared by the member.
+        Try
+
+            clF = Profile.GetTypeParamCollection
+            If clF.Count <= 0 Then
+                clu = New EntryCollection
+                Return clu
+
+            Else
+                Dim result As New EntryCollection
+
+                For Each param As ParamInfo In clF
+                    Dim tm As New DocReference(Repository)
+                    tm.UseRawText = True
+                    tm.ParameterName = param.Name
+
+                    Dim tempStr As String = String.Empty
+                    Try
+                        tempStr = clu(param.Name).Label
+                    Catch
+                    End Try
+
+                    tm.Label = tempStr
+                    tm.CrefName = tm.ParameterName
+                    result.Add(tm)
+                Next
+
+                clu = result
+            End If
+
+        Catch
+            clu = New EntryCollection
+        End Try
+
+        Return clu
+
+
+
+    End Function
+
+    Public Function GetTemplateFile() As EntryCollection Implements IProjectDocumentation.GetTemplateFile
+        Dim clu As New EntryCollection
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            While Not reader.EOF
+
+                ' <param name=""></param>
+                If FindElement(reader, "param") Then
+
+                    Dim tm As New DocReference(Repository)
+                    Dim s As String
+                    s = ReadAttribute(reader, "name")
+
+                    Dim str As String
+                    str = ReadCurrentElementText(reader)
+                    If Not str.Length = 0 Then tm.Label = str
+                    If s.Length = 0 Then Continue While
+
+                    tm.ParameterName = s
+
+                    Try
+                        clu.AddWithKey(tm, tm.ParameterName)
+                    Catch
+                    End Try
+                Else
+                    Exit While
+                End If
+            End While
+
+        Catch
+            clu = New EntryCollection
+        End Try
+
+        Try
+
+            ' Only members with parameters get the parameter list.
+            If Not (TypeOf Me.Profile Is MethodMember Or TypeOf Me.Profile Is PropertyDocumenter Or TypeOf Me.Profile Is EventMember Or TypeOf Me.Profile Is MethodDocumentation Or TypeOf Me.Profile Is DelegateMember) Then
+                clu = New EntryCollection
+                Return clu
+
+            Else
+                Dim result As New EntryCollection
+
+                Dim tdn As String
+                Dim tm As DocReference
+                Dim str1 As String
+
+                Dim tc As New DeclarationWriter(Profile)
+                For Each param As ParamInfo In Profile.GetParamCollection()
+                    tm = New DocReference(Repository)
+                    tm.ParameterName = param.Name
+                    str1 = String.Empty
+                    Try
+                        str1 = clu(param.Name).Label
+                    Catch
+                    End Try
+                    If str1.Length > 0 Then
+                        tm.Label = str1
+                    End If
+
+                    tdn = tc.FormatTypeReference(param.TypeRef)
+                    ' Array type
+                    If Not param.IsParamArray Then
+                        tdn &= DeclarationWriter.ConvertArrayBrackets(param.TypeRef.String_4)
+                        tm.Qualifier = tdn
+                    Else
+                        tm.Qualifier = tdn & "[]"
+                    End If
+                    tm.UseRawText = True
+                    tm.CrefName = tm.ParameterName
+                    result.Add(tm)
+                Next
+
+                clu = result
+            End If
+
+        Catch
+            clu = New EntryCollection
+        End Try
+
+        Return clu
+    End Function
+
+    Public Function GetItemList() As System.Collections.Generic.List(Of EntryCollection) Implements IProjectDocumentation.GetItemList
+        Dim documentationParam As String = String.Empty
+        Dim conditionsParam As String = String.Empty
+        Dim returnedParam As String = String.Empty
+        Dim ReadDocumHelper_Documentation As New EntryCollection
+        Dim ReadDocumHelper_Conditions As New EntryCollection
+        Dim ReadDocumHelper_Returned As New EntryCollection
+        Dim ReadDocumHelper4Classes As New System.Collections.Generic.List(Of EntryCollection)
+        ReadDocumHelper4Classes.Add(ReadDocumHelper_Documentation)
+        ReadDocumHelper4Classes.Add(ReadDocumHelper_Conditions)
+        ReadDocumHelper4Classes.Add(ReadDocumHelper_Returned)
+
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim tm As DocReference
+            While Not reader.EOF
+
+                ' <set param="" const="" value="">
+                If FindElement(reader, "set") Then
+
+                    tm = New DocReference(Repository)
+                    Dim str1 As String = String.Empty
+                    Dim constText As String = String.Empty
+                    Dim valueText As String = String.Empty
+                    str1 = String.Empty
+                    str1 = ReadAttribute(reader, "param")
+
+                    constText = ReadAttribute(reader, "const")
+
+                    valueText = ReadAttribute(reader, "value")
+
+                    Dim str As String
+                    str = ReadCurrentElementText(reader)
+                    If Not str.Length = 0 Then tm.Label = str
+
+                    If Not constText.Length = 0 Then tm.ConstantName = constText
+
+                    If Not valueText.Length = 0 Then tm.ConstantValue = valueText
+
+                    If str1.Length = 0 Then Continue While
+
+                    tm.ParameterName = str1
+                    tm.CrefName = tm.ParameterName
+
+                    If Not documentationParam.Equals(str1) Then
+
+                        If Not conditionsParam.Equals(str1) Then
+
+                            If Not returnedParam.Equals(str1) Then
+
+                                If documentationParam.Length = 0 Then
+                                    documentationParam = str1
+                                    ReadDocumHelper_Documentation.Add(tm)
+                                ElseIf conditionsParam.Length = 0 Then
+
+                                    conditionsParam = str1
+                                    ReadDocumHelper_Conditions.Add(tm)
+
+                                ElseIf returnedParam.Length = 0 Then
+
+                                    returnedParam = str1
+                                    ReadDocumHelper_Returned.Add(tm)
+
+                                End If
+
+                            Else
+                                ReadDocumHelper_Returned.Add(tm)
+
+                            End If
+
+                        Else
+                            ReadDocumHelper_Conditions.Add(tm)
+
+                        End If
+
+                    Else
+                        ReadDocumHelper_Documentation.Add(tm)
+                    End If
+
+                Else
+                    Return ReadDocumHelper4Classes
+
+                End If
+
+            End While
+
+        Catch
+        End Try
+
+        Return ReadDocumHelper4Classes
+
+    End Function
+
+    Public Function GetOutputFolder() As String Implements IProjectDocumentation.GetOutputFolder
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "summary", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+    Public Function GetProjectName() As String Implements IProjectDocumentation.GetProjectName
+        Dim result As String = String.Empty
+
+
+        Try
+            Dim tr1 As New IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(tr1)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+
+            Dim nodeContent As String = ReadElementInnerXml(reader, "overloads", True)
+            If nodeContent.Length > 0 Then
+                reader.Close()
+                tr1.Close()
+                tr1 = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
+                reader = New XmlTextReader(tr1)
+                reader.WhitespaceHandling = WhitespaceHandling.All
+                result = ReadElementText(reader, "summary", True)
+
+                ' Without a <summary>, use the whole text of the overloads node.
+                If result.Length <= 0 Then
+                    result = nodeContent.Trim
+
+                    ' Replace the encapsulating CDATA
+                    If Not IsEnabled Then result = RemoveCData(result)
+                    result = DecodeText(result)
+
+                End If
+            End If
+
+        Catch
+        End Try
+
+        Return result
+    End Function
+
+    Friend Function GetSolutionName() As String Implements IProjectDocumentation.GetSolutionName
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "remarks", True)
+
+        Catch
+        End Try
+        Return str
+    End Function
+
+
+    Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
+        Dim result As String = String.Empty
+
+        Try
+            Dim stringReader As New IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(stringReader)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+
+            Dim nodeContent As String = ReadElementInnerXml(reader, "overloads", True)
+            If nodeContent.Length > 0 Then
+                reader.Close()
+                stringReader.Close()
+                stringReader = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
+                reader = New XmlTextReader(stringReader)
+                reader.WhitespaceHandling = WhitespaceHandling.All
+                result = ReadElementText(reader, "remarks", True)
+            End If
+
+        Catch
+        End Try
+
+        Return result
+    End Function
+
+    Friend Function GetCompany() As String Implements IProjectDocumentation.GetCompany
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "returns", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+    Friend Function GetFileExtension() As String Implements IProjectDocumentation.GetFileExtension
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "value", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+
+    Friend Function GetCopyright() As String Implements IProjectDocumentation.GetCopyright
+        Dim tr As IO.StringReader
+        Dim reader As XmlTextReader
+        Dim str As String = String.Empty
+        Try
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "author", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+
+    Friend Function GetFooter() As String Implements IProjectDocumentation.GetFooter
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "revision", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+    Friend Function GetHeader() As String Implements IProjectDocumentation.GetHeader
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "version", True)
+        Catch
+        End Try
+        Return str
+    End Function
+
+
+    Friend Function GetRootItem() As EntryCollection Implements IProjectDocumentation.GetRootItem
+        Dim clu As New EntryCollection
+        Try
+
+            For Each tmc As UserTag In _preferences.UserTags
+                Dim tm As New DocReference(Repository)
+                tm.Label = tmc.Label
+                tm.Qualifier = String.Empty
+                clu.Add(tm)
+            Next
+
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+            Dim root() As String = _preferences.UserTags.method_1
+            Dim j, i As Integer
+            i = 0
+
+            While Not reader.EOF
+                i = i + 1
+                j = FindAnyElement(reader, root)
+                If j < 0 Then
+                    Exit While
+                Else
+                    j = j + 1
+                    clu(j).Qualifier = ReadCurrentElementText(reader)
+
+                    ' Use the tag's default text if the tag is empty in the XML comment.
+                    If clu(j).Qualifier.Length = 0 AndAlso (_preferences.UserTags(j).EmptyValueText).Trim.Length > 0 Then
+                        ' use default value
+                        clu(j).Qualifier = _preferences.UserTags(j).EmptyValueText
+                    End If
+                End If
+            End While
+        Catch
+        End Try
+        Return clu
+    End Function
+
+
+    Friend Function GetNamespacePrefix() As String Implements IProjectDocumentation.GetNamespacePrefix
+        Dim str As String = String.Empty
+
+        ' <includesource>html_text</includesource>
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "includesource", True)
+            str = Trim(str)
+        Catch
+        End Try
+        Return str
+    End Function
+
+    ' <compilewhen>html_text</compilewhen>
+    Friend Function GetDescription() As String Implements IProjectDocumentation.GetDescription
+        Dim str As String = String.Empty
+        Try
+            Dim tr As IO.StringReader
+            Dim reader As XmlTextReader
+            tr = New System.IO.StringReader(XmlComment)
+            reader = New XmlTextReader(tr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            str = ReadElementText(reader, "compilewhen", True)
+            str = Trim(str)
+        Catch
+        End Try
+        Return str
+    End Function
+
+    Friend Function GetOptions() As GenerationOptions Implements IProjectDocumentation.GetOptions
+        Dim returnFromInterface As New GenerationOptions
+        returnFromInterface.SkipEmpty = False
+        returnFromInterface.OutputPath = String.Empty
+        Try
+            Dim sr As New System.IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(sr)
+            reader.WhitespaceHandling = WhitespaceHandling.All
+            reader.Read()
+
+            ' <threadsafety>
+            If FindElement(reader, "threadsafety") Then
+                returnFromInterface.SkipEmpty = True
+
+                returnFromInterface.IncludeHidden = (ReadAttribute(reader, "static")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                returnFromInterface.UseFolders = (ReadAttribute(reader, "instance")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                returnFromInterface.OutputPath = ReadCurrentElementText(reader)
+            End If
+
+        Catch
+        End Try
+
+        Return returnFromInterface
+    End Function
+
+    Friend Function GetLanguage() As String Implements IProjectDocumentation.GetLanguage
+        Dim str As String = String.Empty
+        Try
+            Dim document As New Xml.XmlDocument
+            document.PreserveWhitespace = True
+            Dim comment As String = "<xml_comment xml:space=""preserve"">"
+            comment &= Project.Join(vbCrLf)
+            comment &= "</xml_comment>"
+            document.LoadXml(comment)
+
+            For Each node As XmlNode In document.DocumentElement.ChildNodes
+                If node.NodeType <> XmlNodeType.Element Then Continue For
+                If Me.IsKnownTag(node.Name) Then Continue For  ' Skip all known tags
+                If str.Trim.Length > 0 Then
+                    str &= ChrW(13)
+                End If
+                str &= node.OuterXml
+            Next
+        Catch
+        End Try
+
+        Return str.Replace(vbCrLf, ChrW(13))   ' Convert to editor's newline sequence
+    End Function
+
+    Private Function IsKnownTag(ByVal tagName As String) As Boolean
+
+        Dim names() As String = {"summary", "remarks", "typeparam", "param", "set", "value", "returns", "example", "author", "version", "revision", "includesource", "compilewhen", "seealso", "exception", "include", "permission", "threadsafety"}
+
+        For Each name As String In names
+            If tagName.ToLower.Equals(name) Then Return True
+        Next
+
+        ' User-defined tags are known too.
+        For Each ut As UserTag In _preferences.UserTags
+            If tagName.ToLower.Equals(ut.Name.ToLower) Then
+                Return True
+            End If
+        Next
+
+        Return False
+    End Function
+    Private Function DecodeText(ByVal text As String) As String
+
+        'convert all \r\n to just \r, so we don't get double-spacing
+        text = text.Replace(vbCrLf, vbCr)
+
+        If Not IsEnabled Then
+            Return DecodeEntities(text)
+
+        Else
+            ' Only the text inside $CODE$ blocks is decoded.
+            Dim codeStart As Integer = 1
+            Dim codeEnd As Integer = 1
+            Dim before As String = String.Empty
+            Dim after As String = text
+            Dim code As String = String.Empty
+            Dim original As String = text
+            Dim ret As String = String.Empty
+            Try
+                While True
+                    codeStart = InStr(text, "$CODE$")
+                    If codeStart = 0 Then
+                        Exit While
+
+                    End If
+                    codeEnd = InStr(text, "$END-CODE$")
+                    If codeEnd = 0 Then
+                        Exit While
+                    End If
+                    ' If code start is after code end, then exit, else convert text in code tags.
+                    If codeStart > codeEnd Then
+                        Exit While
+
+                    End If
+                    before = Left(text, codeStart - 1)
+                    after = Mid(text, codeEnd + Len("$END-CODE$"))
+                    code = Left(text, codeEnd + Len("$END-CODE$") - 1)
+                    code = Mid(code, codeStart)
+                    code = DecodeEntities(code)
+                    ret &= before & code
+                    text = after
+                End While
+
+                ret &= after
+                Return ret
+            Catch
+                Return original
+            End Try
+        End If
+    End Function
+
+    Private Function DecodeEntities(ByVal text As String) As String
+        Dim sb As New StringBuilder(text)
+        ' first replace all \r\n with just \r
+        sb.Replace(vbCrLf, vbCr)
+        ' decode "&amp;" to "&"
+        sb.Replace("&amp;", "&")
+        ' decode "&lt;" to "<"
+        sb.Replace("&lt;", "<")
+        ' decode "&gt;" to ">"
+        sb.Replace("&gt;", ">")
+        ' decode "&quot;" to """"
+        sb.Replace("&quot;", """")
+        ' decode "&apos;" to "'"
+        sb.Replace("&apos;", "'")
+
+        Return sb.ToString
+    End Function
+
+    Private Function EncodeEntities(ByVal text As String) As String
+        Dim sb As New StringBuilder(text)
+        ' first replace all \r\n with just \r
+        sb.Replace(vbCrLf, vbCr)
+
+        ' encode "&" as "&amp;"
+        sb.Replace("&", "&amp;")
+        ' encode "<" as "&lt;"
+        sb.Replace("<", "&lt;")
+        ' encode ">" as "&gt;"
+        sb.Replace(">", "&gt;")
+        ' encode """" as "&quot;"
+        sb.Replace("""", "&quot;")
+        ' encode "'" as "&apos;"
+        sb.Replace("'", "&apos;")
+
+        Return sb.ToString
+    End Function
+
+#End Region
+
+End Class
