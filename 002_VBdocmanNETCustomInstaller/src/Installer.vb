@@ -307,13 +307,20 @@ Friend Class MessageFilter
         Dim newFilter As MessageFilter = New MessageFilter
         Dim oldFilter As IOleMessageFilter = Nothing
         ' Replaces this thread's message filter. The previous filter is discarded.
-        CoRegisterMessageFilter(newFilter, oldFilter)
+        Try
+            CoRegisterMessageFilter(newFilter, oldFilter)
+        Catch ex As Exception
+            ' Ole32 is missing under Mono: no filter then, and the uninstall goes on.
+        End Try
     End Sub
 
     Public Shared Sub Revoke()
         Dim oldFilter As IOleMessageFilter = Nothing
         ' Passing Nothing returns the thread to having no message filter.
-        CoRegisterMessageFilter(Nothing, oldFilter)
+        Try
+            CoRegisterMessageFilter(Nothing, oldFilter)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Function HandleInComingCall(ByVal dwCallType As Integer, _

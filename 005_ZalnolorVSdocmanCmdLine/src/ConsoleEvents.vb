@@ -12,7 +12,11 @@ Friend Class ConsoleEvents
         ' The delegate is kept in a field so it is not garbage collected while the OS still holds
         ' it as a callback.
         Me.consoleCtrlHandler = New HandlerRoutine(AddressOf Me.ControlHandler)
-        SetConsoleCtrlHandler(Me.consoleCtrlHandler, True)
+        Try
+            SetConsoleCtrlHandler(Me.consoleCtrlHandler, True)
+        Catch ex As Exception
+            ' kernel32 is missing under Mono: no handler then, and the run goes on.
+        End Try
     End Sub
 
     Private Shared instance As ConsoleEvents

@@ -12,7 +12,6 @@ Module MainModule
     ''' </summary>
     Private objDteCreationStartTime As Date = CDate(Nothing)
     Private objDteCreationEndTime As Date = CDate(Nothing)
-    Private dteType As Type
 
     Public Enum exitCodes
         ok = 0
@@ -323,8 +322,10 @@ Module MainModule
     End Sub
 
     ''' <summary>
-    ''' Starts a new IDE instance through its COM ProgID. latest, or any value not listed, uses the
-    ''' version-independent ProgID. Any failure becomes VisualStudioNotFoundException.
+    ''' Starts a new IDE instance through its COM ProgID, with CreateObject, which also finds the
+    ''' class by its ProgID where Type.GetTypeFromProgID isn't implemented (Mono). latest, or any
+    ''' value not listed, uses the version-independent ProgID. Any failure becomes
+    ''' VisualStudioNotFoundException.
     ''' </summary>
     Private Function getProperDTE(ByVal vsVersion As vsVersions) As DTE
         Dim programID As String, IDEname As String
@@ -360,13 +361,12 @@ Module MainModule
         End Select
 
         Try
-            dteType = Type.GetTypeFromProgID(programID, True)
             ' From here until the Finally block, ObjDteCreationPending reads True. The end time is
             ' cleared first, so a stale end time cannot hide the pending creation.
             objDteCreationEndTime = Nothing ' Set to nothing to prevent early TRUE
             objDteCreationStartTime = Date.Now()
 
-            getProperDTE = CType(Activator.CreateInstance(dteType), DTE)
+            getProperDTE = CType(CreateObject(programID), DTE)
 
         Catch ex As Exception
             Throw New VisualStudioNotFoundException(IDEname)

@@ -54,14 +54,21 @@ Friend Class MessageFilter
         ' restoring.
         Dim newFilter As IOleMessageFilter = New MessageFilter()
         Dim oldFilter As IOleMessageFilter = Nothing
-        CoRegisterMessageFilter(newFilter, oldFilter)
+        Try
+            CoRegisterMessageFilter(newFilter, oldFilter)
+        Catch ex As Exception
+            ' Ole32 is missing under Mono: no filter then, and the run goes on.
+        End Try
     End Sub
 
     ' Done with the filter, close it.
     Public Shared Sub Revoke()
         Dim oldFilter As IOleMessageFilter = Nothing
         ' Registering Nothing removes the filter from the thread.
-        CoRegisterMessageFilter(Nothing, oldFilter)
+        Try
+            CoRegisterMessageFilter(Nothing, oldFilter)
+        Catch ex As Exception
+        End Try
     End Sub
 
     ' IOleMessageFilter functions.

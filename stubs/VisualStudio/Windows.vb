@@ -1,0 +1,445 @@
+' Stand-in for Visual Studio: its windows. There are two, the main window and the Output window,
+' and neither is shown: the main window has no handle, and what is written to an Output pane goes
+' to the console. Only the members that the project calls do work; every other member throws
+' NotImplementedException.
+
+''' <summary>
+''' The IDE's windows, 1-based, or found by their kind.
+''' </summary>
+Public Class Windows
+    Implements EnvDTE.Windows
+    Implements EnvDTE80.Windows2
+
+    Private ReadOnly m_dte As DTEBase
+    Private ReadOnly m_windows As New List(Of Window)
+
+    Friend Sub New(ByVal dte As DTEBase)
+        m_dte = dte
+        m_windows.Add(New Window(Me, EnvDTE.Constants.vsWindowKindMainWindow, "Microsoft Visual Studio", Nothing))
+        m_windows.Add(New Window(Me, EnvDTE.Constants.vsWindowKindOutput, "Output", New OutputWindow()))
+    End Sub
+
+    Friend ReadOnly Property MainWindow As Window
+        Get
+            Return m_windows(0)
+        End Get
+    End Property
+
+    Public Function Item(ByVal index As Object) As EnvDTE.Window Implements EnvDTE.Windows.Item, EnvDTE80.Windows2.Item
+        If TypeOf index Is String Then
+            Dim found As Window = m_windows.Find(Function(w) String.Equals(w.ObjectKind, CStr(index), StringComparison.OrdinalIgnoreCase))
+            If found Is Nothing Then
+                Throw New ArgumentException("There is no window of the kind " & CStr(index) & ".")
+            End If
+            Return found
+        End If
+        Return m_windows(CInt(index) - 1)
+    End Function
+
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements EnvDTE.Windows.GetEnumerator, EnvDTE80.Windows2.GetEnumerator, System.Collections.IEnumerable.GetEnumerator
+        Return m_windows.GetEnumerator()
+    End Function
+
+    Public Function CreateToolWindow(ByVal AddInInst As EnvDTE.AddIn, ByVal ProgID As String, ByVal Caption As String, ByVal GuidPosition As String, ByRef DocObj As Object) As EnvDTE.Window Implements EnvDTE.Windows.CreateToolWindow, EnvDTE80.Windows2.CreateToolWindow
+        Throw New NotImplementedException()
+    End Function
+
+    Public Function CreateLinkedWindowFrame(ByVal Window1 As EnvDTE.Window, ByVal Window2 As EnvDTE.Window, ByVal Link As EnvDTE.vsLinkedWindowType) As EnvDTE.Window Implements EnvDTE.Windows.CreateLinkedWindowFrame, EnvDTE80.Windows2.CreateLinkedWindowFrame
+        Throw New NotImplementedException()
+    End Function
+
+    Public ReadOnly Property Count As Integer Implements EnvDTE.Windows.Count, EnvDTE80.Windows2.Count
+        Get
+            Return m_windows.Count
+        End Get
+    End Property
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.Windows.DTE, EnvDTE80.Windows2.DTE
+        Get
+            Return m_dte
+        End Get
+    End Property
+
+    Public ReadOnly Property Parent As EnvDTE.DTE Implements EnvDTE.Windows.Parent, EnvDTE80.Windows2.Parent
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public Function CreateToolWindow2(ByVal Addin As EnvDTE.AddIn, ByVal Assembly As String, ByVal [Class] As String, ByVal Caption As String, ByVal GuidPosition As String, ByRef ControlObject As Object) As EnvDTE.Window Implements EnvDTE80.Windows2.CreateToolWindow2
+        Throw New NotImplementedException()
+    End Function
+
+End Class
+
+Public Class Window
+    Implements EnvDTE.Window
+
+    Private ReadOnly m_collection As Windows
+    Private ReadOnly m_objectKind As String
+    Private ReadOnly m_caption As String
+    Private ReadOnly m_object As Object
+
+    Friend Sub New(ByVal collection As Windows, ByVal objectKind As String, ByVal caption As String, ByVal obj As Object)
+        m_collection = collection
+        m_objectKind = objectKind
+        m_caption = caption
+        m_object = obj
+    End Sub
+
+    Public Sub SetFocus() Implements EnvDTE.Window.SetFocus
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub SetKind(ByVal eKind As EnvDTE.vsWindowType) Implements EnvDTE.Window.SetKind
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Detach() Implements EnvDTE.Window.Detach
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Attach(ByVal lWindowHandle As IntPtr) Implements EnvDTE.Window.Attach
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Activate() Implements EnvDTE.Window.Activate
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Close(Optional ByVal SaveChanges As EnvDTE.vsSaveChanges = CType(2, EnvDTE.vsSaveChanges)) Implements EnvDTE.Window.Close
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub SetSelectionContainer(ByRef Objects As Object()) Implements EnvDTE.Window.SetSelectionContainer
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub SetTabPicture(ByVal Picture As Object) Implements EnvDTE.Window.SetTabPicture
+        Throw New NotImplementedException()
+    End Sub
+
+    Public ReadOnly Property Collection As EnvDTE.Windows Implements EnvDTE.Window.Collection
+        Get
+            Return m_collection
+        End Get
+    End Property
+
+    Public Property Visible As Boolean Implements EnvDTE.Window.Visible
+        Get
+            Return False
+        End Get
+        Set(value As Boolean)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property Left As Integer Implements EnvDTE.Window.Left
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Integer)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property Top As Integer Implements EnvDTE.Window.Top
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Integer)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property Width As Integer Implements EnvDTE.Window.Width
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Integer)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property Height As Integer Implements EnvDTE.Window.Height
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Integer)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property WindowState As EnvDTE.vsWindowState Implements EnvDTE.Window.WindowState
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As EnvDTE.vsWindowState)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public ReadOnly Property [Type] As EnvDTE.vsWindowType Implements EnvDTE.Window.Type
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property LinkedWindows As EnvDTE.LinkedWindows Implements EnvDTE.Window.LinkedWindows
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property LinkedWindowFrame As EnvDTE.Window Implements EnvDTE.Window.LinkedWindowFrame
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property HWnd As IntPtr Implements EnvDTE.Window.HWnd
+        Get
+            Return IntPtr.Zero
+        End Get
+    End Property
+
+    Public ReadOnly Property Kind As String Implements EnvDTE.Window.Kind
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property ObjectKind As String Implements EnvDTE.Window.ObjectKind
+        Get
+            Return m_objectKind
+        End Get
+    End Property
+
+    Public ReadOnly Property [Object] As Object Implements EnvDTE.Window.Object
+        Get
+            Return m_object
+        End Get
+    End Property
+
+    Public ReadOnly Property DocumentData(Optional ByVal bstrWhichData As String = "") As Object Implements EnvDTE.Window.DocumentData
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property ProjectItem As EnvDTE.ProjectItem Implements EnvDTE.Window.ProjectItem
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Project As EnvDTE.Project Implements EnvDTE.Window.Project
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.Window.DTE
+        Get
+            Return m_collection.DTE
+        End Get
+    End Property
+
+    Public ReadOnly Property Document As EnvDTE.Document Implements EnvDTE.Window.Document
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Selection As Object Implements EnvDTE.Window.Selection
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public Property Linkable As Boolean Implements EnvDTE.Window.Linkable
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Boolean)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property Caption As String Implements EnvDTE.Window.Caption
+        Get
+            Return m_caption
+        End Get
+        Set(value As String)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property IsFloating As Boolean Implements EnvDTE.Window.IsFloating
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Boolean)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public Property AutoHides As Boolean Implements EnvDTE.Window.AutoHides
+        Get
+            Throw New NotImplementedException()
+        End Get
+        Set(value As Boolean)
+            Throw New NotImplementedException()
+        End Set
+    End Property
+
+    Public ReadOnly Property ContextAttributes As EnvDTE.ContextAttributes Implements EnvDTE.Window.ContextAttributes
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+End Class
+
+Public Class OutputWindow
+    Implements EnvDTE.OutputWindow
+
+    Private ReadOnly m_panes As New OutputWindowPanes()
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.OutputWindow.DTE
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Parent As EnvDTE.Window Implements EnvDTE.OutputWindow.Parent
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property OutputWindowPanes As EnvDTE.OutputWindowPanes Implements EnvDTE.OutputWindow.OutputWindowPanes
+        Get
+            Return m_panes
+        End Get
+    End Property
+
+    Public ReadOnly Property ActivePane As EnvDTE.OutputWindowPane Implements EnvDTE.OutputWindow.ActivePane
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+End Class
+
+Public Class OutputWindowPanes
+    Implements EnvDTE.OutputWindowPanes
+
+    Private ReadOnly m_panes As New List(Of OutputWindowPane)
+
+    Public Function Add(ByVal Name As String) As EnvDTE.OutputWindowPane Implements EnvDTE.OutputWindowPanes.Add
+        Dim pane As New OutputWindowPane(Me, Name)
+        m_panes.Add(pane)
+        Return pane
+    End Function
+
+    Public Function Item(ByVal index As Object) As EnvDTE.OutputWindowPane Implements EnvDTE.OutputWindowPanes.Item
+        If TypeOf index Is String Then
+            Dim found As OutputWindowPane = m_panes.Find(Function(p) String.Equals(p.Name, CStr(index), StringComparison.OrdinalIgnoreCase))
+            If found Is Nothing Then
+                Throw New ArgumentException("There is no Output pane named " & CStr(index) & ".")
+            End If
+            Return found
+        End If
+        Return m_panes(CInt(index) - 1)
+    End Function
+
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements EnvDTE.OutputWindowPanes.GetEnumerator, System.Collections.IEnumerable.GetEnumerator
+        Return m_panes.GetEnumerator()
+    End Function
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.OutputWindowPanes.DTE
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Parent As EnvDTE.OutputWindow Implements EnvDTE.OutputWindowPanes.Parent
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Count As Integer Implements EnvDTE.OutputWindowPanes.Count
+        Get
+            Return m_panes.Count
+        End Get
+    End Property
+
+End Class
+
+''' <summary>
+''' A pane of the Output window: its text goes to the console.
+''' </summary>
+Public Class OutputWindowPane
+    Implements EnvDTE.OutputWindowPane
+
+    Private ReadOnly m_collection As OutputWindowPanes
+    Private ReadOnly m_name As String
+
+    Friend Sub New(ByVal collection As OutputWindowPanes, ByVal name As String)
+        m_collection = collection
+        m_name = name
+    End Sub
+
+    Public Sub OutputString(ByVal Text As String) Implements EnvDTE.OutputWindowPane.OutputString
+        Console.Write(Text)
+    End Sub
+
+    Public Sub ForceItemsToTaskList() Implements EnvDTE.OutputWindowPane.ForceItemsToTaskList
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Activate() Implements EnvDTE.OutputWindowPane.Activate
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Clear() Implements EnvDTE.OutputWindowPane.Clear
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub OutputTaskItemString(ByVal Text As String, ByVal Priority As EnvDTE.vsTaskPriority, ByVal SubCategory As String, ByVal Icon As EnvDTE.vsTaskIcon, ByVal FileName As String, ByVal Line As Integer, ByVal Description As String, Optional ByVal Force As Boolean = True) Implements EnvDTE.OutputWindowPane.OutputTaskItemString
+        Throw New NotImplementedException()
+    End Sub
+
+    Public ReadOnly Property Name As String Implements EnvDTE.OutputWindowPane.Name
+        Get
+            Return m_name
+        End Get
+    End Property
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.OutputWindowPane.DTE
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Collection As EnvDTE.OutputWindowPanes Implements EnvDTE.OutputWindowPane.Collection
+        Get
+            Return m_collection
+        End Get
+    End Property
+
+    Public ReadOnly Property Guid As String Implements EnvDTE.OutputWindowPane.Guid
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property TextDocument As EnvDTE.TextDocument Implements EnvDTE.OutputWindowPane.TextDocument
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+End Class
