@@ -1,15 +1,15 @@
 ''' <summary>
 ''' Models a C# class for documentation. Each value is read from the code model or the declaration
-''' text once and then cached. TriState.Unknown2 marks a flag that has not been read yet.
+''' text once and then cached. TriState.Unknown marks a flag that has not been read yet.
 ''' </summary>
 Friend Class ClassDocModel
     Inherits ClassElement
 
     Private m_implementedInterfaces As TypeArgumentList
-    Private m_notInheritable As TriState = TriState.Unknown2
+    Private m_notInheritable As TriState = TriState.Unknown
     Private m_baseType As CodeTypeRefInfo = Nothing
     Private m_baseName As String = Nothing
-    Private m_static As TriState = TriState.Unknown2
+    Private m_static As TriState = TriState.Unknown
     Private m_baseTypeMembers As CodeMemberCollection = Nothing
     Private m_superClassCrefId As String = Nothing
     Private m_typeParams As TypeParamCollection = Nothing
@@ -97,7 +97,7 @@ Friend Class ClassDocModel
                 ' CInt(True) is -1 in Visual Basic, so the cache holds -1 or 0, and any nonzero
                 ' value converts back to True. A failure returns False without caching, so the
                 ' next call tries again.
-                If m_notInheritable = TriState.Unknown2 Then
+                If m_notInheritable = TriState.Unknown Then
                     ' This is a text search of the one-line declaration, so an empty declaration
                     ' reads as not sealed.
                     m_notInheritable = CInt((GetOneLineDeclaration.IndexOf("sealed ") >= 0))
@@ -140,8 +140,8 @@ Friend Class ClassDocModel
             Try
                 ' Uses the same -1/0 encoding as IsNotInheritable. A failure returns False and is
                 ' not cached.
-                If m_static = TriState.Unknown2 Then
-                    m_static = CInt(CodeClass2_0.IsShared)
+                If m_static = TriState.Unknown Then
+                    m_static = CInt(CodeClass2.IsShared)
                 End If
                 Return m_static
             Catch
@@ -225,7 +225,7 @@ Friend Class GenericParameterInfo
 
 #Region "Properties"
 
-    Protected Friend Overrides ReadOnly Property String_2() As String Implements ITypeParameter.String_2
+    Protected Friend Overrides ReadOnly Property Name() As String Implements ITypeParameter.Name
         Get
             Return _name
         End Get
@@ -237,7 +237,7 @@ Friend Class GenericParameterInfo
         End Get
     End Property
 
-    Friend ReadOnly Property ConstraintTypes() As MemberEntryCollection Implements ITypeParameter.Class68_0
+    Friend ReadOnly Property ConstraintTypes() As MemberEntryCollection Implements ITypeParameter.Constraints
         Get
             Return _constraintTypes
         End Get

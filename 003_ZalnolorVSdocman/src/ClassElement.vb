@@ -643,7 +643,7 @@ Friend Class ClassElement
 
   Protected Friend Overrides Function GenerateXmlComment() As LineList
     Try
-      Return UserPreferences.classAutoCommentSettings.CreateComment(Me)
+      Return UserPreferences.classAutoCommentSettings.GetComment(Me)
     Catch
     End Try
     Return Nothing

@@ -551,8 +551,8 @@ Friend MustInherit Class CodeMember2
                                 key = "`" & (index + count)
                         End Select
                         ' TypeParamCollection is indexed from 1, hence index + 1.
-                        Me._typeNameMap.Remove(typeParams(index + 1).String_2)
-                        Me._typeNameMap.Add(key, typeParams(index + 1).String_2)
+                        Me._typeNameMap.Remove(typeParams(index + 1).Name)
+                        Me._typeNameMap.Add(key, typeParams(index + 1).Name)
                     Next
                 End If
             End If
@@ -2305,7 +2305,7 @@ Friend MustInherit Class CodeMember2
         Try
             Dim activeDoc As Document = point.DTE.ActiveDocument
             Dim prjToModify As Project = activeDoc.ProjectItem.ContainingProject
-            Dim solProfile As SolutionProfile = SolutionProfileStore.smethod_7(point.DTE)
+            Dim solProfile As SolutionProfile = SolutionProfileStore.LoadActiveProfile(point.DTE)
             Dim projProfile As ProjectProfile
             ' A temporary repository is built from the active project's profile and the
             ' current preferences. It stays disabled while the member is created and is
@@ -2404,9 +2404,9 @@ Friend MustInherit Class CodeMember2
         Try
             lines = New LineList
             lines = CommentBlockReader.ReadDocComment(Me)
-            ' CommentFormat is taken from CommentBlockReader.enum13_0 after the read, so it
+            ' CommentFormat is taken from CommentBlockReader.LastCommentStyle after the read, so it
             ' changes which reader CreateCommentReader builds afterwards.
-            Me.CommentFormat = CommentBlockReader.enum13_0
+            Me.CommentFormat = CommentBlockReader.LastCommentStyle
         Catch
         End Try
         ' HasComment follows the line count. If the read threw, the new empty list above is
@@ -2599,6 +2599,80 @@ Friend MustInherit Class CodeMember2
             Me.InterestingLinks.AddWithKey(reference, key)
         Catch
         End Try
+    End Sub
+
+    '''<summary>
+    ''' Sets the macros that every member's topic shares: its names and links, the sections of
+    ''' its comment, its declarations and its source code. The derived classes' Compile set
+    ''' their own macros afterwards.
+    '''</summary>
+    Protected Sub CompileBasicMacros(ByVal template As TemplateExpander)
+        Dim reader As IProjectDocumentation = Me.CreateCommentReader()
+        Dim summary As String = Me.ReadSummary(reader)
+        template.SetValue("MEMBER-NAME", Me.Name)
+        template.SetValue("MEMBER-PURE-NAME", Me.PureName)
+        template.SetValue("MEMBER-FULLNAME", Me.FullName)
+        template.SetValue("MEMBER-LINK", Me.EncodedLink)
+        template.SetValue("MEMBER-CREF", Me.CrefPrefix & Me.UniqueCrefId)
+        template.SetValue("MEMBER-CREF-NOPREFIX-NOPARAMS", Me.UniqueCrefIdParameterless)
+        template.SetValue("MEMBER-PARENT", Me.ParentName)
+        template.SetValue("MEMBER-PARENT-CREF", Me.ParentCrefLink)
+        template.SetValue("MEMBER-NAMESPACE", Me.NamespaceName)
+        template.SetValue("MEMBER-ASSEMBLY-NAME", Me.GetAssemblyLabel())
+        template.SetValue("MEMBER-ASSEMBLY-VERSION", Me.GetAssemblyVersion())
+        template.SetValue("MEMBER-IS-VB", If(Me.IsVisualBasic, "y", ""))
+        template.SetValue("MEMBER-IS-CSHARP", If(Me.IsVisualBasic, "", "y"))
+        template.SetValue("MEMBER-PUBLIC", If(Me.Accessibility = vsCMAccess.vsCMAccessPublic, "y", ""))
+        template.SetValue("MEMBER-PRIVATE", If(Me.Accessibility = vsCMAccess.vsCMAccessPrivate, "y", ""))
+        template.SetValue("MEMBER-FRIEND", If(Me.Accessibility = vsCMAccess.vsCMAccessProject, "y", ""))
+        template.SetValue("MEMBER-PROTECTED", If(Me.Accessibility = vsCMAccess.vsCMAccessProtected, "y", ""))
+        template.SetValue("MEMBER-PROTECTED-FRIEND", If(Me.Accessibility = vsCMAccess.vsCMAccessProjectOrProtected, "y", ""))
+        template.SetValue("MEMBER-OBSOLETE", Me.ObsoleteMessage)
+        template.SetValue("MEMBER-FLAGS-ATTRIBUTE", Me.FlagsAttributeValue)
+        template.SetValue("MEMBER-DESCRIPTION", summary)
+        template.SetValue("MEMBER-REMARKS", reader.GetSolutionName())
+        template.SetValue("MEMBER-EXAMPLE", reader.GetTitle())
+        template.SetValue("MEMBER-RETURN", reader.GetCompany())
+        template.SetValue("MEMBER-VERSION", reader.GetHeader())
+        template.SetValue("MEMBER-AUTHOR", reader.GetCopyright())
+        template.SetValue("MEMBER-REVISION", reader.GetFooter())
+        template.SetObjectValue("PARAM-LIST", Me.GetParameterLinks(reader))
+        template.SetObjectValue("EXCEPTIONS-LIST", reader.GetCommentsFile())
+        template.SetObjectValue("PERMISSIONS-LIST", reader.GetIndexFile())
+        template.SetObjectValue("USER-TAGS-LIST", reader.GetRootItem())
+        template.SetObjectValue("SEE-LINK-LIST", reader.GetDocumentRoot())
+        template.SetObjectValue("IMPLEMENTS-LINK-LIST", Me.GetImplements())
+        Dim area As CommentRepository = Me.Repository
+        template.SetObjectValue("NAMESPACES-LINK-LIST", area.GetNamespaceChildren(Me))
+        template.SetObjectValue("OBJECTS-LINK-LIST", area.GetModuleMembers(Me))
+        template.SetObjectValue("FORMS-LINK-LIST", area.GetFormMembers(Me))
+        template.SetObjectValue("STDMODULES-LINK-LIST", area.GetNamespaceModules(Me))
+        template.SetObjectValue("INTERFACES-LINK-LIST", area.GetInterfaceMembers(Me))
+        template.SetObjectValue("STRUCTURES-LINK-LIST", area.GetStructureMembers(Me))
+        template.SetObjectValue("ENUMS-LINK-LIST", area.GetEnumerationMembers(Me))
+        template.SetObjectValue("DELEGATES-LINK-LIST", area.GetDelegateMembers(Me))
+        template.SetObjectValue("CONSTRUCTORS-LINK-LIST", area.GetOwnerNames(Me))
+        template.SetObjectValue("PROPS-LINK-LIST", area.GetInheritedMembers(Me))
+        template.SetObjectValue("ATTACHED-PROPS-LINK-LIST", area.GetNestedTypes(Me))
+        template.SetObjectValue("METHODS-LINK-LIST", area.GetCallableMembers(Me))
+        template.SetObjectValue("EXTENSION-METHODS-LINK-LIST", area.GetDefinedByMembers(Me))
+        template.SetObjectValue("EVENTS-LINK-LIST", area.GetFieldMembers(Me))
+        template.SetObjectValue("VARS-LINK-LIST", area.GetVariableMembers(Me))
+        template.SetObjectValue("CONSTANTS-LINK-LIST", area.GetConstantMembers(Me))
+        template.SetObjectValue("OVERLOAD-LINK-LIST", area.GetOverloadSet(Me))
+        template.SetObjectValue("SUPERCLASSES-LINK-LIST", area.GetBaseClassMembers(Me))
+        template.SetObjectValue("SUBCLASSES-LINK-LIST", area.GetDerivedClasses(Me))
+        template.SetValue("MEMBER-DECLARATION", Me.GetVbDeclaration())
+        template.SetValue("MEMBER-CSHARP-DECLARATION", Me.GetCsharpDeclaration())
+        template.SetValue("MEMBER-CPP-DECLARATION", Me.GetCppDeclaration())
+        template.SetValue("MEMBER-CPP2-DECLARATION", Me.GetCpp2Declaration())
+        template.SetValue("MEMBER-JSCRIPT-DECLARATION", Me.GetJScriptDeclaration())
+        template.SetValue("MEMBER-DECLARATION-PLAIN", Me.StripMarkers(Me.GetVbDeclaration()))
+        template.SetValue("MEMBER-CSHARP-DECLARATION-PLAIN", Me.StripMarkers(Me.GetCsharpDeclaration()))
+        template.SetValue("MEMBER-CPP-DECLARATION-PLAIN", Me.StripMarkers(Me.GetCppDeclaration()))
+        template.SetValue("MEMBER-CPP2-DECLARATION-PLAIN", Me.StripMarkers(Me.GetCpp2Declaration()))
+        template.SetValue("MEMBER-JSCRIPT-DECLARATION-PLAIN", Me.StripMarkers(Me.GetJScriptDeclaration()))
+        template.SetValue("MEMBER-SOURCECODE", Me.GetSourceCodeIfNeeded(summary))
     End Sub
 
     '''<summary>

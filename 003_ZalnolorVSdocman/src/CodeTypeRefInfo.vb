@@ -95,7 +95,7 @@ Friend Class CodeTypeRefInfo
         ' These run outside the Try blocks, so the array suffix and kind are set even when
         ' name resolution failed.
         _arraySuffix = BuildArraySuffix2(typ, "(", ")")
-        _typeKind = GetTypeKind(typ, FullName)
+        _referenceKind = GetTypeKind(typ, FullName)
     End Sub
 
     ''' <summary>
@@ -137,7 +137,7 @@ Friend Class CodeTypeRefInfo
             ' The kind comes back through refKind; a Nothing result falls back to the
             ' unresolved text.
             typeName = CoerceToTypeFullName(typeName, cm, refKind)
-            _typeKind = refKind
+            _referenceKind = refKind
             If typeName Is Nothing Then
                 _fullName = originalName
             Else
@@ -649,12 +649,12 @@ Friend Class CodeTypeRefInfo
                 End If
                 Dim found As CodeMember2 = CodeMember2.FindMemberByName(link, cmem.Repository._cachedRepository)
                 If found Is Nothing Then
-                    fullName = _repository._fileRegistry(cmem.ContainingItem).ResolveTypeName(link, cmem, resolvedLink)
+                    fullName = _repository._fileRegistry(cmem.ContainingItem).ResolveIncludePath(link, cmem, resolvedLink)
                     Try
                         ' A loaded value type reports False and any other loaded type Unknown;
                         ' if the lookup throws, or returns Nothing so that IsValueType throws,
                         ' the kind becomes True.
-                        sysType = _repository.MemberResolverInstance.LoadedTypes(fullName)
+                        sysType = _repository.MemberResolverInstance.AllTypes(fullName)
                         If sysType.IsValueType Then
                             isReferenceType = TriState.[False]
                         Else

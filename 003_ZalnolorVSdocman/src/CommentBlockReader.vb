@@ -42,7 +42,7 @@ Friend Class CommentBlockReader
     ''' <returns>DocComments of CodeMember.</returns>
     Friend Shared Function ReadDocComment(ByVal member As CodeMember2) As LineList
 
-        Dim prefs As Preferences = member.Repository.Preferences_0
+        Dim prefs As Preferences = member.Repository.Preferences
         Dim docComments As New LineList
 
         ' Reset before any early return, so a caller never sees the style of a previous
@@ -159,7 +159,7 @@ Friend Class CommentBlockReader
     ''' </summary>
     Friend Shared Function DeleteDocComment(ByVal member As CodeMember2) As EditPoint
 
-        Dim prefs As Preferences = member.Repository.Preferences_0
+        Dim prefs As Preferences = member.Repository.Preferences
         If prefs.commentStyleRecognize = OutputFormat.Default Then Return Nothing
 
         ' Determine the start point of current CodeMember.

@@ -103,12 +103,12 @@ Friend Class CommentEditorHost
                 waitScreenForm.Show()
                 Application.DoEvents()
             End If
-            EditorBusyState.smethod_12()
-            ' When smethod_14 returns True, no editor is shown.
-            If EditorBusyState.smethod_14() Then
+            EditorBusyState.Refresh()
+            ' When IsBusy returns True, no editor is shown.
+            If EditorBusyState.IsBusy() Then
                 Exit Sub
             End If
-            EditorBusyState.smethod_13(False)
+            EditorBusyState.SetBusy(False)
             Dim checker As New UpdateChecker
             checker.CheckForUpdatesOnStartup(Me._dte, UserPreferences)
             ' Create a new project profile based on current selected project in Solution Explorer
@@ -261,7 +261,7 @@ Friend Class CommentEditorHost
         If (comment IsNot Nothing) Then
             repository = comment.Repository
         End If
-        editorSettings = New Zalnolor.CommentEditor.SettingsInfo(comment.XmlCommentLinePrefix, UserPreferences.UserTags.method_0(), HelpSettings.HelpFileName, EditorBusyState.smethod_2(), projectProfile.helpTitle, projectProfile.pageFooterText, projectProfile.ResolvedExternalFilesFolder, DteProjectHelper.GetContainingProjectPath(comment.ContainingItem), Me._dte, UserPreferences.HighlightRegionBorderColor, UserPreferences.HighlightRegionNoneditableBgColor)
+        editorSettings = New Zalnolor.CommentEditor.SettingsInfo(comment.XmlCommentLinePrefix, UserPreferences.UserTags.GetNames(), HelpSettings.HelpFileName, EditorBusyState.IsRegistered(), projectProfile.helpTitle, projectProfile.pageFooterText, projectProfile.ResolvedExternalFilesFolder, DteProjectHelper.GetContainingProjectPath(comment.ContainingItem), Me._dte, UserPreferences.HighlightRegionBorderColor, UserPreferences.HighlightRegionNoneditableBgColor)
         editorCtl.Init(New InterestLinks(comment), New ReferenceSelectDlg(Me._dte, comment, projectProfile, repository), CType(reader, Zalnolor.CommentEditor.MemberInfoReader), CType(New SourceCodeMemberWriter(comment, projectProfile, UserPreferences), Zalnolor.CommentEditor.MemberInfoWriter), editorSettings)
         editorCtl.EditorTitle = "Comment Editor"
         Return comment
@@ -366,7 +366,7 @@ Friend Class CommentEditorHost
             Dim pp As New Settings.ProjectSettings2(DteProjectHelper.GetActiveProject(Me._dte), True)
             Dim SelectedProfileName As String = "default"
             Try
-                Dim sol As Settings.SolutionProfile = Settings.SolutionProfileStore.smethod_7(Me._dte)
+                Dim sol As Settings.SolutionProfile = Settings.SolutionProfileStore.LoadActiveProfile(Me._dte)
                 SelectedProfileName = sol.GetProjectInfo(DteProjectHelper.GetActiveProject(Me._dte)).ProfileName
                 pp.LoadProfileWithoutContext(SelectedProfileName, projectProfile)
             Catch

@@ -147,7 +147,7 @@ Friend Class CommentReader
             ' goes to index i - 1.
             Me.MemberInfo.UserTagValues = New String(i_UsrTags.Count - 1) {}
             For i As Integer = 1 To i_UsrTags.Count
-                Dim usrTag As String = ReplaceAutoInsertEolMarkers(i_UsrTags(i).Value)
+                Dim usrTag As String = ReplaceAutoInsertEolMarkers(i_UsrTags(i).Qualifier)
                 Me.MemberInfo.UserTagValues(i - 1) = usrTag
             Next
 

@@ -321,7 +321,7 @@ Friend Class CommentRepository
         For Each topic In _customTopics
             Try
                 ' A topic that fails to flatten is skipped and the rest are still merged.
-                _mergedTopics.AddRange(topic.Flatten(True))
+                _mergedTopics.AddRange(topic.CloneTopics(True))
             Catch ex As Exception
             End Try
         Next
@@ -329,7 +329,7 @@ Friend Class CommentRepository
             ' Topic ids and code element sort orders share one counter that starts at 100.
             ' Example: three merged topics get "100", "101" and "102", and the first code element
             ' gets sort order "103", so the two never collide.
-            topic.TopicId = CStr(_sortIndex)
+            topic.SortOrder = CStr(_sortIndex)
             _sortIndex += 1
         Next
 
@@ -1178,7 +1178,7 @@ Friend Class CommentRepository
                     baseEntry.CrefName = baseClass.UniqueCrefId
                     baseEntry.Label = TopicNameResolver.ConvertVbGenericSyntax(baseClass.FullName, baseClass.IsVisualBasic)
                     result.AddWithKey(baseEntry, baseClass.FullName)
-                ElseIf MemberResolverInstance.AllTypes.TryGetValue(TopicNameResolver.NormalizeElementName(classElement.BaseFullName, classElement.IsVisualBasic), foundType) Then
+                ElseIf MemberResolverInstance.AllTypes.TryGetType(TopicNameResolver.NormalizeElementName(classElement.BaseFullName, classElement.IsVisualBasic), foundType) Then
                     result = ProjectTypeCollector.BuildInheritedMembers(foundType, Me)
                 End If
             Catch
@@ -1650,7 +1650,6 @@ Friend Class CommentRepository
 
                 If fileCodeModel IsNot Nothing Then
                     _fileRegistry.AddProjectItem(projectItem)
-                    Dim commentCache = _fileRegistry(projectItem).CommentCache
 
                     For Each vSCodeElement As EnvDTE.CodeElement In fileCodeModel.CodeElements
                         Try
@@ -1710,7 +1709,7 @@ Friend Class CommentRepository
                 Dim rootNamespace As New NamespaceDocElement(Me, ProjectProfile)
                 rootNamespace.MemberElement = DirectCast(currentNamespace, EnvDTE.CodeElement)
                 rootNamespace.CommentLines = LineList.FromText(ProjectProfile.rootNamespaceText)
-                rootNamespace.CommentStyle = ProjectProfile.rootNamespaceCommentStyle
+                rootNamespace.CommentFormat = ProjectProfile.rootNamespaceCommentStyle
                 ' The placeholder counts as commented only when the profile's root namespace text
                 ' is not blank.
                 If ProjectProfile.rootNamespaceText.Trim.Length = 0 Then
@@ -1804,7 +1803,7 @@ Friend Class CommentRepository
                                 If _modules.TryGetByCrefId(uniqueCrefId, existingClass) AndAlso obj.HasComment Then
                                     If Not existingClass.HasComment Then
                                         existingClass.CommentLines = obj.CommentLines
-                                        existingClass.CommentStyle = obj.CommentStyle
+                                        existingClass.CommentFormat = obj.CommentFormat
                                         existingClass.HasComment = True
                                     Else
                                         HelpSettings.Logger.WriteProfile("Partial class " & obj.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingClass.ContainingItem.Name & ".", obj)
@@ -1911,7 +1910,7 @@ Friend Class CommentRepository
                                         HelpSettings.Logger.WriteProfile("Partial structure " & obj.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingStructure.ContainingItem.Name & ".", obj)
                                     Else
                                         existingStructure.CommentLines = obj.CommentLines
-                                        existingStructure.CommentStyle = obj.CommentStyle
+                                        existingStructure.CommentFormat = obj.CommentFormat
                                         existingStructure.HasComment = True
                                     End If
                                 End If
@@ -1928,7 +1927,7 @@ Friend Class CommentRepository
                                     HelpSettings.Logger.WriteProfile("Namespace " & obj.FullName & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingNamespace.ContainingItem.Name & ".", obj)
                                 Else
                                     existingNamespace.CommentLines = obj.CommentLines
-                                    existingNamespace.CommentStyle = obj.CommentStyle
+                                    existingNamespace.CommentFormat = obj.CommentFormat
                                     existingNamespace.HasComment = True
                                 End If
                             End If
@@ -2010,7 +2009,7 @@ Friend Class CommentRepository
                 ' Generated helpers get a generated comment and always count as commented.
                 If TypeOf member Is PropertyDocumenter AndAlso ProjectProfile.comProperty Then
                     member.CommentLines = member.GenerateXmlComment()
-                    member.CommentStyle = OutputFormat.Chm
+                    member.CommentFormat = OutputFormat.Chm
                     member.HasComment = True
                     collection = _comProperties
                     flag6 = True
@@ -2144,7 +2143,7 @@ Friend Class CommentRepository
         If DteProjectHelper.IsSolutionFolder(project) AndAlso IsEnabled Then
             Dim store As New SolutionProfileStore(dteApp.Solution, False)
             Dim profile As New ProjectProfile()
-            store.LoadProfile(store.GetActiveProfile(), project, profile)
+            store.LoadProjectProfile(store.GetActiveProfileName(), project, profile)
             fileList = profile.comCodeFiles
         Else
             fileList = DteProjectHelper.GetAllProjectItems(project)
@@ -2239,7 +2238,7 @@ Friend Class CommentRepository
                                 member.CommentLines = member.ParseExistingComment()
                                 ' Only real comments have prefixes to strip.
                                 If member.HasComment Then
-                                    member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentStyle)
+                                    member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentFormat)
                                 End If
                                 uniqueCrefId = member.UniqueCrefId
                                 ' Members use TryAdd and keep earlier entries. The type itself is
@@ -2256,7 +2255,7 @@ Friend Class CommentRepository
                     If member IsNot Nothing Then
                         member.CommentLines = member.ParseExistingComment()
                         If member.HasComment Then
-                            member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentStyle)
+                            member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentFormat)
                         End If
                         uniqueCrefId = member.UniqueCrefId
                         AllItems.AddWithCrefId(member, uniqueCrefId)
@@ -2290,7 +2289,7 @@ Friend Class CommentRepository
                             If member IsNot Nothing Then
                                 member.CommentLines = member.ParseExistingComment()
                                 If member.HasComment Then
-                                    member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentStyle)
+                                    member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentFormat)
                                 End If
                                 uniqueCrefId = member.UniqueCrefId
                                 _properties.TryAdd(member, uniqueCrefId)
@@ -2305,7 +2304,7 @@ Friend Class CommentRepository
                     If member IsNot Nothing Then
                         member.CommentLines = member.ParseExistingComment()
                         If member.HasComment Then
-                            member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentStyle)
+                            member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.CommentLines, member.XmlCommentLinePrefix, member.CommentFormat)
                         End If
                         uniqueCrefId = member.UniqueCrefId
                         AllItems.AddWithCrefId(member, uniqueCrefId)
@@ -2335,14 +2334,14 @@ Friend Class CommentRepository
         If Not _codeElement.HasComment Then
             If _codeElement.ProjectSettings.comNonCommented Then
                 _codeElement.CommentLines = _codeElement.BuildCommentLines(False)
-                _codeElement.CommentStyle = OutputFormat.Chm
+                _codeElement.CommentFormat = OutputFormat.Chm
                 returnValue = True
             Else
                 returnValue = False
             End If
         Else
             ' Comment prefixes are stripped before the description is read below.
-            _codeElement.CommentLines = CommentBlockReader.StripCommentPrefixes(_codeElement.CommentLines, _codeElement.XmlCommentLinePrefix, _codeElement.CommentStyle)
+            _codeElement.CommentLines = CommentBlockReader.StripCommentPrefixes(_codeElement.CommentLines, _codeElement.XmlCommentLinePrefix, _codeElement.CommentFormat)
             ' With conditional compilation, the comment's description text is the condition.
             ' Example: a description "DEBUG" includes the element only if the profile lists DEBUG,
             ' in any case. An empty description always includes it.
@@ -2399,14 +2398,14 @@ Friend Class CommentRepository
     Friend Function GetMatchingTopics(ByVal topic As Topic2) As TopicCollection
         Dim result As New TopicCollection
         ' Only topics that apply to namespaces produce matches. The result is sorted.
-        If topic.AppliesToNamespaces Then
+        If topic.IsNamespacePlaceholder Then
             For Each ns As NamespaceDocElement In _namespaces
-                If topic.MatchesName(ns.FullName) Then
-                    result.Add(New Topic2(ns))
+                If topic.CheckNamespacePath(ns.FullName) Then
+                    result.AddTopic(New Topic2(ns))
                 End If
             Next
         End If
-        Return result.Sorted()
+        Return result.SortTopics()
     End Function
 
 #End Region

@@ -56,14 +56,14 @@ Friend Class CommentRuleEditor
 
     Private Sub LoadRule()
         NameTextBox.Text = workingRule.Name
-        LabelNameCond.Text = workingRule.NameCondition.Description & ":"
-        LabelNameCond.Enabled = workingRule.NameCondition.IsEnabled
+        LabelNameCond.Text = workingRule.NameCondition.DisplayName & ":"
+        LabelNameCond.Enabled = workingRule.NameCondition.Enabled
         TextBoxNameCond.Text = workingRule.NameCondition.Pattern
-        TextBoxNameCond.Enabled = workingRule.NameCondition.IsEnabled
-        LabelTypeCond.Text = workingRule.TypeCondition.Description & ":"
-        LabelTypeCond.Enabled = workingRule.TypeCondition.IsEnabled
+        TextBoxNameCond.Enabled = workingRule.NameCondition.Enabled
+        LabelTypeCond.Text = workingRule.TypeCondition.DisplayName & ":"
+        LabelTypeCond.Enabled = workingRule.TypeCondition.Enabled
         TextBoxTypeCond.Text = workingRule.TypeCondition.Pattern
-        TextBoxTypeCond.Enabled = workingRule.TypeCondition.IsEnabled
+        TextBoxTypeCond.Enabled = workingRule.TypeCondition.Enabled
         TextBoxTemplate.Text = workingRule.CommentTemplate
         ' Protected rules lock the name and conditions; the template stays editable.
         If workingRule.IsProtected Then

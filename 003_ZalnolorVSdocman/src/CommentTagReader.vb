@@ -201,8 +201,8 @@ Partial Friend Class CommentTagReader
             boolSeeOrError = True
 
         Else
-            ' User tags are indexed from 1 up to UserTags.Int32_0.
-            For i As Integer = 1 To _preferences.UserTags.Int32_0
+            ' User tags are indexed from 1 up to UserTags.Count.
+            For i As Integer = 1 To _preferences.UserTags.Count
                 If (text.StartsWith("@" & _preferences.UserTags(i).Name)) Then
                     boolSeeOrError = True
                     Exit For
@@ -766,7 +766,7 @@ Partial Friend Class CommentTagReader
     End Function
     ''' <summary>
     ''' Returns the untagged text before the first tag line. Only the first line goes through
-    ''' method_7; the rest go through FormatContinuationLine. Lines are joined with vbCr and the
+    ''' FormatFirstLine; the rest go through FormatContinuationLine. Lines are joined with vbCr and the
     ''' trailing vbCr is dropped.
     ''' </summary>
     Friend Function GetOutputFolder() As String Implements IProjectDocumentation.GetOutputFolder
@@ -775,7 +775,7 @@ Partial Friend Class CommentTagReader
         For Each line As String In Project
             If (IsTagLine(line)) Then Exit For
             If boolFirstRecord Then
-                line = method_7(line)
+                line = FormatFirstLine(line)
                 boolFirstRecord = False
             Else
                 line = FormatContinuationLine(line)
@@ -1020,7 +1020,7 @@ Partial Friend Class CommentTagReader
     Friend Function GetRootItem() As EntryCollection Implements IProjectDocumentation.GetRootItem
         Dim drs As New EntryCollection
         Try
-            For i As Integer = 1 To _preferences.UserTags.Int32_0
+            For i As Integer = 1 To _preferences.UserTags.Count
 
                 Dim currentTag As UserTag = _preferences.UserTags(i)
 

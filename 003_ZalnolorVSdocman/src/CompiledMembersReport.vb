@@ -48,7 +48,7 @@ Friend Class CompiledMembersReport
         Next
 
         ' Custom topics are counted without the number of XML comments.
-        result = FormatLine(repository._mergedTopics.Int32_0, -1, "Custom topics", includeEmpty)
+        result = FormatLine(repository._mergedTopics.Count, -1, "Custom topics", includeEmpty)
 
         If Not String.IsNullOrEmpty(result) Then builder.AppendLine(result)
 

@@ -37,7 +37,7 @@ Friend Class ConfirmCompileSolutionToSingleDlg
         Me.m_editedProject = editedProject
         Me.m_settings = settings
 
-        Me.m_commonPropertiesProject = settings.SolutionProfile.Project
+        Me.m_commonPropertiesProject = settings.SolutionStore.Project
 
         ' The designer tooltip text holds a {0} placeholder, which is filled once here with the
         ' edited project's name.
@@ -141,7 +141,7 @@ Friend Class ConfirmCompileSolutionToSingleDlg
                 Dim dr As DialogResult = dlg.ShowDialog()
                 If dr = Windows.Forms.DialogResult.OK Then
                     'copy the properties
-                    m_settings.CopyProperties(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
+                    m_settings.CopySettings(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
                 End If
             End If
         Catch

@@ -73,10 +73,10 @@ Friend Class ConstructorCodeMember
         If (Not Me.CodeMember Is Nothing) AndAlso (TypeOf Me.CodeMember Is MethodMember) Then
             Dim classMemberMethod As MethodMember = DirectCast(Me.CodeMember, MethodMember)
             If (classMemberMethod.FunctionKind = EnvDTE.vsCMFunction.vsCMFunctionConstructor) Then
-                tpl.SetValue("TYPE-NAME", classMemberMethod.ReturnTypeParameter.TypeRef.String_2)
-                tpl.SetValue("TYPE-FULLNAME", classMemberMethod.ReturnTypeParameter.TypeRef.String_5)
+                tpl.SetValue("TYPE-NAME", classMemberMethod.ReturnTypeParameter.TypeRef.ShortName)
+                tpl.SetValue("TYPE-FULLNAME", classMemberMethod.ReturnTypeParameter.TypeRef.FullNameWithSuffix)
                 ' "T:" is the XML documentation ID prefix for a type.
-                tpl.SetValue("TYPE-CREF", "T:" & classMemberMethod.ReturnTypeParameter.TypeRef.String_0)
+                tpl.SetValue("TYPE-CREF", "T:" & classMemberMethod.ReturnTypeParameter.TypeRef.FullName)
 
                 Dim params As String = String.Empty
                 For Each classParam As ParamInfo In classMemberMethod.GetParamCollection()

@@ -26,7 +26,7 @@ Friend Class CppDeclarationBuilder
     Public Sub New(ByVal codeMember As CodeMember2)
         Me._member = codeMember
         Me._settings = codeMember.ProjectSettings
-        Me._converter = Me._member.Repository.Interface5_0
+        Me._converter = Me._member.Repository.TextConverter
     End Sub
 
 #End Region
@@ -487,7 +487,7 @@ Friend Class CppDeclarationBuilder
         builder.Append(Me.GetTypeName(propertyMember.ReturnTypeParameter.TypeRef))
         builder.Append(" ")
         builder.Append(propertyMember.PureName)
-        If (propertyMember.GetParamCollection.Int32_0 > 0) Then
+        If (propertyMember.GetParamCollection.Count > 0) Then
             builder.Append("[")
             builder.Append(Me.GetParameterTypes)
             builder.Append("]")
@@ -691,7 +691,7 @@ Friend Class CppDeclarationBuilder
         builder.Append(Me.GetTypeName(propertyMember.ReturnTypeParameter.TypeRef))
         builder.Append(" ")
         builder.Append(propertyMember.PureName)
-        If (propertyMember.GetParamCollection.Int32_0 > 0) Then
+        If (propertyMember.GetParamCollection.Count > 0) Then
             builder.Append("[")
             builder.Append(Me.GetParameterTypes)
             builder.Append("]")
@@ -806,17 +806,17 @@ Friend Class CppDeclarationBuilder
         ' Stays 0 when the member is neither an OperatorMember nor an OperatorMethod.
         Dim funcOperator As OperatorKind = 0
         If (TypeOf methodMember Is OperatorMember) Then
-            funcOperator = CType(methodMember, OperatorMember).Enum7_0
+            funcOperator = CType(methodMember, OperatorMember).OperatorName
         ElseIf (TypeOf methodMember Is OperatorMethod) Then
-            funcOperator = CType(methodMember, OperatorMethod).Enum7_0
+            funcOperator = CType(methodMember, OperatorMethod).Kind
         End If
         Dim isConversion As Boolean = False
         Select Case funcOperator
-            Case OperatorKind.const_13
+            Case OperatorKind.Implicit
                 builder.Append("implicit ")
                 isConversion = True
                 Exit Select
-            Case OperatorKind.const_8
+            Case OperatorKind.Explicit
                 builder.Append("explicit ")
                 isConversion = True
                 Exit Select
@@ -851,17 +851,17 @@ Friend Class CppDeclarationBuilder
 
         Dim funcOperator As OperatorKind = 0
         If (TypeOf methodMember Is OperatorMember) Then
-            funcOperator = CType(methodMember, OperatorMember).Enum7_0
+            funcOperator = CType(methodMember, OperatorMember).OperatorName
         ElseIf (TypeOf methodMember Is OperatorMethod) Then
-            funcOperator = CType(methodMember, OperatorMethod).Enum7_0
+            funcOperator = CType(methodMember, OperatorMethod).Kind
         End If
         Dim isConversion As Boolean = False
         ' The kinds are tested in the opposite order from GetOperatorSyntax, but they give the
         ' same keywords.
-        If (funcOperator = OperatorKind.const_8) Then
+        If (funcOperator = OperatorKind.Explicit) Then
             builder.Append("explicit ")
             isConversion = True
-        ElseIf (funcOperator = OperatorKind.const_13) Then
+        ElseIf (funcOperator = OperatorKind.Implicit) Then
             builder.Append("implicit ")
             isConversion = True
         End If
@@ -888,94 +888,94 @@ Friend Class CppDeclarationBuilder
     Private Function GetOperatorSymbol(ByVal kind As OperatorKind) As String
         Dim symbol As String
         Select Case kind
-            Case OperatorKind.const_0
+            Case OperatorKind.Addition
                 symbol = "+"
                 Exit Select
-            Case OperatorKind.const_1
+            Case OperatorKind.BitwiseAnd
                 symbol = "&"
                 Exit Select
-            Case OperatorKind.const_2
+            Case OperatorKind.BitwiseOr
                 symbol = "|"
                 Exit Select
-            Case OperatorKind.const_3
+            Case OperatorKind.Concatenate
                 symbol = "+"
                 Exit Select
-            Case OperatorKind.const_4
+            Case OperatorKind.Decrement
                 symbol = "--"
                 Exit Select
-            Case OperatorKind.const_5
+            Case OperatorKind.Division
                 symbol = "/"
                 Exit Select
-            Case OperatorKind.const_6
+            Case OperatorKind.Equality
                 symbol = "=="
                 Exit Select
-            Case OperatorKind.const_7
+            Case OperatorKind.ExclusiveOr
                 symbol = "^"
                 Exit Select
-            Case OperatorKind.const_8
+            Case OperatorKind.Explicit
                 symbol = String.Empty
                 Exit Select
-            Case OperatorKind.const_9
+            Case OperatorKind.Exponent
                 symbol = "^"
                 Exit Select
-            Case OperatorKind.const_10
+            Case OperatorKind.False
                 symbol = "false"
                 Exit Select
-            Case OperatorKind.const_11
+            Case OperatorKind.GreaterThan
                 symbol = ">"
                 Exit Select
-            Case OperatorKind.const_12
+            Case OperatorKind.GreaterThanOrEqual
                 symbol = ">="
                 Exit Select
-            Case OperatorKind.const_13
+            Case OperatorKind.Implicit
                 symbol = String.Empty
                 Exit Select
-            Case OperatorKind.const_14
+            Case OperatorKind.Increment
                 symbol = "++"
                 Exit Select
-            Case OperatorKind.const_15
+            Case OperatorKind.Inequality
                 symbol = "!="
                 Exit Select
-            Case OperatorKind.const_16
+            Case OperatorKind.IntegerDivision
                 symbol = "\"
                 Exit Select
-            Case OperatorKind.const_17
+            Case OperatorKind.LeftShift
                 symbol = "<<"
                 Exit Select
-            Case OperatorKind.const_18
+            Case OperatorKind.LessThan
                 symbol = "<"
                 Exit Select
-            Case OperatorKind.const_19
+            Case OperatorKind.LessThanOrEqual
                 symbol = "<="
                 Exit Select
-            Case OperatorKind.const_20
+            Case OperatorKind.Like
                 symbol = "Like"
                 Exit Select
-            Case OperatorKind.const_21
+            Case OperatorKind.LogicalNot
                 symbol = "!"
                 Exit Select
-            Case OperatorKind.const_22
+            Case OperatorKind.Modulus
                 symbol = "%"
                 Exit Select
-            Case OperatorKind.const_23
+            Case OperatorKind.Multiply
                 symbol = "*"
                 Exit Select
-            Case OperatorKind.const_24
+            Case OperatorKind.OnesComplement
                 symbol = "~"
                 Exit Select
-            Case OperatorKind.const_25
+            Case OperatorKind.RightShift
                 symbol = ">>"
                 Exit Select
-            Case OperatorKind.const_26
+            Case OperatorKind.Subtraction
                 symbol = "-"
                 Exit Select
-            Case OperatorKind.const_27
+            Case OperatorKind.True
                 symbol = "true"
                 Exit Select
-            Case OperatorKind.const_28
+            Case OperatorKind.UnaryNegation
                 symbol = "-"
                 Exit Select
-            Case OperatorKind.const_29
+            Case OperatorKind.UnaryPlus
                 symbol = "+"
                 Exit Select
             Case Else
@@ -995,7 +995,7 @@ Friend Class CppDeclarationBuilder
     ''' parameters give "$EOL$   T1 $i$a$ii$,$EOL$   T2&amp; $i$b$ii$$EOL$".
     ''' </summary>
     Private Function GetParameters() As String
-        If (Me._member.GetParamCollection.Int32_0 > 0) Then
+        If (Me._member.GetParamCollection.Count > 0) Then
             Dim builder As New StringBuilder
             Dim flag As Boolean = True
             For Each param As ParamInfo In Me._member.GetParamCollection
@@ -1036,7 +1036,7 @@ Friend Class CppDeclarationBuilder
     ''' names.
     ''' </summary>
     Private Function GetParameterTypes() As String
-        If (Me._member.GetParamCollection.Int32_0 > 0) Then
+        If (Me._member.GetParamCollection.Count > 0) Then
             Dim builder1 As New StringBuilder
             Dim flag As Boolean = True
             For Each param As ParamInfo In Me._member.GetParamCollection
@@ -1125,7 +1125,7 @@ Friend Class CppDeclarationBuilder
         builder.Append(Me.GetTypeAccessModifier)
         builder.Append("value struct ")
         builder.Append(Me._member.PureName)
-        If (structureElement.ImplementedInterfaces.Int32_0 > 0) Then
+        If (structureElement.ImplementedInterfaces.Count > 0) Then
             builder.Append(" : ")
             Dim flag As Boolean = True
             For Each interfaceType As TypeReference In structureElement.ImplementedInterfaces
@@ -1169,7 +1169,7 @@ Friend Class CppDeclarationBuilder
                 isFirst = False
             End If
 
-            If (classElement.ImplementedInterfaces.Int32_0 > 0) Then
+            If (classElement.ImplementedInterfaces.Count > 0) Then
                 For Each interfaceType As TypeReference In classElement.ImplementedInterfaces
                     If isFirst Then
                         builder.Append(" : ")
@@ -1202,7 +1202,7 @@ Friend Class CppDeclarationBuilder
         builder.Append("interface class ")
         builder.Append(Me._member.PureName)
 
-        If (interfaceElement.GetInherits.Int32_0 > 0) Then
+        If (interfaceElement.GetInherits.Count > 0) Then
             builder.Append(" : ")
             Dim flag As Boolean = True
             For Each baseInterface As TypeReference In interfaceElement.GetInherits
@@ -1255,7 +1255,7 @@ Friend Class CppDeclarationBuilder
 
         ' Any value other than TriState.False adds the handle mark. This happens before array
         ' wrapping, so the element type carries "^" inside "array< ... >^".
-        If (typeRef.Enum0_0 <> TriState.[False]) Then
+        If (typeRef.ReferenceKind <> TriState.[False]) Then
             builder.Append("^"c)
         End If
 
@@ -1307,7 +1307,7 @@ Friend Class CppDeclarationBuilder
     ''' non-empty. GetGenericParameters tests IsGeneric instead of this count.
     ''' </summary>
     Private Function GetGenericDeclaration() As String
-        If Not Me._member.GetTypeParamCollection.Int32_0 > 0 Then
+        If Not Me._member.GetTypeParamCollection.Count > 0 Then
             Return String.Empty
         End If
         Return (Me.GetGenericParameters & Me.GetGenericConstraints & "$EOL$")
@@ -1319,16 +1319,16 @@ Friend Class CppDeclarationBuilder
     ''' "gcnew()". Every other constraint is rendered as a type link.
     ''' </summary>
     Private Function GetGenericConstraints() As String
-        If (Me._member.GetTypeParamCollection.Int32_0 > 0) Then
+        If (Me._member.GetTypeParamCollection.Count > 0) Then
             Dim builder As New StringBuilder
             For Each typeParam As ITypeParameter In Me._member.GetTypeParamCollection
-                If (typeParam.Class68_0.Int32_0 > 0) Then
+                If (typeParam.Constraints.Count > 0) Then
                     builder.Append("$EOL$")
                     builder.Append("where ")
-                    builder.Append(typeParam.String_2)
+                    builder.Append(typeParam.Name)
                     builder.Append(" : ")
                     Dim flag As Boolean = True
-                    For Each constraint As ParamInfo In typeParam.Class68_0
+                    For Each constraint As ParamInfo In typeParam.Constraints
                         If Not flag Then
                             builder.Append(", ")
                         End If
@@ -1364,7 +1364,7 @@ Friend Class CppDeclarationBuilder
                 End If
                 flag = False
                 builder.Append("typename ")
-                builder.Append(typeParam.String_2)
+                builder.Append(typeParam.Name)
             Next
             builder.Append(">")
             Return builder.ToString

@@ -328,7 +328,7 @@ Friend Class CppDeclarationWriter
         builder.Append((Me._textConverter.ConvertItem(reference)))
         ' Anything other than a definite False, including an undetermined value, is treated as a
         ' reference type and gets " __gc*".
-        If codeFunction2.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+        If codeFunction2.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
@@ -354,7 +354,7 @@ Friend Class CppDeclarationWriter
         builder.Append(Me.GetMemberAccessModifier)
         builder.Append("__delegate ")
         builder.Append(Me.GetTypeString(delegate0.ReturnTypeParameter.TypeRef))
-        If delegate0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+        If delegate0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
@@ -431,7 +431,7 @@ Friend Class CppDeclarationWriter
             If property0.IsNotOverridable Then builder.Append("__sealed ")
             If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
             builder.Append(Me.GetTypeString(property0.ReturnTypeParameter.TypeRef))
-            If property0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
 
@@ -472,7 +472,7 @@ Friend Class CppDeclarationWriter
             End If
             builder.Append("$EOL$   ")
             builder.Append(Me.GetTypeString(property0.ReturnTypeParameter.TypeRef))
-            If property0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
             builder.Append(FormatManagedArraySuffix(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
@@ -501,7 +501,7 @@ Friend Class CppDeclarationWriter
             If property0.IsNotOverridable Then builder.Append("__sealed ")
             If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
             builder.Append(ToCppTypeName(property0.ReturnTypeParameter.TypeRef.ShortName))
-            If property0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
 
@@ -536,7 +536,7 @@ Friend Class CppDeclarationWriter
                 builder.Append(",")
             End If
             builder.Append(ToCppTypeName(property0.ReturnTypeParameter.TypeRef.ShortName))
-            If property0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
             builder.Append(FormatArrayBrackets(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
@@ -563,7 +563,7 @@ Friend Class CppDeclarationWriter
         If method0.IsOverridable Or method0.IsMustOverride Then builder.Append("virtual ")
         If method0.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
             builder.Append((Me.GetTypeString(method0.ReturnTypeParameter.TypeRef)))
-            If method0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If method0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
             builder.Append(" ")
@@ -604,7 +604,7 @@ Friend Class CppDeclarationWriter
         If method0.IsOverridable Or method0.IsMustOverride Then builder.Append("virtual ")
         If method0.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
             builder.Append((ToCppTypeName(method0.ReturnTypeParameter.TypeRef.ShortName)))
-            If method0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+            If method0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
             builder.Append(" ")
@@ -646,7 +646,7 @@ Friend Class CppDeclarationWriter
 
                 If param1.IsParamArray Then builder.Append("[ParamArray] ")
                 builder.Append(Me.GetTypeString(param1.TypeRef))
-                If param1.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+                If param1.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                     builder.Append(" __gc*")
                 End If
                 ' A parameter that is not ByVal is written as a reference with "&".
@@ -682,7 +682,7 @@ Friend Class CppDeclarationWriter
                 isFirst = False
                 If param1.IsParamArray Then builder.Append("[ParamArray] ")
                 builder.Append(ToCppTypeName(param1.TypeRef.ShortName))
-                If param1.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+                If param1.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                     builder.Append("*")
                 End If
                 If Not param1.IsByVal Then builder.Append("&")
@@ -709,7 +709,7 @@ Friend Class CppDeclarationWriter
 
         builder.Append(Me.GetTypeString(field0.ReturnTypeParameter.TypeRef))
 
-        If field0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+        If field0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
@@ -737,7 +737,7 @@ Friend Class CppDeclarationWriter
         End If
 
         builder.Append(Me.GetTypeString(variable0.ReturnTypeParameter.TypeRef))
-        If variable0.ReturnTypeParameter.TypeRef.IsReferenceType <> Zalnolor.VSdocman.TriState.False Then
+        If variable0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 

@@ -865,7 +865,7 @@ Friend Class DeclarationWriter
         Dim caseConversionAddOperator As OperatorKind
         If TypeOf memberToRender Is OperatorMember Then
             '-- Application level operator
-            caseConversionAddOperator = CType(memberToRender, OperatorMember).Kind
+            caseConversionAddOperator = CType(memberToRender, OperatorMember).OperatorName
         ElseIf TypeOf memberToRender Is OperatorMethod Then
             '-- Class level operator
             caseConversionAddOperator = CType(memberToRender, OperatorMethod).Kind

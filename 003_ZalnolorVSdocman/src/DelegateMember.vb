@@ -215,7 +215,7 @@ Friend Class DelegateMember
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
-            Return UserPreferences.methodAutoCommentSettings.CreateComment(Me)
+            Return UserPreferences.methodAutoCommentSettings.GetComment(Me)
         Catch
         End Try
     End Function

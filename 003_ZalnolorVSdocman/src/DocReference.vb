@@ -205,7 +205,7 @@ Friend Class DocReference
       Get
          ' A topic's link takes precedence over any stored constant value.
          If Not Topic Is Nothing Then
-            Return Topic.Link
+            Return Topic.EncodedLink
          End If
          Dim result As String = _constantValue
          Return result
@@ -220,7 +220,7 @@ Friend Class DocReference
          Dim result As String
          Try
             If Not Topic Is Nothing Then
-               result = Topic.FileName
+               result = Topic.EncodedLink
                Return result
             End If
             result = String.Empty
@@ -276,7 +276,7 @@ Friend Class DocReference
                         Dim includePath As String = ""
                         linkId = resolver.ResolveIncludePath(linkId, OwnerMember, includePath)
                      End If
-                     ResolvedLink = Repository.MemberResolverInstance.GetLinkUrl(linkId, TopicNameResolver.LinkStyle.Literal)
+                     ResolvedLink = Repository.MemberResolverInstance.FormatDocId(linkId, TopicNameResolver.LinkStyle.Literal)
                      If ResolvedLink.Length = 0 Then
                         ' A dead link is logged only when an owner is known and AutoRefresh is on.
                         ' Label, Duplicate and ResolveDisplayName switch AutoRefresh off so that
@@ -351,7 +351,7 @@ Friend Class DocReference
          Dim result As String = String.Empty
          Try
             If Not Topic Is Nothing Then
-               result = Topic.Link
+               result = Topic.EncodedLink
                Return result
             End If
             If Not Target Is Nothing Then
@@ -398,7 +398,7 @@ Friend Class DocReference
             Return "Overload:" & Target.UniqueCrefIdParameterless
          End If
          If Not Topic Is Nothing Then
-            Return Topic.CrefId
+            Return Topic.Id
          End If
          If ExternalInfo Is Nothing Then
             Return String.Empty
@@ -467,21 +467,21 @@ Friend Class DocReference
       MyBase.New()
       _ownerMember = ownerCm
       ' For a code-member topic only Target is set. Label, topic and qualifier stay empty.
-      If topic.IsCodeMember Then
-         Me.Target = topic.CodeMember
+      If topic.HasCodeModel Then
+         Me.Target = topic.CodeModel
       Else
-         If Not topic.IsExternal Then
+         If Not topic.IsNamespacePlaceholder Then
             ' The setter clears the cache, so the next line restores it directly. This keeps the
             ' topic's id from going through resolution.
-            Me.CrefName = topic.CrefId
-            _crefName = topic.CrefId
+            Me.CrefName = topic.Id
+            _crefName = topic.Id
          Else
             Me.CrefName = String.Empty
             _crefName = String.Empty
          End If
-         Me.Label = topic.Label
+         Me.Label = topic.Title
          _topic = topic
-         Me.Qualifier = topic.Link
+         Me.Qualifier = topic.EncodedLink
       End If
       _repository = repository
    End Sub
@@ -659,7 +659,7 @@ Friend Class DocReference
                Try
                   ' A type missing from KnownTypes throws and leaves the result empty, so the
                   ' fallback below is used.
-                  typ = Repository.MemberResolverInstance.KnownTypes(CrefName)
+                  typ = Repository.MemberResolverInstance.AllTypes(CrefName)
                   result = CreateTypeName(typ.Name, typ)
                Catch
                End Try

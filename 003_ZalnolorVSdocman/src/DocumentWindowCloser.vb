@@ -49,8 +49,8 @@ Friend Class DocumentWindowCloser
   End Sub
 
   Friend Sub CloseWhenFlagged(ByVal topic As Topic2, ByVal project_0 As Project)
-    If topic.ShouldCloseDocument Then
-      Me.CloseItemWindows(topic.Member.ContainingItem, project_0)
+    If topic.HasCodeModel Then
+      Me.CloseItemWindows(topic.CodeModel.ContainingItem, project_0)
     End If
   End Sub
 

@@ -54,7 +54,7 @@ Friend Class DynamicCodeLoader
 
     Private Shared Function LoadAssembly(ByVal key As String, ByVal resourceName As String) As System.Reflection.Assembly
 
-        Dim password As String = EditorBusyState.smethod_1()
+        Dim password As String = RegistryStorage.GetEmptyString()
         Return LoadEncryptedAssembly(key, resourceName, password)
 
     End Function

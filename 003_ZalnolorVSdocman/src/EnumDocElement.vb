@@ -142,7 +142,7 @@ Friend Class EnumDocElement
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
             ' Enumerations use the structure auto-comment settings, so changes there affect both.
-            Return UserPreferences.structureAutoCommentSettings.method_0(Me)
+            Return UserPreferences.structureAutoCommentSettings.GetComment(Me)
         Catch
 
         End Try

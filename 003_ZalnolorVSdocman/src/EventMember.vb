@@ -410,7 +410,7 @@ Friend Class EventMember
             Return comment
         End If
         comment.XmlComment = member.CommentLines
-        comment.CommentKind = member.CommentKind
+        comment.Format = member.CommentFormat
         comment.Text = TopicNameResolver.GetCrefKey(member)
         ' An empty comment is filled from the member's own inherited comment, so the search
         ' continues through further levels.
@@ -529,7 +529,7 @@ p1:
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Dim comment As LineList = Nothing
         Try
-            comment = Me.UserPreferences.eventAutoCommentSettings.GenerateComment(Me)
+            comment = Me.UserPreferences.eventAutoCommentSettings.GetComment(Me)
         Catch
         End Try
         Return comment

@@ -283,7 +283,7 @@ Friend Class FieldDocElement
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
-            Return UserPreferences.fieldAutoCommentSettings.method_0(Me)
+            Return UserPreferences.fieldAutoCommentSettings.GetComment(Me)
         Catch
 
         End Try

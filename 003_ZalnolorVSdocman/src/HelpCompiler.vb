@@ -192,8 +192,8 @@ Friend Class HelpCompiler
 
         Dim tsBegin As DateTime = DateTime.Now
 
-        HelpSettings.Logger.WriteLine("Started: " & tsBegin.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
-        HelpSettings.Logger.WriteLine("")
+        HelpSettings.Logger.Write("Started: " & tsBegin.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+        HelpSettings.Logger.Write("")
 
         HelpSettings.Logger.WriteSeparator()
 
@@ -204,8 +204,8 @@ Friend Class HelpCompiler
             Try
                 System.IO.Directory.CreateDirectory(CurrentProfile.ResolvedOutputPath)
             Catch ex As Exception
-                HelpSettings.Logger.WriteLine("Cannot create output directory: " & CurrentProfile.ResolvedOutputPath)
-                HelpSettings.Logger.WriteLine(ex.Message)
+                HelpSettings.Logger.Write("Cannot create output directory: " & CurrentProfile.ResolvedOutputPath)
+                HelpSettings.Logger.Write(ex.Message)
                 Exit Sub
             End Try
         Else
@@ -225,9 +225,9 @@ Friend Class HelpCompiler
         Dim encoding As String = StringHelper.TrimLeadingBlanks(Trim(Template.GetValue("CHAR-ENCODING", False)))
 
         If encoding <> "UTF-8" Then 'Not UTF-8 -> then ANSI
-            FileSaver.EncodingMode = FileSaver.FileEncodingMode.Ansi
+            FileSaver.CurrentEncodingMode = FileSaver.FileEncodingMode.Ansi
         Else 'Is UTF-8
-            FileSaver.EncodingMode = FileSaver.FileEncodingMode.Utf8
+            FileSaver.CurrentEncodingMode = FileSaver.FileEncodingMode.Utf8
         End If
 
         ' The repository gets a one-element list, so only this project is analysed, even in a
@@ -244,7 +244,7 @@ Friend Class HelpCompiler
         InheritMissingComments(repository)
 
         HelpSettings.ProgressDialog.SetStatus("Analysing duplicate members...")
-        repository.AllItems.MarkDuplicates()
+        repository.AllItems.FlagAmbiguousMembers()
 
         HelpSettings.ProgressDialog.SetStatus("Analysing index...")
         _topics = BuildIndex(repository)
@@ -310,7 +310,7 @@ Friend Class HelpCompiler
         ' never keeps a value from an earlier build.
         Dim defaultTopic As Topic2 = Topic2.FindDefaultTopic(repository._customTopics)
         If defaultTopic Is Nothing = False Then
-            Template.SetValue("DEFAULT-TOPIC-LINK", defaultTopic.FileName)
+            Template.SetValue("DEFAULT-TOPIC-LINK", defaultTopic.EncodedLink)
         Else
             Template.SetValue("DEFAULT-TOPIC-LINK", String.Empty)
         End If
@@ -351,13 +351,13 @@ Friend Class HelpCompiler
             GenerateSplitOutput(repository, isSolutionBuild)
         End If
 
-        HelpSettings.Logger.WriteLine("")
-        HelpSettings.Logger.WriteLine(CompiledMembersReport.BuildMemberSummary(repository, False))
+        HelpSettings.Logger.Write("")
+        HelpSettings.Logger.Write(CompiledMembersReport.BuildMemberSummary(repository, False))
 
         Dim tsEnd As DateTime = DateTime.Now
-        HelpSettings.Logger.WriteLine("Finished: " & tsEnd.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+        HelpSettings.Logger.Write("Finished: " & tsEnd.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
         Dim span As TimeSpan = tsEnd.Subtract(tsBegin)
-        HelpSettings.Logger.WriteLine("Total time: " & FormatTimeSpan(span))
+        HelpSettings.Logger.Write("Total time: " & FormatTimeSpan(span))
     End Sub
 
     ''' <summary>
@@ -400,8 +400,8 @@ Friend Class HelpCompiler
                 System.IO.Directory.Delete(dName, True)
             Next 'dir
         Catch e As Exception
-            HelpSettings.Logger.WriteLine("Cannot delete all files in output directory: " & folder)
-            HelpSettings.Logger.WriteLine(e.Message)
+            HelpSettings.Logger.Write("Cannot delete all files in output directory: " & folder)
+            HelpSettings.Logger.Write(e.Message)
             Exit Sub
         End Try
     End Sub
@@ -463,7 +463,7 @@ Friend Class HelpCompiler
         'default topic link... (for multi var variables user provides just 1-based index not the variable name)
         Dim defaultTopic As Topic2 = Topic2.FindDefaultTopic(commonProfile.customTopics)
         If defaultTopic Is Nothing = False Then
-            Template.SetValue("DEFAULT-TOPIC-LINK", defaultTopic.FileName)
+            Template.SetValue("DEFAULT-TOPIC-LINK", defaultTopic.EncodedLink)
         Else
             Template.SetValue("DEFAULT-TOPIC-LINK", String.Empty)
         End If
@@ -549,8 +549,8 @@ Friend Class HelpCompiler
 
         Dim tsBegin As DateTime = DateTime.Now
 
-        HelpSettings.Logger.WriteLine("Started: " & tsBegin.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
-        HelpSettings.Logger.WriteLine("")
+        HelpSettings.Logger.Write("Started: " & tsBegin.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+        HelpSettings.Logger.Write("")
 
         'create output dir, if not exists
         If Directory.Exists(commonProfile.ResolvedOutputPath) = False Then
@@ -558,8 +558,8 @@ Friend Class HelpCompiler
             Try
                 System.IO.Directory.CreateDirectory(commonProfile.ResolvedOutputPath)
             Catch ex As Exception
-                HelpSettings.Logger.WriteLine("Cannot create output directory: " & commonProfile.ResolvedOutputPath)
-                HelpSettings.Logger.WriteLine(ex.Message)
+                HelpSettings.Logger.Write("Cannot create output directory: " & commonProfile.ResolvedOutputPath)
+                HelpSettings.Logger.Write(ex.Message)
                 Exit Sub
             End Try
         Else
@@ -574,9 +574,9 @@ Friend Class HelpCompiler
         Dim encoding As String = StringHelper.TrimLeadingBlanks(Trim(Template.GetValue("CHAR-ENCODING", False)))
 
         If encoding <> "UTF-8" Then 'Not UTF-8 -> then ANSI
-            FileSaver.EncodingMode = FileSaver.FileEncodingMode.Ansi
+            FileSaver.CurrentEncodingMode = FileSaver.FileEncodingMode.Ansi
         Else 'Is UTF-8
-            FileSaver.EncodingMode = FileSaver.FileEncodingMode.Utf8
+            FileSaver.CurrentEncodingMode = FileSaver.FileEncodingMode.Utf8
         End If
 
         Template.SetValue("CUSTOM-VAR1", commonProfile.customVar1)
@@ -584,7 +584,7 @@ Friend Class HelpCompiler
         Template.SetValue("CUSTOM-VAR3", commonProfile.customVar3)
 
         'PASS 1
-        HelpSettings.Logger.WriteLine("Pass 1")
+        HelpSettings.Logger.Write("Pass 1")
         'analyse all projects of the solution
         Dim repository As CommentRepository = New CommentRepository(dte, profiles, CurrentProfile.customTopics, UserPreferences, TextConverter)
 
@@ -601,7 +601,7 @@ Friend Class HelpCompiler
         ApplyCommonProfile(repository, commonProfile)
 
         HelpSettings.ProgressDialog.SetStatus("Analysing duplicate members...")
-        repository.AllItems.MarkDuplicates()
+        repository.AllItems.FlagAmbiguousMembers()
         HelpSettings.ProgressDialog.SetStatus("Analysing index...")
         _topics = BuildIndex(repository)
         Template.SetObjectValue("INDEX-LINK-LIST", BuildIndexLinks(_topics, repository))
@@ -674,13 +674,13 @@ Friend Class HelpCompiler
         Dim mtfExt As String = Template.GetValue("MEMBER-EXT", False)
 
         'PASS 2
-        HelpSettings.Logger.WriteLine("Pass 2")
+        HelpSettings.Logger.Write("Pass 2")
         For Each profile As ProjectProfile In profiles
             Me.CurrentProfile = profile
             ApplyCommonProfile(repository, commonProfile)
 
             HelpSettings.Logger.WriteSeparator()
-            HelpSettings.Logger.WriteLine("Project: " & DteProjectHelper.GetFolderName(Me.CurrentProject.Name))
+            HelpSettings.Logger.Write("Project: " & DteProjectHelper.GetFolderName(Me.CurrentProject.Name))
             'compile help files of all projects in the group
             HelpSettings.ProgressDialog.SetStatus("Analysing the project...")
             ' CurrentProject is set on the repository while comments are inherited and the index
@@ -689,7 +689,7 @@ Friend Class HelpCompiler
             HelpSettings.ProgressDialog.SetStatus("Inheritting missing comments...")
             InheritMissingComments(repository)
             HelpSettings.ProgressDialog.SetStatus("Analysing duplicate members...")
-            repository.AllItems.MarkDuplicates()
+            repository.AllItems.FlagAmbiguousMembers()
             HelpSettings.ProgressDialog.SetStatus("Analysing index...")
             ' _topics is rebuilt here for this project, and its entries are what split mode writes
             ' in this pass.
@@ -742,9 +742,9 @@ Friend Class HelpCompiler
                 ' Single mode generates each code topic through its entry in the solution-wide
                 ' index, found by LinkId.
                 For Each topic As Topic2 In _topics
-                    If topic.IsCodeTopic = True Then
+                    If topic.HasCodeModel = True Then
                         Dim windowCloser As New DocumentWindowCloser
-                        classCustomTopics(topic.LinkId).Generate(repository, Template)
+                        classCustomTopics(topic.Id).Generate(repository, Template)
                         windowCloser.CloseWhenFlagged(topic, CurrentProject)
                     End If
                 Next
@@ -760,10 +760,10 @@ Friend Class HelpCompiler
                             Exit Sub
                         End If
 
-                        If topic.IsIncluded = True Then
-                            If topic.IsCodeTopic = True Then
+                        If topic.IsProcessed = True Then
+                            If topic.HasCodeModel = True Then
                                 HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                                WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.FileName & mtfExt, topic.Render(repository, Template))
+                                WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
                             End If
                         End If
 
@@ -815,15 +815,15 @@ Friend Class HelpCompiler
                     Exit Sub
                 End If
 
-                If topic.IsIncluded = True Then
+                If topic.IsProcessed = True Then
                     HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                    WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.FileName & mtfExt, topic.Render(repository, Template))
+                    WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
                 End If
             Next
         Else
             For Each topic As Topic2 In repository._mergedTopics
                 Dim windowCloser As New DocumentWindowCloser
-                classCustomTopics(topic.LinkId).Generate(repository, Template)
+                classCustomTopics(topic.Id).Generate(repository, Template)
                 windowCloser.CloseWhenFlagged(topic, CurrentProject)
             Next
         End If
@@ -860,46 +860,46 @@ Friend Class HelpCompiler
 
                 For Each topic As Topic2 In flatTopics
 
-                    If topic.IsCodeTopic = True Then
-                        Dim typeSelect As CodeMember2 = topic.CodeElement
+                    If topic.HasCodeModel = True Then
+                        Dim typeSelect As CodeMember2 = topic.CodeModel
 
                         ' Select Case True takes the first TypeOf that matches, so the order of
                         ' the cases matters if one of these types derives from another. Topics
                         ' that match none of them are left out of every collection.
                         Select Case True
                             Case TypeOf typeSelect Is MethodMember, TypeOf typeSelect Is MethodDocumentation
-                                _methodTopics.Add(topic)
+                                _methodTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is DelegateMember
-                                _delegateTopics.Add(topic)
+                                _delegateTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is PropertyDocumenter
-                                _propertyTopics.Add(topic)
+                                _propertyTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is EnumDocElement
-                                _enumTopics.Add(topic)
+                                _enumTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is InterfaceElement
-                                _interfaceTopics.Add(topic)
+                                _interfaceTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is EventMember
-                                _eventTopics.Add(topic)
+                                _eventTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is VariableElement
-                                _variableTopics.Add(topic)
+                                _variableTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is FieldDocElement
-                                _fieldTopics.Add(topic)
+                                _fieldTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is StructureDocElement
-                                _structureTopics.Add(topic)
+                                _structureTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is ClassElement
                                 Dim itemWithParent As ClassElement = CType(typeSelect, ClassElement)
                                 If itemWithParent.ElementKind = vsCMElement.vsCMElementModule Then
-                                    _moduleTopics.Add(topic)
+                                    _moduleTopics.AddTopic(topic)
                                 Else
                                     ' A class goes to the forms only when both IsWinFormClass and
                                     ' showFormsSeparate are True; And evaluates both sides.
                                     If itemWithParent.IsWinFormClass = True And CurrentProfile.showFormsSeparate = True Then
-                                        _formTopics.Add(topic)
+                                        _formTopics.AddTopic(topic)
                                     Else
-                                        _classTopics.Add(topic)
+                                        _classTopics.AddTopic(topic)
                                     End If
                                 End If
                             Case TypeOf typeSelect Is NamespaceDocElement
-                                _namespaceTopics.Add(topic)
+                                _namespaceTopics.AddTopic(topic)
                         End Select
                     End If
                 Next 'custom topic
@@ -939,11 +939,11 @@ Friend Class HelpCompiler
         ShellHelper.RunBatchFile(Template.GetValue("vbdoc-exec-after", False), CurrentProfile.ResolvedOutputPath)
         HelpSettings.ProgressDialog.SetStatus("Done")
 
-        HelpSettings.Logger.WriteLine("")
+        HelpSettings.Logger.Write("")
         Dim tsEnd As DateTime = DateTime.Now
-        HelpSettings.Logger.WriteLine("Finished: " & tsEnd.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+        HelpSettings.Logger.Write("Finished: " & tsEnd.ToString("G", System.Globalization.DateTimeFormatInfo.InvariantInfo))
         Dim span As TimeSpan = tsEnd.Subtract(tsBegin)
-        HelpSettings.Logger.WriteLine("Total time: " & FormatTimeSpan(span))
+        HelpSettings.Logger.Write("Total time: " & FormatTimeSpan(span))
     End Sub
 
     ''' <summary>
@@ -957,15 +957,15 @@ Friend Class HelpCompiler
             Exit Sub
         End If
 
-        If topic.IsIncluded = False AndAlso topic.IsSplitPoint = False Then Exit Sub
+        If topic.IsProcessed = False AndAlso topic.IsNamespacePlaceholder = False Then Exit Sub
 
-        If topic.IsSplitPoint = False Then
+        If topic.IsNamespacePlaceholder = False Then
             'this is a normal custom topic
             AppendCustomTopic(topic, projectName, fileExt)
             ' Non-code topics are walked through their Children. Code topics never are; their
             ' children come from the per-kind collections instead.
-            If topic.IsCodeTopic = False Then
-                For Each childTopic As Topic2 In topic.Children
+            If topic.HasCodeModel = False Then
+                For Each childTopic As Topic2 In topic.Topics
                     childTopic.Level = topic.Level + 1
                     AppendTopicTree(childTopic, projectName, fileExt)
                 Next
@@ -974,15 +974,15 @@ Friend Class HelpCompiler
                 ' so a code topic's Title must be the full name of its element.
                 Dim autoLinkID As String = topic.Title
                 Select Case True
-                    Case TypeOf topic.CodeElement Is ClassElement, TypeOf topic.CodeElement Is InterfaceElement, TypeOf topic.CodeElement Is StructureDocElement, TypeOf topic.CodeElement Is DelegateMember
+                    Case TypeOf topic.CodeModel Is ClassElement, TypeOf topic.CodeModel Is InterfaceElement, TypeOf topic.CodeModel Is StructureDocElement, TypeOf topic.CodeModel Is DelegateMember
                         ' Children are written in a fixed order: constructors, properties, other
                         ' methods, events, nested classes, forms, interfaces, structures,
                         ' delegates, enums, variables, fields. The methods are walked twice so
                         ' that constructors come first.
                         For Each childTopic As Topic2 In _methodTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
-                                If TypeOf childTopic.CodeElement Is MethodMember Then
-                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeElement, MethodMember)
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
+                                If TypeOf childTopic.CodeModel Is MethodMember Then
+                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeModel, MethodMember)
                                     If itemWithParent.FunctionKind = vsCMFunction.vsCMFunctionConstructor Then
                                         childTopic.Level = topic.Level + 1
                                         AppendTopicTree(childTopic, projectName, fileExt)
@@ -991,15 +991,15 @@ Friend Class HelpCompiler
                             End If
                         Next
                         For Each childTopic As Topic2 In _propertyTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _methodTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
-                                If TypeOf childTopic.CodeElement Is MethodMember Then
-                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeElement, MethodMember)
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
+                                If TypeOf childTopic.CodeModel Is MethodMember Then
+                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeModel, MethodMember)
                                     If itemWithParent.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
                                         childTopic.Level = topic.Level + 1
                                         AppendTopicTree(childTopic, projectName, fileExt)
@@ -1013,100 +1013,100 @@ Friend Class HelpCompiler
                             End If
                         Next
                         For Each childTopic As Topic2 In _eventTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _classTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _formTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _interfaceTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _structureTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _delegateTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _enumTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _variableTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _fieldTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
-                    Case TypeOf topic.CodeElement Is NamespaceDocElement
+                    Case TypeOf topic.CodeModel Is NamespaceDocElement
                         ' A namespace lists only type topics, including modules. Class-like topics
                         ' do not look up modules.
                         For Each childTopic As Topic2 In _classTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _formTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _interfaceTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _moduleTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _structureTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _delegateTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
                         Next
                         For Each childTopic As Topic2 In _enumTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendTopicTree(childTopic, projectName, fileExt)
                             End If
@@ -1143,10 +1143,10 @@ Friend Class HelpCompiler
     ''' </summary>
     Private Function GetSplitChildren(ByVal topic As Topic2) As TopicCollection
         Dim matchingTopics As New TopicCollection
-        If topic.IsSplitPoint = True AndAlso _namespaceTopics Is Nothing = False Then
+        If topic.IsNamespacePlaceholder = True AndAlso _namespaceTopics Is Nothing = False Then
             For Each childTopic As Topic2 In _namespaceTopics
-                If topic.Matches(childTopic.Title) = True Then
-                    matchingTopics.Add(childTopic)
+                If topic.CheckNamespacePath(childTopic.Title) = True Then
+                    matchingTopics.AddTopic(childTopic)
                 End If
             Next
         End If
@@ -1367,9 +1367,9 @@ Friend Class HelpCompiler
                             Exit Sub
                         End If
 
-                        If topic.IsIncluded = True Then
+                        If topic.IsProcessed = True Then
                             HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                            WriteOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & topic.FileName & mtfExt, topic.Render(repository, Template))
+                            WriteOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
                         End If
 
                         ' Windows are closed for every topic, whether it is included or not.
@@ -1465,44 +1465,44 @@ Friend Class HelpCompiler
 
                 For Each topic As Topic2 In classCustomTopicsFlat
 
-                    If topic.IsCodeTopic = True Then
-                        Dim typeSelect As CodeMember2 = topic.CodeElement
+                    If topic.HasCodeModel = True Then
+                        Dim typeSelect As CodeMember2 = topic.CodeModel
 
                         Select Case True
                             Case TypeOf typeSelect Is MethodMember, TypeOf typeSelect Is MethodDocumentation
-                                _methodTopics.Add(topic)
+                                _methodTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is DelegateMember
-                                _delegateTopics.Add(topic)
+                                _delegateTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is PropertyDocumenter
-                                _propertyTopics.Add(topic)
+                                _propertyTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is EnumDocElement
-                                _enumTopics.Add(topic)
+                                _enumTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is InterfaceElement
-                                _interfaceTopics.Add(topic)
+                                _interfaceTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is EventMember
-                                _eventTopics.Add(topic)
+                                _eventTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is VariableElement
-                                _variableTopics.Add(topic)
+                                _variableTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is FieldDocElement
-                                _fieldTopics.Add(topic)
+                                _fieldTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is StructureDocElement
-                                _structureTopics.Add(topic)
+                                _structureTopics.AddTopic(topic)
                             Case TypeOf typeSelect Is ClassElement
                                 Dim itemWithParent As ClassElement = CType(typeSelect, ClassElement)
                                 If itemWithParent.ElementKind = vsCMElement.vsCMElementModule Then
-                                    _moduleTopics.Add(topic)
+                                    _moduleTopics.AddTopic(topic)
                                 Else
                                     ' This is the same rule as in CompileSolution, written with
                                     ' Or: a class goes to the forms only when both IsWinFormClass
                                     ' and showFormsSeparate are True.
                                     If itemWithParent.IsWinFormClass = False Or CurrentProfile.showFormsSeparate = False Then
-                                        _classTopics.Add(topic)
+                                        _classTopics.AddTopic(topic)
                                     Else
-                                        _formTopics.Add(topic)
+                                        _formTopics.AddTopic(topic)
                                     End If
                                 End If
                             Case TypeOf typeSelect Is NamespaceDocElement
-                                _namespaceTopics.Add(topic)
+                                _namespaceTopics.AddTopic(topic)
                         End Select
                     End If
                 Next 'custom topic
@@ -1553,16 +1553,16 @@ Friend Class HelpCompiler
             Exit Sub
         End If
 
-        If topic.IsSplitPoint = False Then
+        If topic.IsNamespacePlaceholder = False Then
             AppendMemberTopic(topic, projectName, fileExt, repository)
-            If topic.IsCodeTopic = True Then
+            If topic.HasCodeModel = True Then
                 Dim autoLinkID As String = topic.Title
                 Select Case True
-                    Case TypeOf topic.CodeElement Is ClassElement, TypeOf topic.CodeElement Is InterfaceElement, TypeOf topic.CodeElement Is StructureDocElement, TypeOf topic.CodeElement Is DelegateMember
+                    Case TypeOf topic.CodeModel Is ClassElement, TypeOf topic.CodeModel Is InterfaceElement, TypeOf topic.CodeModel Is StructureDocElement, TypeOf topic.CodeModel Is DelegateMember
                         For Each childTopic As Topic2 In _methodTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
-                                If TypeOf childTopic.CodeElement Is MethodMember Then
-                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeElement, MethodMember)
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
+                                If TypeOf childTopic.CodeModel Is MethodMember Then
+                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeModel, MethodMember)
                                     If itemWithParent.FunctionKind = vsCMFunction.vsCMFunctionConstructor Then
                                         childTopic.Level = topic.Level + 1
                                         AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
@@ -1571,15 +1571,15 @@ Friend Class HelpCompiler
                             End If
                         Next
                         For Each childTopic As Topic2 In _propertyTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _methodTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
-                                If TypeOf childTopic.CodeElement Is MethodMember Then
-                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeElement, MethodMember)
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
+                                If TypeOf childTopic.CodeModel Is MethodMember Then
+                                    Dim itemWithParent As MethodMember = CType(childTopic.CodeModel, MethodMember)
                                     If itemWithParent.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
                                         childTopic.Level = topic.Level + 1
                                         AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
@@ -1591,98 +1591,98 @@ Friend Class HelpCompiler
                             End If
                         Next
                         For Each childTopic As Topic2 In _eventTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _classTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _formTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _interfaceTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _structureTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _delegateTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _enumTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _variableTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _fieldTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
-                    Case TypeOf topic.CodeElement Is NamespaceDocElement
+                    Case TypeOf topic.CodeModel Is NamespaceDocElement
                         For Each childTopic As Topic2 In _classTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _formTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _interfaceTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _moduleTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _structureTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _delegateTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
                         Next
                         For Each childTopic As Topic2 In _enumTopics
-                            If childTopic.CodeElement.ParentFullName.Equals(autoLinkID) = True Then
+                            If childTopic.CodeModel.ParentFullName.Equals(autoLinkID) = True Then
                                 childTopic.Level = topic.Level + 1
                                 AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                             End If
@@ -1690,7 +1690,7 @@ Friend Class HelpCompiler
                 End Select
             Else
                 ' Non-code topics are walked through their own Children.
-                For Each childTopic As Topic2 In topic.Children
+                For Each childTopic As Topic2 In topic.Topics
                     childTopic.Level = topic.Level + 1
                     AppendMemberTopicTree(childTopic, projectName, fileExt, repository)
                 Next
@@ -1851,7 +1851,7 @@ Friend Class HelpCompiler
             If newItem.IsEnumItem = False Then
                 Dim pomString As String = newItem.UniqueCrefId
                 If indexTopics.ContainsKey(pomString) = False Then
-                    indexTopics.AddWithKey(New Topic2(newItem), pomString)
+                    indexTopics.AddTopic(New Topic2(newItem), pomString)
                 End If
             End If
         Next
@@ -1914,18 +1914,18 @@ Friend Class HelpCompiler
         Template.SetObjectValue("NAMESPACES-LINK-LIST", New EntryCollection)
 
         'set custom topics link list
-        Template.SetObjectValue("CUSTOM-TOPICS-LINK-LIST", Topic2.CreateLinkList(repository._customTopics, repository))
+        Template.SetObjectValue("CUSTOM-TOPICS-LINK-LIST", Topic2.CreateReferences(repository._customTopics, repository))
 
         'set namespace item for each member of each namespace
         For Each topic As Topic2 In repository._mergedTopics
             ' A namespace matched by a split point links to that split point's parent, or to
             ' nothing when the split point is a root. If several split points match, the last one
             ' wins.
-            If topic.IsSplitPoint = True Then
+            If topic.IsNamespacePlaceholder = True Then
                 For Each item As NamespaceDocElement In repository._namespaces
-                    If topic.Matches(item.FullName) = True Then
+                    If topic.CheckNamespacePath(item.FullName) = True Then
                         If topic.Parent Is Nothing = False Then
-                            item.ParentCrefLink = topic.Parent.LinkId
+                            item.ParentCrefLink = topic.Parent.Id
                         Else
                             item.ParentCrefLink = String.Empty
                         End If
@@ -1941,11 +1941,11 @@ Friend Class HelpCompiler
     ''' </summary>
     Private Function CreateTopicLink(ByVal topic As Topic2, ByVal repository As CommentRepository) As DocReference
         Dim classNewLink As New DocReference(topic, repository, Nothing)
-        If topic.IsCodeTopic = True Then
-            If TypeOf topic.CodeElement Is NamespaceDocElement Then
-                classNewLink.Label = topic.CodeElement.FullName
+        If topic.HasCodeModel = True Then
+            If TypeOf topic.CodeModel Is NamespaceDocElement Then
+                classNewLink.Label = topic.CodeModel.FullName
             Else
-                classNewLink.Label = topic.CodeElement.Name
+                classNewLink.Label = topic.CodeModel.Name
             End If
         End If
 
@@ -1965,8 +1965,8 @@ Friend Class HelpCompiler
             Dim topic As Topic2 = topics(index)
             classLink = CreateTopicLink(topic, repository)
 
-            If topic.IsCodeTopic = True Then
-                Dim indexerObject As CodeMember2 = topic.CodeElement
+            If topic.HasCodeModel = True Then
+                Dim indexerObject As CodeMember2 = topic.CodeModel
                 Select Case True
                     Case TypeOf indexerObject Is ClassElement
                         Dim cIndItem As ClassElement = CType(indexerObject, ClassElement)
@@ -2085,7 +2085,7 @@ Friend Class HelpCompiler
                 If Not insr.XmlComment Is Nothing Then
                     If insr.XmlComment.Count > 0 Then
                         item.CommentLines = insr.XmlComment
-                        item.CommentOrigin = insr.CommentOrigin
+                        item.CommentFormat = insr.Format
                     End If
                 End If
             End If

@@ -388,7 +388,7 @@ Friend Class InterfaceElement
   Protected Friend Overrides Function GenerateXmlComment() As LineList
     Try
       ' Returns Nothing if generating the comment throws.
-      Return Me.UserPreferences.interfaceAutoCommentSettings.GenerateComment(Me)
+      Return Me.UserPreferences.interfaceAutoCommentSettings.GetComment(Me)
     Catch
     End Try
   End Function

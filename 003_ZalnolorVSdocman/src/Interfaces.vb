@@ -39,6 +39,79 @@ Friend Enum TriState
 End Enum
 
 ''' <summary>
+''' Overloadable operators, named as in metadata (op_Addition, ...). The VB names stand for the
+''' same values.
+''' </summary>
+Friend Enum OperatorKind
+    None = -1
+    Addition = 0
+    BitwiseAnd
+    BitwiseOr
+    Concatenate
+    Decrement
+    Division
+    Equality
+    ExclusiveOr
+    Explicit
+    Exponent
+    [False]
+    GreaterThan
+    GreaterThanOrEqual
+    Implicit
+    Increment
+    Inequality
+    IntegerDivision
+    LeftShift
+    LessThan
+    LessThanOrEqual
+    [Like]
+    LogicalNot
+    Modulus
+    Multiply
+    OnesComplement
+    RightShift
+    Subtraction
+    [True]
+    UnaryNegation
+    UnaryPlus
+    Add = Addition
+    [And] = BitwiseAnd
+    [Or] = BitwiseOr
+    [Xor] = ExclusiveOr
+    Divide = Division
+    IntegerDivide = IntegerDivision
+    Equal = Equality
+    IsFalse = [False]
+    IsTrue = [True]
+    IsGreater = GreaterThan
+    IsGreaterEqual = GreaterThanOrEqual
+    IsLess = LessThan
+    IsLessEqual = LessThanOrEqual
+    [Narrowing] = Explicit
+    [Widening] = Implicit
+    CtypeNarrowing = Explicit
+    CtypeWidening = Implicit
+    [Not] = LogicalNot
+    OperatorNot = LogicalNot
+    Subtract = Subtraction
+    UnaryMinus = UnaryNegation
+End Enum
+
+''' <summary>
+''' A generic type parameter with its constraints.
+''' </summary>
+Friend Interface ITypeParameter
+    ReadOnly Property Name() As String
+    ReadOnly Property Constraints() As MemberEntryCollection
+End Interface
+
+''' <summary>
+''' Marks the code elements of attached properties.
+''' </summary>
+Friend Interface IAttachedPropertyElement
+End Interface
+
+''' <summary>
 ''' A value type, so GetOptions hands back a copy and changing its fields does not change the
 ''' source. OutputPath is Nothing until set.
 ''' </summary>
@@ -155,6 +228,8 @@ Friend Interface IPathResolver
 
     Function ResolveOutputPath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
     Function ResolveIncludePath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
+    ReadOnly Property ProjectItem() As EnvDTE.ProjectItem
+    ReadOnly Property [Imports]() As ImportCollection
 
 #End Region 'Methods
 

@@ -32,7 +32,7 @@ Friend Class LinkTextFormatter
             ' A resolved external link becomes a reference link. If the template cannot format
             ' it for the current link style, the label falls back to bold text.
             If reference.ResolvedLink.Length > 0 Then
-                Dim msdnLink As String = _template.GetFormattedLink(reference, _template.Enum4_0)
+                Dim msdnLink As String = _template.GetFormattedLink(reference, _template.KeywordLinkStyle)
                 If msdnLink.Length <> 0 Then
                     Return "$MSDNLS$" + msdnLink + "$MSDNLE$" + reference.Label + "$MSDNEL$"
                 Else
@@ -44,7 +44,7 @@ Friend Class LinkTextFormatter
             ' If a prefix was stripped, the display text is kept as is. Verbatim style uses
             ' the cref id instead, and any other style appends the $SL$ marker.
             If reference.PrefixStripped.Length <> 0 Then
-            ElseIf (_template.Enum4_0 = TopicNameResolver.LinkStyle.Verbatim) Then
+            ElseIf (_template.KeywordLinkStyle = TopicNameResolver.LinkStyle.Verbatim) Then
                 link = reference.UniqueCrefId
             Else
                 link = link & "$SL$"

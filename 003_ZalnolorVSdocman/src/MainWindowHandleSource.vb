@@ -9,7 +9,7 @@ Friend Class MainWindowHandleSource
   Public Overridable ReadOnly Property Handle() As System.IntPtr Implements System.Windows.Forms.IWin32Window.Handle
     Get
       ' Read on every call rather than cached, so it follows the current IDE main window.
-      Return New IntPtr(_dte.MainWindow.HWnd)
+      Return _dte.MainWindow.HWnd
     End Get
   End Property
 End Class

@@ -459,7 +459,7 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
-            Return UserPreferences.methodAutoCommentSettings.method_0(Me)
+            Return UserPreferences.methodAutoCommentSettings.GetComment(Me)
         Catch
         End Try
     End Function

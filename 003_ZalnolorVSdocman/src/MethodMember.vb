@@ -374,7 +374,7 @@ Friend Class MethodMember
                 ' A resolvedName of "-" means the name could not be resolved as a whole. In
                 ' that case it is split at the last dot into type and member, and only the
                 ' type part is resolved.
-                Dim crefName As String = Repository._fileRegistry(ContainingItem).ResolveTypeName(implName, Me, resolvedName)
+                Dim crefName As String = Repository._fileRegistry(ContainingItem).ResolveOutputPath(implName, Me, resolvedName)
                 If resolvedName <> "-" Then
                     implName = resolvedName
                 Else
@@ -385,7 +385,7 @@ Friend Class MethodMember
                         typeName = typeName.Substring(0, pos)
                         memberName = memberName.Substring(pos + 1)
                     End If
-                    typeName = Repository._fileRegistry(ContainingItem).ResolveTypeName(typeName, Me, resolvedName)
+                    typeName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(typeName, Me, resolvedName)
                     If resolvedName <> "-" Then
                         crefName = typeName & "." & memberName
                         ' When the interface type resolves, the actual interface method is
@@ -721,9 +721,9 @@ Friend Class MethodMember
             ' Constructors and other methods use separate auto-comment tag settings. Any
             ' failure returns Nothing.
             If FunctionKind = vsCMFunction.vsCMFunctionConstructor Then
-                ret = Me.UserPreferences.constructorAutoCommentSettings.GetXmlFromTags(Me)
+                ret = Me.UserPreferences.constructorAutoCommentSettings.GetComment(Me)
             Else
-                ret = Me.UserPreferences.methodAutoCommentSettings.GetXmlFromTags(Me)
+                ret = Me.UserPreferences.methodAutoCommentSettings.GetComment(Me)
             End If
         Catch
         End Try
@@ -747,7 +747,7 @@ Friend Class MethodMember
                             ' The lookup throws for a type that is not loaded. Only then is
                             ' the next base tried, so Exit Do is reached at the first loaded
                             ' type.
-                            Dim knownType As Object = Repository.MemberResolverInstance.LoadedTypes(baseType.FullName)
+                            Dim knownType As Object = Repository.MemberResolverInstance.AllTypes(baseType.FullName)
                             Exit Do
                         Catch
                         End Try
@@ -806,13 +806,13 @@ Friend Class MethodMember
             Dim typeElement As CodeMember2
             Dim method As MethodInfo
             Try
-                Dim knownType As Object = Repository.MemberResolverInstance.LoadedTypes(typeName)
+                Dim knownType As Object = Repository.MemberResolverInstance.AllTypes(typeName)
                 method = Repository.MemberResolverInstance.FindMethod(typeName, memberName, ParameterTypeNames)
                 ' If the type is loaded but has no matching overload, an empty comment is
                 ' returned and source types are not searched.
                 If method IsNot Nothing Then
                     Dim crefName As String = TopicNameResolver.NormalizeElementNameRaw(memberName, IsVisualBasic) & GetCrefParamList()
-                    ret.XmlComment = Repository.MemberResolverInstance.GetInheritedXml(method, crefName, CrefPrefix)
+                    ret.XmlComment = Repository.MemberResolverInstance.LoadIncludeElement(method, crefName, CrefPrefix)
                     ' Comments from compiled types come back as XML marked as inherited. Text
                     ' holds their full member id, for example "M:" followed by the declaring
                     ' type, the member and its parameters.
@@ -870,10 +870,10 @@ Friend Class MethodMember
             Dim baseMethod As MethodMember
             Dim typeFullName As String
             Try
-                Dim knownType As Object = Repository.MemberResolverInstance.LoadedTypes(typeName)
+                Dim knownType As Object = Repository.MemberResolverInstance.AllTypes(typeName)
                 Dim method As MethodInfo = Repository.MemberResolverInstance.FindMethod(typeName, memberName, ParameterTypeNames)
                 If method IsNot Nothing Then
-                    ret = Repository.MemberResolverInstance.CreateReference(method)
+                    ret = Repository.MemberResolverInstance.CreateMethodDescriptor(method)
                 End If
                 Return ret
             Catch

@@ -159,12 +159,12 @@ Friend Class ProgressDlg
         End If
     End Sub
 
-    Friend Sub SetStatusText(ByVal text As String)
+    Friend Sub SetStatus(ByVal text As String)
         If Not IsCallerThreadActive() Then
             Exit Sub
         End If
         If StatusBar1.InvokeRequired Then
-            StatusBar1.Invoke(New SetTextDelegate(AddressOf SetStatusText), text)
+            StatusBar1.Invoke(New SetTextDelegate(AddressOf SetStatus), text)
         ElseIf text.Length = 0 Then
             StatusBar1.Panels(0).Text = String.Empty
         Else

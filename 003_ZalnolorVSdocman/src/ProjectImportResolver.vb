@@ -10,13 +10,13 @@ Friend Class ProjectImportResolver
     Private _projectItem As EnvDTE.ProjectItem
     Private _imports As ImportCollection = Nothing
 
-    Friend ReadOnly Property ProjectItem() As EnvDTE.ProjectItem
+    Friend ReadOnly Property ProjectItem() As EnvDTE.ProjectItem Implements IPathResolver.ProjectItem
         Get
             Return _projectItem
         End Get
     End Property
 
-    Friend ReadOnly Property [Imports]() As ImportCollection
+    Friend ReadOnly Property [Imports]() As ImportCollection Implements IPathResolver.Imports
         Get
             ' The imports are built on first access and kept, so later edits to the file or
             ' project imports are not seen by this instance.
@@ -55,14 +55,14 @@ Friend Class ProjectImportResolver
             ' From here on, the converted name is used for every lookup and return, while
             ' remainder still holds the input.
             type = TypeReference.ToMetadataName(type, True)
-            If Not [global].AllItems.method_0(type) Then
+            If Not [global].AllItems.ContainsCrefId(type) Then
                 'resolve nested class
                 fullName = vsco.ParentFullName
                 ' Walks outward from the parent. Parent A.B.C and type D tries A.B.C.D, then
                 ' A.B.D, then A.D. With no dot left, it leaves the Try.
                 Do
                     Dim testedFullName As String = fullName & "." & type
-                    If [global].AllItems.method_0(testedFullName) Then
+                    If [global].AllItems.ContainsCrefId(testedFullName) Then
                         Return testedFullName
                     End If
                     Dim i As Integer = fullName.LastIndexOf("."c)
@@ -76,7 +76,7 @@ Friend Class ProjectImportResolver
 
         ' Any exception in the steps above is ignored, and resolution goes on with the known-type
         ' check.
-        If [global].MemberResolverInstance.method_32(type) Then
+        If [global].MemberResolverInstance.MemberExists(type) Then
             Return type
         End If
 
@@ -96,8 +96,8 @@ Friend Class ProjectImportResolver
         For Each codeImport As ImportEntry In [Imports]
             ' The first import whose prefix gives a known item or type wins.
             fullName = codeImport.Value & "." & type
-            If [global].AllItems.method_0(fullName) Then Return fullName
-            If [global].MemberResolverInstance.method_32(fullName) Then Return fullName
+            If [global].AllItems.ContainsCrefId(fullName) Then Return fullName
+            If [global].MemberResolverInstance.MemberExists(fullName) Then Return fullName
         Next
 
         'unable to resolve type
@@ -149,7 +149,7 @@ Friend Class ProjectImportResolver
 
         If Not vsco Is Nothing Then
             Dim [global] As CommentRepository = vsco.Repository
-            If [global].MemberResolverInstance.method_32(type) Then
+            If [global].MemberResolverInstance.MemberExists(type) Then
                 Return arrayType + type
             End If
 
@@ -166,7 +166,7 @@ Friend Class ProjectImportResolver
             Dim fullName As String
             For Each ns As ImportEntry In [Imports]
                 fullName = ns.Value & "." & type
-                If [global].MemberResolverInstance.method_32(fullName) Then
+                If [global].MemberResolverInstance.MemberExists(fullName) Then
                     Return arrayType + fullName
                 End If
             Next

@@ -30,7 +30,7 @@ Friend Class ProjectItemCollection
         Dim result As New ProjectItemCollection
         Dim rootPath As String = Nothing
 
-        For Each item In Me
+        For Each item As ProjectItem In Me
             ' Keys are paths relative to the project containing the first item.
             If rootPath Is Nothing Then rootPath = DteProjectHelper.GetContainingProjectPath(item)
             Dim key As String = DteProjectHelper.GetProjectItemRelativePath(item, rootPath)

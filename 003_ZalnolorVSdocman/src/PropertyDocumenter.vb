@@ -429,7 +429,7 @@ Friend Class PropertyDocumenter
                 For Each implementedName As String In TypeReference.SplitTypeList(declaration)
                     implementedName = implementedName.Trim
                     reference = Nothing
-                    crefName = Repository._fileRegistry(ContainingItem).ResolveTypeName(implementedName, Me, resolvedName)
+                    crefName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(implementedName, Me, resolvedName)
                     ' A resolvedName of "-" marks a failed lookup. The name is then split at its
                     ' last dot so the type alone can be resolved and the member looked up in it
                     ' and its bases.
@@ -443,7 +443,7 @@ Friend Class PropertyDocumenter
                             typeName = typeName.Substring(0, position)
                             memberName = memberName.Substring(position + 1)
                         End If
-                        typeName = Repository._fileRegistry(ContainingItem).ResolveTypeName(typeName, Me, resolvedName)
+                        typeName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(typeName, Me, resolvedName)
                         If resolvedName <> "-" Then
                             crefName = typeName + "." + memberName
                             inheritedReference = ResolveInheritedCref(typeName, memberName, Nothing)
@@ -749,7 +749,7 @@ Friend Class PropertyDocumenter
                         Try
                             ' The cache lookup serves as a presence test: Exit While is reached
                             ' only when it does not throw.
-                            Dim loadedType = Repository.MemberResolverInstance.TypeCache(baseType.FullName)
+                            Dim loadedType = Repository.MemberResolverInstance.AllTypes(baseType.FullName)
                             Exit While
                         Catch
                         End Try
@@ -800,15 +800,15 @@ Friend Class PropertyDocumenter
         ' first base is searched recursively.
         If member Is Nothing Then
             Try
-                Dim loadedType = Repository.MemberResolverInstance.TypeCache(typeName)
+                Dim loadedType = Repository.MemberResolverInstance.AllTypes(typeName)
                 Dim propInfo As PropertyInfo
                 propInfo = Repository.MemberResolverInstance.FindProperty(typeName, memberName, ParamTypeNames)
                 ' Once the type lookup succeeds, this path returns even when no matching property
                 ' exists, so source bases are not searched for that type.
                 If propInfo IsNot Nothing Then
                     Dim crefName As String = TopicNameResolver.NormalizeElementNameRaw(memberName, IsVisualBasic) + GetCrefParamList()
-                    comment.XmlComment = Repository.MemberResolverInstance.GetPropertyComment(propInfo, crefName, CrefPrefix)
-                    comment.CommentFormat = OutputFormat.Chm
+                    comment.XmlComment = Repository.MemberResolverInstance.LoadIncludeElement(propInfo, crefName, CrefPrefix)
+                    comment.Format = OutputFormat.Chm
                     comment.IsInherited = True
                     ' Text holds the id of the property on its declaring type: "P:", the declaring
                     ' type's full name, then the normalized name and parameter list.
@@ -838,7 +838,7 @@ Friend Class PropertyDocumenter
             Return comment
         End If
         comment.XmlComment = member.CommentLines
-        comment.CommentFormat = member.CommentFormat
+        comment.Format = member.CommentFormat
         comment.Text = TopicNameResolver.GetCrefKey(member)
         If comment.IsEmpty Then
             comment = member.GetInheritedComment()
@@ -856,11 +856,11 @@ Friend Class PropertyDocumenter
         ' first one yielding a reference wins. A class follows only its first base.
         If member Is Nothing Then
             Try
-                Dim loadedType = Repository.MemberResolverInstance.TypeCache(typeName)
+                Dim loadedType = Repository.MemberResolverInstance.AllTypes(typeName)
                 Dim propInfo As PropertyInfo
                 propInfo = Repository.MemberResolverInstance.FindProperty(typeName, memberName, ParamTypeNames)
                 If propInfo IsNot Nothing Then
-                    reference = Repository.MemberResolverInstance.CreatePropertyReference(propInfo)
+                    reference = Repository.MemberResolverInstance.CreatePropertyDescriptor(propInfo)
                 End If
                 ' Once the type is loaded, Nothing is returned when the property is absent,
                 ' without a source search.
@@ -975,7 +975,7 @@ Friend Class PropertyDocumenter
     Protected Friend Overrides Function GetParamCollection() As MemberEntryCollection
         Dim parameters As MemberEntryCollection
         Dim param As ParamInfo
-        Dim paramElement As EnvDTE.CodeElement
+        Dim paramElement As EnvDTE.CodeParameter
         If _paramCollection IsNot Nothing Then
             Return _paramCollection
         End If
@@ -1035,7 +1035,7 @@ Friend Class PropertyDocumenter
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
-            Return UserPreferences.PropertyAutoCommentSettings.GenerateComment(Me)
+            Return UserPreferences.PropertyAutoCommentSettings.GetComment(Me)
         Catch
         End Try
         Return Nothing

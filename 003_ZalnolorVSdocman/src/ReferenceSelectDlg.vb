@@ -29,7 +29,7 @@ Friend Class ReferenceSelectDlg
     ''' RadioButton1_CheckedChanged. Single-kind modes also hide the radio buttons and the
     ''' separator.
     ''' </summary>
-    Friend Property AllowedReferenceType() As AllowedReferenceTypes
+    Friend Property AllowedReferenceType() As AllowedReferenceTypes Implements IReferenceSelectDialog.AllowedReferenceType
         Get
             Return allowedTypes
         End Get
@@ -63,7 +63,7 @@ Friend Class ReferenceSelectDlg
 
     Private selectedValue As String
 
-    Friend Property Selected() As String
+    Friend Property Selected() As String Implements IReferenceSelectDialog.Selected
         Get
             Return selectedValue
         End Get
@@ -133,7 +133,7 @@ Friend Class ReferenceSelectDlg
         Zalnolor.VSdocman.FormFontAndScaleFixer.FixFont(Me)
         Zalnolor.VSdocman.FormFontAndScaleFixer.FixDpiScale(Me)
 
-        Dim tableProf As Windows.Forms.ProfessionalColorTable = New Windows.Forms.ProfessionalColorTable
+        Dim tableProf As System.Windows.Forms.ProfessionalColorTable = New System.Windows.Forms.ProfessionalColorTable
         tableProf.UseSystemColors = True
         Dim rendererProf As New Zalnolor.Controls.ToolStripProfessionalRendererNoStrip(tableProf)
         Me.FilterToolStrip.Renderer = rendererProf
@@ -221,7 +221,7 @@ Friend Class ReferenceSelectDlg
             rootSymbol = New SymbolNode(String.Empty, String.Empty, SymbolAccess.AccessPublic, SymbolKind.KindNone)
             ' The custom topics root is a new, empty-named symbol. AddTopicNodes attaches
             ' topic symbols to it as it builds the nodes.
-            If currentProfile.customTopics.Int32_0 > 0 Then
+            If currentProfile.customTopics.Count > 0 Then
                 Dim treeNode3 As TreeNode = Me.TreeView1.Nodes.Add(customTopicsLabel)
                 treeNode3.Tag = rootSymbol
                 treeNode3.ImageIndex = 14
@@ -244,14 +244,14 @@ Friend Class ReferenceSelectDlg
         Dim parentSymbol As SymbolNode = DirectCast(parentNode.Tag, SymbolNode)
         Dim childNode As TreeNode
         For Each topic As Topic2 In topics
-            If Not topic.Boolean_1 Then
+            If Not topic.IsNamespacePlaceholder Then
                 Dim topicSymbol As New SymbolNode(topic)
                 topicSymbol.Parent = parentSymbol
                 parentSymbol.Children.Add(topicSymbol)
                 childNode = parentNode.Nodes.Add(topicSymbol.Name)
                 childNode.Tag = topicSymbol
                 SetNodeImage(childNode)
-                Me.AddTopicNodes(topic.Class62_0, childNode)
+                Me.AddTopicNodes(topic.Topics, childNode)
             End If
         Next topic
     End Sub
@@ -340,7 +340,7 @@ Friend Class ReferenceSelectDlg
 
         Me.referencedSymbols = New SymbolTable()
         Dim symbol As SymbolNode
-        For Each assemblyType As Type In ActiveRepository.MemberResolverInstance.method_4(project)
+        For Each assemblyType As Type In ActiveRepository.MemberResolverInstance.GetAssemblyTypes(project)
             symbol = New SymbolNode(assemblyType)
             Me.referencedSymbols.Add(symbol)
         Next assemblyType
@@ -457,7 +457,7 @@ Friend Class ReferenceSelectDlg
 
             Dim positionDot As Integer
             Dim prevPart As String
-            Dim treeNodeCollection1 As Windows.Forms.TreeNodeCollection
+            Dim treeNodeCollection1 As System.Windows.Forms.TreeNodeCollection
             Dim searchedValue As String
             Dim rootNode As String = String.Empty
 
@@ -817,7 +817,7 @@ Friend Class ReferenceSelectDlg
                 End If
                 .FileName = Me.FileText.Text
                 Dim dlgresult As System.Windows.Forms.DialogResult = .ShowDialog
-                If dlgresult = Windows.Forms.DialogResult.Cancel Or Len(.FileName) = 0 Then Exit Sub
+                If dlgresult = System.Windows.Forms.DialogResult.Cancel Or Len(.FileName) = 0 Then Exit Sub
                 Me.FileText.Text = .FileName
             End With
         Catch
@@ -1000,7 +1000,7 @@ Friend Class ReferenceSelectDlg
                 FilterTree(TextBoxFilter.Text)
                 ButtonClearSearch.Enabled = True
             Else
-                Windows.Forms.MessageBox.Show("Enter a symbol name, or a portion of a symbol name, to search.", Windows.Forms.Application.ProductName, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                System.Windows.Forms.MessageBox.Show("Enter a symbol name, or a portion of a symbol name, to search.", System.Windows.Forms.Application.ProductName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 TextBoxFilter.Focus()
             End If
         Catch
@@ -1475,7 +1475,7 @@ Friend Class ReferenceSelectDlg
         End Sub
 
         ''' <summary>
-        ''' A topic with Class62_0.Int32_0 above zero is a folder. Otherwise it is a leaf topic.
+        ''' A topic with Class62_0.Count above zero is a folder. Otherwise it is a leaf topic.
         ''' </summary>
         Public Sub New(ByVal topic As Topic2)
             Me.clrType = Nothing
@@ -1489,13 +1489,13 @@ Friend Class ReferenceSelectDlg
 
             'kind
             Dim topicKind As SymbolKind
-            If topic.Class62_0.Int32_0 <= 0 Then
+            If topic.Topics.Count <= 0 Then
                 topicKind = SymbolKind.KindTopic
             Else
                 topicKind = SymbolKind.KindTopicFolder
             End If
 
-            Me.SetIdentity(topic.String_2, topic.String_3, SymbolAccess.AccessPublic, topicKind)
+            Me.SetIdentity(topic.Title, topic.FullName, SymbolAccess.AccessPublic, topicKind)
 
         End Sub
 
@@ -1649,7 +1649,7 @@ Friend Class ReferenceSelectDlg
             If Me.clrType IsNot Nothing Then
                 Dim inheritedMembers As System.Reflection.MemberInfo() = Me.clrType.GetMembers((Reflection.BindingFlags.[Static] Or (Reflection.BindingFlags.Instance Or Reflection.BindingFlags.[Public])))
                 Me.Children = New SymbolTable()
-                For Each memberItem As MemberInfo In inheritedMembers
+                For Each memberItem As System.Reflection.MemberInfo In inheritedMembers
                     'exclude properties & inderixers
                     Dim excludeMember As Boolean = False
                     If memberItem.MemberType = MemberTypes.Method Then
@@ -1743,7 +1743,7 @@ Friend Class ReferenceSelectDlg
                 ElseIf Not Me.clrType Is Nothing Then
                     commentId = String.Concat("T:", Me.FullName)
                 ElseIf Not Me.topic Is Nothing Then
-                    commentId = Me.topic.String_6
+                    commentId = Me.topic.Id
                 Else
                     Select Case Me.Kind
                         Case SymbolKind.KindEvent

@@ -79,7 +79,7 @@ Friend Class RegexFilterEditor
         Else
             Me.RadioButtonInclude.Checked = True
         End If
-        Select Case workingFilter.AppliesTo
+        Select Case workingFilter.InputFilter
             Case RegexFilter.InputKind.Fullname
                 Me.RadioButtonName.Checked = True
             Case RegexFilter.InputKind.Signature
@@ -130,7 +130,7 @@ Friend Class RegexFilterEditor
             ' CheckedChanged also fires on the button that is being unchecked, so only the checked
             ' one sets AppliesTo.
             If Me.RadioButtonName.Checked Then
-                workingFilter.AppliesTo = RegexFilter.InputKind.Fullname
+                workingFilter.InputFilter = RegexFilter.InputKind.Fullname
             End If
         Catch
         End Try
@@ -139,7 +139,7 @@ Friend Class RegexFilterEditor
     Private Sub RadioButtonDeclaration_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonDeclaration.CheckedChanged
         Try
             If Me.RadioButtonDeclaration.Checked Then
-                workingFilter.AppliesTo = RegexFilter.InputKind.Signature
+                workingFilter.InputFilter = RegexFilter.InputKind.Signature
             End If
         Catch
         End Try
@@ -148,7 +148,7 @@ Friend Class RegexFilterEditor
     Private Sub RadioButtonComments_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonComments.CheckedChanged
         Try
             If Me.RadioButtonComments.Checked Then
-                workingFilter.AppliesTo = RegexFilter.InputKind.SignatureAndComment
+                workingFilter.InputFilter = RegexFilter.InputKind.SignatureAndComment
             End If
         Catch
         End Try

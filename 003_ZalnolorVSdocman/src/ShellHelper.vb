@@ -31,7 +31,7 @@ Friend Class ShellHelper
             Dim script As String = "@echo off" & vbCr
             ' This shared setting stays Oem after the call and affects later writes through
             ' FileSaver.
-            FileSaver.enum8_0 = FileSaver.FileEncodingMode.Oem
+            FileSaver.CurrentEncodingMode = FileSaver.FileEncodingMode.Oem
 
             Dim line As String
             While commands <> String.Empty
@@ -66,11 +66,11 @@ Friend Class ShellHelper
             If FileSaver.WriteFile(batchFile, script, False) = 0 Then
                 ExecuteProcess(batchFile)
             Else
-                HelpSettings.Logger.imethod_0("ERROR: Cannot create or execute batch file.")
+                HelpSettings.Logger.Write("ERROR: Cannot create or execute batch file.")
                 Return
             End If
         Catch
-            HelpSettings.Logger.imethod_0("ERROR: Cannot create and execute batch file.")
+            HelpSettings.Logger.Write("ERROR: Cannot create and execute batch file.")
             Return
         End Try
 
@@ -82,7 +82,7 @@ Friend Class ShellHelper
                 ' Eleven attempts are made with 100 ms pauses between them, and only the last
                 ' failure is logged.
                 If i >= 10 Then
-                    HelpSettings.Logger.imethod_0("WARNING: Cannot delete temporary batch (" + batchFile + ") file. " + ex.Message)
+                    HelpSettings.Logger.Write("WARNING: Cannot delete temporary batch (" + batchFile + ") file. " + ex.Message)
                     Exit For
                 Else
                     System.Threading.Thread.Sleep(100)
@@ -137,8 +137,8 @@ Friend Class ShellHelper
 
             Return True
         Catch ex As Exception
-            HelpSettings.Logger.imethod_0("ERROR: Cannot execute " + fileName + ".")
-            HelpSettings.Logger.imethod_0("Shell failed. Error: " + ex.Message)
+            HelpSettings.Logger.Write("ERROR: Cannot execute " + fileName + ".")
+            HelpSettings.Logger.Write("Shell failed. Error: " + ex.Message)
             Return False
         End Try
 
@@ -154,10 +154,10 @@ Friend Class ShellHelper
         ' Nothing marks the end of a stream and is ignored.
         If Not e.Data Is Nothing Then
             If e.Data.Length <> 0 Then
-                HelpSettings.Logger.imethod_0(e.Data)
+                HelpSettings.Logger.Write(e.Data)
                 _lastOutput = e.Data
             ElseIf _lastOutput.Length = 0 Then
-                HelpSettings.Logger.imethod_0(e.Data)
+                HelpSettings.Logger.Write(e.Data)
                 _lastOutput = "X"
             Else
                 _lastOutput = e.Data

@@ -69,7 +69,7 @@ Class SourceCodeMemberWriter
         text = text.Replace(vbLf, vbCr)
         text = text.Replace(vbCr, vbCrLf)
         ' With the Visible style, every line but the last gets $EOL$ appended.
-        If Me._preferences.autoInsertEol = Settings.autoInsertEolStyle.Visible Then
+        If Me._preferences.autoInsertEol = 1 Then
             text = text.Replace(vbCrLf, "$EOL$" & vbCrLf)
         End If
         ' A trailing line break yields a final empty line.

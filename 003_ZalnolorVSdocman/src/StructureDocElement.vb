@@ -255,7 +255,7 @@ Friend Class StructureDocElement
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
-            Return UserPreferences.structureAutoCommentSettings.method_0(Me)
+            Return UserPreferences.structureAutoCommentSettings.GetComment(Me)
         Catch
 
         End Try

@@ -1106,7 +1106,7 @@ Partial Friend Class TemplateExpander
 
     Friend Function GetDisplayText(ByVal reference As DocReference) As String
         ' Return empty string if multi member and split type Member and true content of more members
-        If reference.Topic IsNot Nothing AndAlso reference.Topic.IsMultiMember AndAlso Not GetValue("SPLIT").Equals("0") Then
+        If reference.Topic IsNot Nothing AndAlso reference.Topic.IsChapterWithoutText AndAlso Not GetValue("SPLIT").Equals("0") Then
             Return String.Empty
         Else
             Return reference.EncodedLink

@@ -313,6 +313,20 @@ Friend Class TopicCollection
         Return Me.m_list.ToString()
     End Function
 
+    ''' <summary>
+    ''' Every topic of the collection and of its subtrees, in pre-order. A topic that is already
+    ''' in the result, such as the child of a topic that was flattened before, is added once.
+    ''' </summary>
+    Public Function Flatten() As TopicCollection
+        Dim result As New TopicCollection
+        For Each t As Topic2 In Me
+            For Each subTopic As Topic2 In t.CloneTopics(False)
+                If Not result.ContainsKey(subTopic.Id) Then result.AddTopic(subTopic)
+            Next
+        Next
+        Return result
+    End Function
+
     Public Function SortTopics() As TopicCollection
         Try
             If Me.Count > 0 Then

@@ -89,7 +89,7 @@ Friend Class TopicCollectionEditor
             node = nodes.Add(topic.Title)
             node.Tag = topic
             Me.UpdateNodeAppearance(node)
-            Me.FillNodes(topic.ChildTopics, node.Nodes)
+            Me.FillNodes(topic.Topics, node.Nodes)
         Next topic
     End Sub
 
@@ -100,7 +100,7 @@ Friend Class TopicCollectionEditor
         Me._allowUpdate = False
         If Not (Me.TreeView1.SelectedNode Is Nothing) Then
             Dim topic As Topic2 = DirectCast(Me.TreeView1.SelectedNode.Tag, Topic2)
-            If Not topic.IsPlaceholder Then
+            If Not topic.IsNamespacePlaceholder Then
                 If Not topic.IsChapterWithoutText Then
                     Me.RadioButtonNormal.Checked = True
                     Me.Panel1.Enabled = True
@@ -125,9 +125,9 @@ Friend Class TopicCollectionEditor
             ' Drops the first two characters of FullId. GetUniqueId compares IDs in this same
             ' trimmed form, so the two must stay in step. A FullId shorter than two characters
             ' throws here.
-            Me.TextBoxId.Text = topic.FullId.Substring(2)
-            Me.CheckBoxDefaultTopic.Checked = topic.IsDefaultTopic
-            Me.TextBoxNamespacePattern.Text = topic.NamespacePattern
+            Me.TextBoxId.Text = topic.Id.Substring(2)
+            Me.CheckBoxDefaultTopic.Checked = topic.IsDefault
+            Me.TextBoxNamespacePattern.Text = topic.Namespaces
             ' The placeholder type is offered only for nodes without children, keeping
             ' placeholders as leaves.
             If Me.TreeView1.SelectedNode.Nodes.Count <= 0 Then
@@ -144,9 +144,9 @@ Friend Class TopicCollectionEditor
     Private Sub UpdateNodeAppearance(ByVal node As TreeNode)
         If Not (node Is Nothing) Then
             Dim topic As Topic2 = DirectCast(node.Tag, Topic2)
-            If Not topic.IsPlaceholder Then
+            If Not topic.IsNamespacePlaceholder Then
                 node.Text = topic.Title
-                If topic.IsDefaultTopic Then
+                If topic.IsDefault Then
                     node.ForeColor = Color.Blue
                 Else
                     node.ForeColor = SystemColors.WindowText
@@ -154,10 +154,10 @@ Friend Class TopicCollectionEditor
             Else
                 ' A placeholder's label comes from its pattern, not its title. An empty pattern
                 ' covers all namespaces.
-                If topic.NamespacePattern.Length = 0 Then
+                If topic.Namespaces.Length = 0 Then
                     node.Text = "[ALL NAMESPACES]"
                 Else
-                    node.Text = "[" + topic.NamespacePattern + "]"
+                    node.Text = "[" + topic.Namespaces + "]"
                 End If
                 node.ForeColor = Color.DarkGreen
             End If
@@ -178,8 +178,8 @@ Friend Class TopicCollectionEditor
                 topic = DirectCast(node.Tag, Topic2)
                 ' This writes to the Tag objects themselves. The tree, not ChildTopics, is the
                 ' source of the hierarchy, so every call resyncs the children.
-                topic.ChildTopics = Me.BuildTopics(node.Nodes)
-                result.Add(topic)
+                topic.Topics = Me.BuildTopics(node.Nodes)
+                result.AddTopic(topic)
             End If
         Next node
         Return result
@@ -313,7 +313,7 @@ Friend Class TopicCollectionEditor
     ''' </summary>
     Private Function CanMoveUp(ByVal node As TreeNode) As Boolean
         If node IsNot Nothing Then
-            If node.PrevNode Is Nothing OrElse DirectCast(node.PrevNode.Tag, Topic2).IsPlaceholder Then
+            If node.PrevNode Is Nothing OrElse DirectCast(node.PrevNode.Tag, Topic2).IsNamespacePlaceholder Then
                 If node.Parent IsNot Nothing Then
                     Return True
                 End If
@@ -330,7 +330,7 @@ Friend Class TopicCollectionEditor
             Dim index As Integer
             ' Placeholders never take children, so they are stepped over rather than entered.
             ' Example: roots A and B, moving up B makes B the last child of A.
-            If node.PrevNode IsNot Nothing AndAlso Not DirectCast(node.PrevNode.Tag, Topic2).IsPlaceholder Then
+            If node.PrevNode IsNot Nothing AndAlso Not DirectCast(node.PrevNode.Tag, Topic2).IsNamespacePlaceholder Then
                 Dim previousNode As TreeNode = node.PrevNode
                 node.Remove()
                 previousNode.Nodes.Add(node)
@@ -361,7 +361,7 @@ Friend Class TopicCollectionEditor
     ''' </summary>
     Private Function CanMoveDown(ByVal node As TreeNode) As Boolean
         If node IsNot Nothing Then
-            If node.NextNode IsNot Nothing AndAlso Not DirectCast(node.NextNode.Tag, Topic2).IsPlaceholder Then
+            If node.NextNode IsNot Nothing AndAlso Not DirectCast(node.NextNode.Tag, Topic2).IsNamespacePlaceholder Then
                 Return True
             End If
             If node.Parent IsNot Nothing Then
@@ -375,7 +375,7 @@ Friend Class TopicCollectionEditor
         If node IsNot Nothing Then
             Dim targetNodes As TreeNodeCollection
             Dim index As Integer
-            If node.NextNode IsNot Nothing AndAlso Not DirectCast(node.NextNode.Tag, Topic2).IsPlaceholder Then
+            If node.NextNode IsNot Nothing AndAlso Not DirectCast(node.NextNode.Tag, Topic2).IsNamespacePlaceholder Then
                 Dim followingNode As TreeNode = node.NextNode
                 node.Remove()
                 ' Inserted as the first child, so moving down then up is symmetric.
@@ -410,7 +410,7 @@ Friend Class TopicCollectionEditor
             Me.ButtonMoveUp.Enabled = Me.CanMoveUp(Me.TreeView1.SelectedNode)
             Me.ButtonMoveDown.Enabled = Me.CanMoveDown(Me.TreeView1.SelectedNode)
             ' Placeholders must stay leaves, so adding a child is disabled for them.
-            If DirectCast(Me.TreeView1.SelectedNode.Tag, Topic2).IsPlaceholder Then
+            If DirectCast(Me.TreeView1.SelectedNode.Tag, Topic2).IsNamespacePlaceholder Then
                 Me.ButtonAddChild.Enabled = False
             End If
         End If
@@ -525,16 +525,16 @@ Friend Class TopicCollectionEditor
             Dim topic As Topic2 = DirectCast(node.Tag, Topic2)
             ' Counts placeholders across the whole tree, this one included. A count of 1 means
             ' this is the last one.
-            If topic.IsPlaceholder Then
+            If topic.IsNamespacePlaceholder Then
                 Dim allTopics As TopicCollection
                 Dim placeholderCount As Integer
                 allTopics = New TopicCollection
                 For Each topic In Me.BuildTopics(Me.TreeView1.Nodes)
-                    allTopics.AddRange(topic.Flatten(False))
+                    allTopics.AddRange(topic.CloneTopics(False))
                 Next topic
                 placeholderCount = 0
                 For Each topic In allTopics
-                    If topic.IsPlaceholder Then
+                    If topic.IsNamespacePlaceholder Then
                         placeholderCount += 1
                     End If
                 Next topic
@@ -592,9 +592,9 @@ Friend Class TopicCollectionEditor
         Dim topic As Topic2
         Dim allTopics As New TopicCollection
         For Each topic In BuildTopics(TreeView1.Nodes)
-            allTopics.AddRange(topic.Flatten(False))
+            allTopics.AddRange(topic.CloneTopics(False))
         Next
-        baseId = Topic2.MakeValidId(baseId)
+        baseId = Topic2.StripTopicName(baseId)
         Dim candidate As String = baseId
         Dim num As Integer = 2
         ' Every change to candidate restarts the scan over all topics. num only grows, so the loop
@@ -602,7 +602,7 @@ Friend Class TopicCollectionEditor
         While True
             Dim flag As Boolean = False
             For Each topic In allTopics
-                If topic IsNot ownTopic AndAlso topic.FullId.Substring(2).ToLower.Equals(candidate.ToLower) Then
+                If topic IsNot ownTopic AndAlso topic.Id.Substring(2).ToLower.Equals(candidate.ToLower) Then
                     flag = True
                     candidate = baseId & "_" & num.ToString
                     num += 1
@@ -637,9 +637,9 @@ Friend Class TopicCollectionEditor
             ' reference held to the previous Topic2 goes stale. Content lines come from the
             ' current instance. Child topics are not passed because BuildTopics reassigns them
             ' from the tree.
-            topic = New Topic2(title, id, topic.ContentLines, isChapterWithoutText, isPlaceholder, Me._projectProfile)
-            topic.IsDefaultTopic = isDefault
-            topic.NamespacePattern = pattern
+            topic = New Topic2(title, id, topic.Comment, isChapterWithoutText, isPlaceholder, Me._projectProfile)
+            topic.IsDefault = isDefault
+            topic.Namespaces = pattern
             Me.TreeView1.SelectedNode.Tag = topic
             Me.UpdateNodeAppearance(Me.TreeView1.SelectedNode)
         End If
@@ -745,7 +745,7 @@ Friend Class TopicCollectionEditor
     ''' </summary>
     Private Sub ClearDefaultFlag(ByVal node As TreeNode)
         Try
-            DirectCast(node.Tag, Topic2).IsDefaultTopic = False
+            DirectCast(node.Tag, Topic2).IsDefault = False
             Me.UpdateNodeAppearance(node)
         Catch
         End Try
@@ -770,8 +770,8 @@ Friend Class TopicCollectionEditor
             repository.IsEnabled = False
             Dim topic As Topic2 = CType(Me.TreeView1.SelectedNode.Tag, Topic2)
             Dim memberInfoReader As New TopicMemberInfoReader(topic, _projectProfile, _preferences, repository)
-            Dim settingsInfo As New Zalnolor.CommentEditor.SettingsInfo(String.Empty, _preferences.UserTags.GetTagNames(), _
-                                                                        HelpSettings.HelpFileName, EditorBusyState.GetValue(), _
+            Dim settingsInfo As New Zalnolor.CommentEditor.SettingsInfo(String.Empty, _preferences.UserTags.GetNames(), _
+                                                                        HelpSettings.HelpFileName, EditorBusyState.IsRegistered(), _
                                                                         _projectProfile.helpTitle, _projectProfile.pageFooterText, _
                                                                         _projectProfile.ResolvedExternalFilesFolder, DteProjectHelper.GetProjectPath(_projectProfile.Project), Dte, _
                                                                         _preferences.HighlightRegionBorderColor, _preferences.HighlightRegionNoneditableBgColor)

@@ -20,7 +20,7 @@ Friend Class TopicCommentWriter
     End Sub
 
     Public Overrides Sub WriteInfo(Optional ByVal moveCursor As Boolean = False)
-        Me._topic.CommentLines = ListMemberConverter.ToStringList(UpdateCommentXML())
+        Me._topic.Comment = ListMemberConverter.ToStringList(UpdateCommentXML())
         MemberInfo.HadComment = True
     End Sub
 

@@ -137,7 +137,7 @@ Friend Class TopicMemberInfoReader
          ' indexed from 1, while the array is indexed from 0.
          ReDim MemberInfo.UserTagValues(userTags.Count - 1)
          For i As Integer = 1 To userTags.Count
-            Dim value As String = ParseNewlineValues(userTags(i).Value)
+            Dim value As String = ParseNewlineValues(userTags(i).Qualifier)
             MemberInfo.UserTagValues(i - 1) = value
          Next
 

@@ -33,7 +33,7 @@ Friend Class TopicNameResolver
   End Function
 
   Friend Shared Function GetCustomTopicFileName(ByVal topic As Topic2) As String
-    Dim id As String = topic.FullCrefId
+    Dim id As String = topic.Id
     ' FullCrefId must carry a two-character prefix; "T:Ns.Page" gives "frlrfNsPageCustomTopic".
     id = id.Substring(2)
     Return "frlrf" & id.Replace(".", "") & "CustomTopic"
@@ -244,7 +244,7 @@ Friend Class TopicNameResolver
   Friend Shared Function GetCustomTopicFileNameByConvention(ByVal topic As Topic2) As String
     Dim fileName As String
     Try
-      Select Case topic.ProjectSettings.fileNamingConvention
+      Select Case topic.ProjectProfile.fileNamingConvention
         Case Toggle.Off
           fileName = GetCustomTopicFileName(topic)
         Case Toggle.On
@@ -334,7 +334,7 @@ Friend Class TopicNameResolver
             End If
             If notFound Then
               ' Imports are tried in list order and the first type found wins.
-              Dim importList As ImportCollection = repository._fileRegistry(member.ContainingItem).ImportList
+              Dim importList As ImportCollection = repository._fileRegistry(member.ContainingItem).Imports
               For Each entry As ImportEntry In importList
                 Dim importedId As String = (entry.Value & "." & id)
                 found = FindTypeByName(importedId, repository)

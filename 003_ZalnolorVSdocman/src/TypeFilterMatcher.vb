@@ -32,7 +32,7 @@ Friend Class TypeFilterMatcher
 
       For Each fm In Filters
         ' evaluate this filter member
-        Select Case fm.Input
+        Select Case fm.InputFilter
           Case RegexFilter.InputKind.Fullname
             include_ = fm.Matches(info.FullName)
 
@@ -50,7 +50,7 @@ Friend Class TypeFilterMatcher
 
           Case RegexFilter.InputKind.SignatureAndComment
             If sig Is Nothing Then
-              sig = info.CommentLines.JoinLines(vbCrLf)
+              sig = info.CommentLines.Join(vbCrLf)
               If name Is Nothing Then
                 If Not info.IsVisualBasic Then
                   name = info.GetOneLineDeclarationOrEmpty()
@@ -109,7 +109,7 @@ Friend Class TypeFilterMatcher
 
         For Each fm As RegexFilter In Filters
           ' evaluate this filter member, only full names are checked here
-          If fm.Input = RegexFilter.InputKind.Fullname Then
+          If fm.InputFilter = RegexFilter.InputKind.Fullname Then
             ' For example, a type "N.C" and a member "Foo" give "N.C.Foo".
             Dim path As String = info.FullName & "." & reference.ExternalInfo.MemInfo.Name
             include_ = fm.Matches(path)

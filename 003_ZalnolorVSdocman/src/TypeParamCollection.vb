@@ -48,7 +48,7 @@ Friend Class TypeParamCollection
   Public Function ContainsName(ByVal interf As String) As Boolean
     For Each Ir As ITypeParameter In Me
       ' The match is exact and case-sensitive.
-      If Ir.FullTypeName.Equals(interf) Then
+      If Ir.Name.Equals(interf) Then
         Return True
       End If
     Next

@@ -775,7 +775,7 @@ Friend Class TypeReference
                     Dim result As TriState
                     Try
                         ' If the lookup throws, the result is True (not determined).
-                        resolvedType = _repository.MemberResolverInstance.LoadedTypes(typeFullName)
+                        resolvedType = _repository.MemberResolverInstance.AllTypes(typeFullName)
                         If Not resolvedType.IsValueType Then
                             result = TriState.Unknown
                         Else
@@ -883,9 +883,9 @@ Friend Class TypeReference
                 If member Is Nothing Then
                     ' Names not found among project members are resolved against the imports of
                     ' the containing file. Their kind then comes from the loaded types.
-                    resolvedName = _repository._fileRegistry(cmem.ContainingItem).ResolveTypeName(link, cmem, matchInfo)
+                    resolvedName = _repository._fileRegistry(cmem.ContainingItem).ResolveIncludePath(link, cmem, matchInfo)
                     Try
-                        resolvedType = _repository.MemberResolverInstance.LoadedTypes(resolvedName)
+                        resolvedType = _repository.MemberResolverInstance.AllTypes(resolvedName)
                         If Not resolvedType.IsValueType Then
                             isReferenceType = TriState.Unknown
                         Else
@@ -927,7 +927,7 @@ Friend Class TypeReference
                 End If
             Else
                 Try
-                    Dim resolvedType As System.Type = _repository.MemberResolverInstance.LoadedTypes(FullName)
+                    Dim resolvedType As System.Type = _repository.MemberResolverInstance.AllTypes(FullName)
                     If Not resolvedType.IsInterface Then
                         result = TriState.[False]
                     Else

@@ -118,7 +118,7 @@ Friend Class VsWindowUtil
         End If
 
         If window.HWnd = 0 Then
-            Dim mainHandle As IntPtr = New IntPtr(DirectCast(window.DTE, EnvDTE.DTE).MainWindow.HWnd)
+            Dim mainHandle As IntPtr = DirectCast(window.DTE, EnvDTE.DTE).MainWindow.HWnd
 
             ' A window without its own handle is searched by caption, first among GenericPane
             ' windows and then among windows of any class. The first match in depth-first
@@ -141,7 +141,7 @@ Friend Class VsWindowUtil
             Return handle
         Else
             ' Return window.HWnd if it's provided:
-            Return New IntPtr(window.HWnd)
+            Return window.HWnd
         End If
     End Function
 

@@ -101,10 +101,10 @@ Public Class VSdocmanDispatcher
       Dim separatorIndex As Integer
 
       ' ... zjisteni adresare odkud je vsdocman zavolan
-      separatorIndex = InStrRev(HelpSettings.CurrentDocPath, "\")
+      separatorIndex = InStrRev(HelpSettings.CurrentDocPath, IO.Path.DirectorySeparatorChar)
       If separatorIndex = 0 Then
       Else
-        ' Keeps only the folder, e.g. "C:\Tools\vsdocman.dll" becomes "C:\Tools". Without a "\"
+        ' Keeps only the folder, e.g. "C:\Tools\vsdocman.dll" becomes "C:\Tools". Without a separator
         ' the full location is kept.
         HelpSettings.CurrentDocPath = Left(HelpSettings.CurrentDocPath, separatorIndex - 1)
       End If
@@ -145,7 +145,7 @@ Public Class VSdocmanDispatcher
     End If
 
     ' ... shutdown logger:
-    HelpSettings.Logger.Close()
+    HelpSettings.Logger.Flush()
 
     If _caretTracker IsNot Nothing Then
       _caretTracker.Dispose()
@@ -335,16 +335,16 @@ Public Class VSdocmanDispatcher
         HelpSettings.ProgressDialog.SetOKButtonEnabled(True)
         HelpSettings.ProgressDialog.SetShowButtonEnabled(False)
         HelpSettings.ProgressDialog.SetCancelButtonEnabled(False)
-        HelpSettings.ProgressDialog.SetStatusText("")
+        HelpSettings.ProgressDialog.SetStatus("")
         HelpSettings.ProgressDialog.SetFormTitle("Compilation stopped")
-        HelpSettings.Logger.WriteLine("Finished")
-        HelpSettings.Logger.WriteLine("There is no project included for compilation in active solution profile.")
-        HelpSettings.Logger.WriteLine("Go to VSdocman's Profile Manager to select the project(s) to compile.")
+        HelpSettings.Logger.Write("Finished")
+        HelpSettings.Logger.Write("There is no project included for compilation in active solution profile.")
+        HelpSettings.Logger.Write("Go to VSdocman's Profile Manager to select the project(s) to compile.")
       Else
         _isCompiling = True
         If singleDocument Then
           HelpSettings.ProgressDialog.SetFormTitle("Compiling, please wait...")
-          HelpSettings.ProgressDialog.SetStatusText("Analysing the project...")
+          HelpSettings.ProgressDialog.SetStatus("Analysing the project...")
           HelpSettings.ProgressDialog.SetOKButtonEnabled(False)
           HelpSettings.ProgressDialog.SetShowButtonEnabled(False)
           HelpSettings.ProgressDialog.SetCancelButtonEnabled(True)
@@ -353,13 +353,13 @@ Public Class VSdocmanDispatcher
 
           Dim compiler As HelpCompiler = New HelpCompiler(prefs)
           compiler.CompileSolution(_dte, projectProfiles, activeSolutionProfile.CommonProjectProfile)
-          HelpSettings.ProgressDialog.SetOutputPath(compiler.Template.GetParameterValue("vbdoc-help-file", False))
+          HelpSettings.ProgressDialog.SetOutputPath(compiler.Template.GetValue("vbdoc-help-file", False))
 
           HelpSettings.ProgressDialog.SetPictureBoxVisible(False)
           HelpSettings.ProgressDialog.SetOKButtonEnabled(True)
           HelpSettings.ProgressDialog.SetShowButtonEnabled(True)
           HelpSettings.ProgressDialog.SetCancelButtonEnabled(False)
-          HelpSettings.ProgressDialog.SetStatusText("")
+          HelpSettings.ProgressDialog.SetStatus("")
           If FileSaver._errorReported = False Then
             HelpSettings.ProgressDialog.SetFormTitle("Compilation status:")
           Else
@@ -372,7 +372,7 @@ Public Class VSdocmanDispatcher
           For Each profile As ProjectProfile In projectProfiles
             Dim compiler As HelpCompiler = New HelpCompiler(prefs)
             HelpSettings.ProgressDialog.SetFormTitle("Compiling, please wait...")
-            HelpSettings.ProgressDialog.SetStatusText("Analysing the project...")
+            HelpSettings.ProgressDialog.SetStatus("Analysing the project...")
             HelpSettings.ProgressDialog.SetOKButtonEnabled(False)
             HelpSettings.ProgressDialog.SetShowButtonEnabled(False)
             HelpSettings.ProgressDialog.SetCancelButtonEnabled(True)
@@ -381,12 +381,12 @@ Public Class VSdocmanDispatcher
             FileSaver._errorReported = False
             HelpSettings.ProgressDialog.SetPictureBoxVisible(True)
             compiler.CompileProject(_dte, profile, projectProfiles)
-            HelpSettings.ProgressDialog.SetOutputPath(compiler.Template.GetParameterValue("vbdoc-help-file", False))
+            HelpSettings.ProgressDialog.SetOutputPath(compiler.Template.GetValue("vbdoc-help-file", False))
             HelpSettings.ProgressDialog.SetPictureBoxVisible(False)
             HelpSettings.ProgressDialog.SetOKButtonEnabled(True)
             HelpSettings.ProgressDialog.SetShowButtonEnabled(True)
             HelpSettings.ProgressDialog.SetCancelButtonEnabled(False)
-            HelpSettings.ProgressDialog.SetStatusText("")
+            HelpSettings.ProgressDialog.SetStatus("")
             If FileSaver._errorReported Then
               HelpSettings.ProgressDialog.SetFormTitle("Compilation aborted by user")
               HelpSettings.ProgressDialog.SetShowButtonEnabled(False)
@@ -408,7 +408,7 @@ Public Class VSdocmanDispatcher
         ' runtime from re-raising it at the end of this Catch, so execution goes on to the wait
         ' loop. Any other abort is re-raised. The inner Try also covers a Nothing ExceptionState.
         If abortEx.ExceptionState.ToString = "VSdocman stopped" Then
-          Thread.ResetAbort()
+          Threading.Thread.ResetAbort()
           HelpSettings.ProgressDialog.SetFormTitle("Compilation aborted by user")
           HelpSettings.ProgressDialog.SetPictureBoxVisible(False)
           HelpSettings.ProgressDialog.SetOKButtonEnabled(True)
@@ -421,12 +421,12 @@ Public Class VSdocmanDispatcher
       _isCompiling = False
     Catch ex As Exception
       HelpSettings.ProgressDialog.SetFormTitle("Unspecified error...")
-      HelpSettings.Logger.WriteLine("ERROR:" & vbCrLf & ex.ToString)
+      HelpSettings.Logger.Write("ERROR:" & vbCrLf & ex.ToString)
       HelpSettings.ProgressDialog.SetPictureBoxVisible(False)
       HelpSettings.ProgressDialog.SetOKButtonEnabled(True)
       HelpSettings.ProgressDialog.SetShowButtonEnabled(False)
       HelpSettings.ProgressDialog.SetCancelButtonEnabled(False)
-      HelpSettings.ProgressDialog.SetStatusText(String.Empty)
+      HelpSettings.ProgressDialog.SetStatus(String.Empty)
       Beep()
       singleDocument = False
       _isCompiling = False
@@ -442,13 +442,13 @@ WaitForClose:
       Do While Not HelpSettings.ProgressDialog Is Nothing
         If HelpSettings.ProgressDialog.IsFormDisposed() Then Exit Do
 
-        Thread.Sleep(100)
+        Threading.Thread.Sleep(100)
         Application.DoEvents()
       Loop
     Catch abortEx As System.Threading.ThreadAbortException
       Try
         If abortEx.ExceptionState.ToString = "VSdocman stopped" Then
-          Thread.ResetAbort()
+          Threading.Thread.ResetAbort()
         End If
       Catch
       End Try
@@ -461,14 +461,14 @@ WaitForClose:
     HelpSettings.ProgressDialog = New ProgressDlg()
     ' Clears an abort that is still pending so the method returns normally instead of ending with
     ' a ThreadAbortException.
-    If (Thread.CurrentThread.ThreadState And System.Threading.ThreadState.AbortRequested) <> 0 Then
-      Thread.ResetAbort()
+    If (Threading.Thread.CurrentThread.ThreadState And System.Threading.ThreadState.AbortRequested) <> 0 Then
+      Threading.Thread.ResetAbort()
     End If
   End Sub
 
   Public Sub OnBeforeSolutionClosing()
     Try
-      HelpSettings.Logger.Close()
+      HelpSettings.Logger.Flush()
     Catch
     End Try
   End Sub

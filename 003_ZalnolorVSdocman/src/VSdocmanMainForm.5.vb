@@ -27,7 +27,7 @@ Partial Friend Class VSdocmanMainForm
     Private ReadOnly Property CurrentProjectSettings() As Settings.ProjectSettings2
         Get
             If (Preferences IsNot Nothing) Then
-                Return Preferences.method_6(CurrentProject)
+                Return Preferences.GetProjectSettings(CurrentProject)
             End If
 
             Return Nothing
@@ -284,7 +284,7 @@ Partial Friend Class VSdocmanMainForm
                 ' Control values are saved into the settings first, so the file holds unsaved
                 ' edits and not only the last stored state.
                 SaveAllSettings()
-                Settings.ProfileSettings.SavePreferencesToFile(.FileName, Preferences.Preferences_0)
+                Settings.ProfileSettings.SavePreferencesToFile(.FileName, Preferences.CurrentPreferences)
             End With
 
         Catch
@@ -305,7 +305,7 @@ Partial Friend Class VSdocmanMainForm
                 If res = DialogResult.Cancel Or Len(.FileName) = 0 Then Exit Sub
 
 
-                Settings.ProfileSettings.LoadPreferencesFromFile(.FileName, Preferences.Preferences_0)
+                Settings.ProfileSettings.LoadPreferencesFromFile(.FileName, Preferences.CurrentPreferences)
 
                 ' Reloads the controls from the imported values. Without it the form would show
                 ' the old values and could save them back over the import.
@@ -330,7 +330,7 @@ Partial Friend Class VSdocmanMainForm
 
             ' Only the preferences are reset; project settings are left alone, as the prompt
             ' promises.
-            Preferences.Preferences_0.SetDefaultValues()
+            Preferences.CurrentPreferences.SetDefaultValues()
 
             ' Reloads the controls, as after import, so the defaults become visible.
             LoadCurrentProjectProfile()
@@ -346,8 +346,8 @@ Partial Friend Class VSdocmanMainForm
 
                 ' The list offered for copying holds every project with stored settings, plus
                 ' Class99_0.Project_0 inserted at index 0 so it comes first.
-                Dim projectList As List(Of Project) = New List(Of Project)(Preferences.Dictionary_0.Keys)
-                projectList.Insert(0, Preferences.Class99_0.Project_0)
+                Dim projectList As List(Of Project) = New List(Of Project)(Preferences.ProjectSettingsData.Keys)
+                projectList.Insert(0, Preferences.SolutionStore.Project)
 
                 Dim dlg As New Settings.Gui.CopyProjectProperties(CurrentProject, projectList)
                 Dim res As DialogResult = dlg.ShowDialog()
@@ -359,7 +359,7 @@ Partial Friend Class VSdocmanMainForm
                 SaveProjectSettings()
 
                 ' Copy project settings
-                Preferences.method_0(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
+                Preferences.CopySettings(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
             End If
         Catch
 
@@ -386,8 +386,8 @@ Partial Friend Class VSdocmanMainForm
             Catch
             End Try
 
-            ' RegisterBtn is shown only when smethod_0 returns False.
-            If (EditorBusyState.smethod_0() = False) Then
+            ' RegisterBtn is shown only when IsRegistered returns False.
+            If (EditorBusyState.IsRegistered() = False) Then
                 RegisterBtn.Visible = True
             Else
                 RegisterBtn.Visible = False

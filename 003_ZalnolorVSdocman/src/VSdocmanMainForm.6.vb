@@ -19,30 +19,30 @@ Partial Friend Class VSdocmanMainForm
             ' cmdOK_Click has already saved everything and set OK before closing, so this block
             ' runs only for Cancel or a close without OK. Current edits are written out before the
             ' user is asked about the remaining pending changes.
-            If Me.DialogResult <> Windows.Forms.DialogResult.OK Then
+            If Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then
                 SaveSolutionSettings()
                 SaveProjectSettings()
                 SaveAllSettings()
 
-                If Preferences.IsSaveNeeded() Then
+                If Preferences.IsModified() Then
                     'ask user: save or not
                     Dim frm As New Settings.SaveCompleteSettingsDialog(Preferences)
                     Select Case frm.ShowDialog()
-                        Case Windows.Forms.DialogResult.No
+                        Case System.Windows.Forms.DialogResult.No
                             'do nothing
-                        Case Windows.Forms.DialogResult.Cancel
+                        Case System.Windows.Forms.DialogResult.Cancel
                             ' Setting e.Cancel keeps the dialog open. Exiting here skips
                             ' ClearSaveNeeded, so the same question appears on the next close
                             ' attempt.
                             e.Cancel = True
                             Exit Sub
-                        Case Windows.Forms.DialogResult.Yes
-                            Preferences.SaveAll()
+                        Case System.Windows.Forms.DialogResult.Yes
+                            Preferences.ApplyChanges()
                     End Select
                 End If
                 ' Reached after Yes or No. After No the pending flag is dropped, and those changes
                 ' are not offered for saving again.
-                Preferences.ClearSaveNeeded()
+                Preferences.DeleteTemporaryFiles()
             End If
 
         Catch
@@ -105,9 +105,9 @@ Partial Friend Class VSdocmanMainForm
                 prjProfiles.Add(prjProf)
             Next
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionSettings.LoadSolutionProfile(Preferences.SolutionSettings.GetCurrentProfileName(), solProfile)
+            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
             ' The third argument is True only in CompileSoluToOneButton_Click.
-            Dispatcher.CompileProjects(prjProfiles, solProfile, False, Preferences.Preferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, Preferences.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -123,7 +123,7 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
             'compile project in the solution
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionSettings.LoadSolutionProfile(Preferences.SolutionSettings.GetCurrentProfileName(), solProfile)
+            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
             Dim projList As ProjectCollection
             ' Only projects the solution profile includes are built, each with the profile the
             ' solution assigns to it.
@@ -135,7 +135,7 @@ Partial Friend Class VSdocmanMainForm
                 dta.LoadProfile(solProfile.GetProjectInfo(prj).ProfileName, prjProf)
                 prjProfiles.Add(prjProf)
             Next
-            Dispatcher.CompileProjects(prjProfiles, solProfile, False, Preferences.Preferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, Preferences.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -151,7 +151,7 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
 
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionSettings.LoadSolutionProfile(Preferences.SolutionSettings.GetCurrentProfileName(), solProfile)
+            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
 
             Dim frm As New ConfirmCompileSolutionToSingleDlg(Me.CurrentProject, Preferences)
 
@@ -159,21 +159,21 @@ Partial Friend Class VSdocmanMainForm
             frm.SelectedPropertyNames = New List(Of String)(solProfile.CommonProjectProfile.SelectedProperties)
 
             Select Case frm.ShowDialog()
-                Case Windows.Forms.DialogResult.OK
+                Case System.Windows.Forms.DialogResult.OK
                 ' Any result other than OK returns without building. If the user asked to edit
                 ' common settings, the dialog switches to the solution's project first.
                 Case Else
                     If frm.EditCommonRequested Then
                         'select current project
-                        ApplyProjectSelection(Preferences.SolutionSettings.Project)
+                        ApplyProjectSelection(Preferences.SolutionStore.Project)
                     End If
                     Exit Sub
             End Select
 
             'get the settings back from confirm dlg
-            Preferences.SolutionSettings.LoadSolutionProfile(Preferences.SolutionSettings.GetCurrentProfileName(), solProfile)
+            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
             solProfile.CommonProjectProfile.SelectedProperties = frm.SelectedPropertyNames
-            Preferences.SolutionSettings.SaveSolutionProfile(solProfile)
+            Preferences.SolutionStore.SaveProfile(solProfile)
 
             'we need all projects in the solution for compiler
             Dim projList As ProjectCollection
@@ -185,7 +185,7 @@ Partial Friend Class VSdocmanMainForm
                 dta.LoadProfile(solProfile.GetProjectInfo(prj).ProfileName, prjProf)
                 prjProfiles.Add(prjProf)
             Next
-            Dispatcher.CompileProjects(prjProfiles, solProfile, True, Preferences.Preferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, True, Preferences.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -200,12 +200,12 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
             SaveAllSettings()
             'save preferences
-            Preferences.SaveAll()
-            Preferences.ClearSaveNeeded()
+            Preferences.ApplyChanges()
+            Preferences.DeleteTemporaryFiles()
 
             ' DialogResult must be OK before Close, so FormClosing skips its save-and-prompt path.
             ' ClearSaveNeeded above also keeps it from prompting.
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Catch
         End Try
@@ -215,7 +215,7 @@ Partial Friend Class VSdocmanMainForm
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
 
         Try
-            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Me.Close()
         Catch
         End Try
@@ -223,8 +223,8 @@ Partial Friend Class VSdocmanMainForm
 
     Private Sub SaveSolutionSettings()
         Dim solProfile As New SolutionProfile
-        Preferences.SolutionSettings.LoadSolutionProfile(Preferences.SolutionSettings.GetCurrentProfileName(), solProfile)
-        Preferences.SolutionSettings.SaveSolutionProfile(solProfile)
+        Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
+        Preferences.SolutionStore.SaveProfile(solProfile)
     End Sub
 
     Private Sub SaveProjectSettings()
@@ -238,7 +238,7 @@ Partial Friend Class VSdocmanMainForm
 
     Private Sub SaveAllSettings()
         ReadPreferencesFromControls()
-        ProfileSettings.SavePreferencesToFile(Preferences.PreferencesFileName, Preferences.Preferences)
+        ProfileSettings.SavePreferencesToFile(Preferences.PreferencesFilePath, Preferences.CurrentPreferences)
     End Sub
 
     Private Sub ReadPreferencesFromControls()
@@ -247,7 +247,7 @@ Partial Friend Class VSdocmanMainForm
         On Error Resume Next
 
         '***VSdocman - Comment Editor***
-        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.Preferences.Preferences
+        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.Preferences.CurrentPreferences
 
         If RadioButton1.Checked Then
             pref.commentStyleRecognize = OutputFormat.Default
@@ -264,7 +264,7 @@ Partial Friend Class VSdocmanMainForm
         'so always load its content from control when changing tab
         pref.xmlCommentLinePrefixVb = pref.xmlCommentLinePrefixVb
         pref.xmlCommentLinePrefixCsharp = pref.xmlCommentLinePrefixCsharp
-        pref.UserTags = Me.UserTagCollectionEditor1.UserTagCollection
+        pref.UserTags = Me.UserTagCollectionEditor1.TagCollection
 
         If CheckBox38.Checked Then
             ' The sign stores the checkbox state, so 80 checked is saved as 80 and 80 unchecked as
@@ -307,7 +307,7 @@ Partial Friend Class VSdocmanMainForm
     'Once again: This is not a Form.Load event !!!!
     Friend Sub InitializeForProject(ByVal theApplicationObject As EnvDTE.DTE, ByVal currentProjectProfile As ProjectProfile)
 
-        _settingsState = SettingsManager.GetInstance(theApplicationObject)
+        _settingsState = SettingsManager.Create(theApplicationObject)
 
         CopyProjectProfile(currentProjectProfile)
     End Sub
@@ -335,8 +335,6 @@ Partial Friend Class VSdocmanMainForm
         ' still runs, and the IsNothing check below then disables the panes.
         On Error Resume Next
 
-        SelectProjectInPropertiesCombo()
-
         Dim prj As ProjectProfile = Me._selectedProfile
         PanelProjectOptions.Text = "Project: " & DteProjectHelper.GetFolderName(Me.CurrentProject.Name)
         PanelCompile.Text = "Project: " & DteProjectHelper.GetFolderName(Me.CurrentProject.Name)
@@ -344,7 +342,7 @@ Partial Friend Class VSdocmanMainForm
         PopulateProjectProfileList()
 
         ' The project drop-down is offered only when settings exist for more than one project.
-        If Preferences.ProjectSettings.Count > 1 Then
+        If Preferences.ProjectSettingsData.Count > 1 Then
             DropDownButtonProjects.Visible = True
             DropDownButtonProjects2.Visible = True
         Else
@@ -386,7 +384,7 @@ Partial Friend Class VSdocmanMainForm
         PopulateFilesTree()
 
         'ExpertControls
-        RegexFilterCollectionEditor1.RegexCollection = prj.regexFilters
+        RegexFilterCollectionEditor1.FilterCollection = prj.regexFilters
 
         If prj.useConditionalCompilation Then
             RadioButton12.Checked = True
@@ -408,7 +406,7 @@ Partial Friend Class VSdocmanMainForm
 
         'Custom topics
         If Not Me._selectedProfile Is Nothing Then
-            TopicCollectionEditor1.Init(Me.Dte, Me._selectedProfile, Preferences.Preferences, prj.customTopics)
+            TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, Preferences.CurrentPreferences, prj.customTopics)
         End If
 
         Select Case prj.fileNamingConvention
@@ -493,6 +491,129 @@ Partial Friend Class VSdocmanMainForm
     End Sub
 
 
+    ''' <summary>
+    ''' Shows the current preferences and the selected project profile in the controls, after
+    ''' the preferences were imported or reset.
+    ''' </summary>
+    Private Sub LoadCurrentProjectProfile()
+        LoadPreferencesIntoControls()
+        LoadProfileIntoControls()
+    End Sub
+
+    ''' <summary>
+    ''' The loading half of ReadPreferencesFromControls, with the same sign rules.
+    ''' </summary>
+    Private Sub LoadPreferencesIntoControls()
+        On Error Resume Next
+
+        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.Preferences.CurrentPreferences
+        Select Case pref.commentStyleRecognize
+            Case OutputFormat.Default
+                RadioButton1.Checked = True
+            Case OutputFormat.Html
+                RadioButton4.Checked = True
+            Case OutputFormat.Chm
+                RadioButton3.Checked = True
+            Case Else
+                RadioButton2.Checked = True
+        End Select
+        XMLprefixBox.Text = pref.xmlCommentLinePrefixVb
+        XMLprefixBoxCs.Text = pref.xmlCommentLinePrefixCsharp
+        UserTagCollectionEditor1.TagCollection = pref.UserTags
+        CheckBox38.Checked = pref.wordWrapLength > 0
+        NumericUpDown1.Value = Math.Abs(pref.wordWrapLength)
+        CheckBox39.Checked = pref.autoInsertEol = 1
+        BorderColorBtn.BackColor = pref.HighlightRegionBorderColor
+        BgColorButton.BackColor = pref.HighlightRegionNoneditableBgColor
+        ModalEditorRadio.Checked = pref.useModalEditor
+        ModelessEditorRadio.Checked = Not pref.useModalEditor
+        AutoUpdateCheck.Checked = pref.nonModalEditorAutoUpdate
+        AutoApplyCheck.Checked = pref.nonModalEditorAutoApply
+        HxCompBox.Text = pref.hxcompPath
+        HhcExeBox.Text = pref.HhcPath
+        CheckBoxAutoUpdates.Checked = pref.checkForUpdatesInterval > 0
+        NumericUpDownDays.Value = Math.Abs(pref.checkForUpdatesInterval)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the custom topics of the selected profile in the topic editor.
+    ''' </summary>
+    Private Sub FillCustomTopicTree()
+        TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, Preferences.CurrentPreferences, Me._selectedProfile.customTopics)
+    End Sub
+
+    ''' <summary>
+    ''' The saving half of LoadProfileIntoControls: reads the controls into the selected profile
+    ''' before SaveProjectSettings stores it.
+    ''' </summary>
+    Private Sub QuerySingleProjectProfileAndSave()
+        On Error Resume Next
+
+        Dim prj As ProjectProfile = Me._selectedProfile
+        prj.comNonCommented = CheckBox7.Checked
+        prj.comPublic = CheckBox1.Checked
+        prj.comPrivate = CheckBox2.Checked
+        prj.comFriend = CheckBox3.Checked
+        prj.comProtected = CheckBox4.Checked
+        prj.comProtectedFriend = CheckBox5.Checked
+        prj.comObject = CheckBox6.Checked
+        prj.comForm = CheckBox14.Checked
+        prj.comStdModule = CheckBox13.Checked
+        prj.comMethod = CheckBox12.Checked
+        prj.comProperty = CheckBox11.Checked
+        prj.comEvent = CheckBox10.Checked
+        prj.comVariable = CheckBox9.Checked
+        prj.comInterface = CheckBox22.Checked
+        prj.comStructure = CheckBox15.Checked
+        prj.comEnumeration = CheckBox16.Checked
+        prj.comDeclare = CheckBox17.Checked
+        prj.comDelegate = CheckBox18.Checked
+        prj.comConstant = CheckBox8.Checked
+        prj.showFormsSeparate = CheckBox42.Checked
+        prj.showInherited = CheckBox43.Checked
+        prj.comWriteDescription = CheckBox21.Checked
+        prj.regexFilters = RegexFilterCollectionEditor1.FilterCollection
+        prj.useConditionalCompilation = RadioButton12.Checked
+        prj.conditionalConstants = TextBox13.Text
+        prj.templateFolder = TemplatesFolderBox.Text
+        prj.externalFilesFolder = ExtFilesFoldertBox.Text
+        prj.customTopics = TopicCollectionEditor1.Topics
+        prj.fileNamingConvention = If(RadioNumFiles.Checked, Toggle.On, Toggle.Off)
+        If RadioButton10.Checked Then
+            prj.insertSourceGlobal = 1
+        ElseIf RadioButton11.Checked Then
+            prj.insertSourceGlobal = 2
+        Else
+            prj.insertSourceGlobal = 0
+        End If
+        prj.unbreakSourceLines = CheckBox44.Checked
+        prj.removeAttributes = CheckBox45.Checked
+        prj.generateVbSyntax = CheckBox46.Checked
+        prj.generateCsharpSyntax = CheckBox47.Checked
+        prj.generateCppSyntax = CheckBox49.Checked
+        prj.generateJscriptSyntax = CheckBox48.Checked
+        prj.supportedPlatforms = PlatformsBox.Text
+        prj.supportedNetFramework = NetFrameworkBox.Text
+        prj.supportedNetFrameworkClientProfile = NetFrameworkClientProfileBox.Text
+        prj.supportedPortableClassLibrary = PortableClassLibraryBox.Text
+        prj.supportedNetForWindowsStoreApps = NetForWindowsStoreAppsBox.Text
+        prj.supportedNetCompactFramework = NetCframeworkBox.Text
+        prj.supportedXnaFramework = XnaFrameworkBox.Text
+        prj.supportedOthers = OtherFrameworksBox.Text
+        If RadioEnumUnsorted.Checked Then
+            prj.enumSorting = Level.Low
+        ElseIf RadioEnumByValue.Checked Then
+            prj.enumSorting = Level.High
+        Else
+            prj.enumSorting = Level.Medium
+        End If
+        prj.pageFooterText = FooterBox.Text
+        prj.rootNamespaceText = RootNamespaceBox.Text
+        prj.customVar1 = CustVar1Box.Text
+        prj.customVar2 = CustVar2Box.Text
+        prj.customVar3 = CustVar3Box.Text
+    End Sub
+
     Private Sub PopulateProjectProfileList()
         ' While the combo is rebuilt, this flag makes ProfilesComboBox_SelectedIndexChanged return
         ' early. Otherwise clearing the list and setting SelectedItem would save and reload
@@ -551,7 +672,7 @@ Partial Friend Class VSdocmanMainForm
         Try
             Dim alProfileNames As LineList
 
-            alProfileNames = Preferences.SolutionSettings.GetProfileNames()
+            alProfileNames = Preferences.SolutionStore.GetProfileNames()
             Dim sortedArray As New ArrayList()
             For Each item As String In alProfileNames
                 If item <> "default" Then
@@ -567,7 +688,7 @@ Partial Friend Class VSdocmanMainForm
             ' This last entry is not a profile. Choosing it opens the profile manager.
             SolutionProfilesComboBox.Items.Add(Me._secondText)
 
-            Dim name As String = Preferences.SolutionSettings.GetCurrentProfileName()
+            Dim name As String = Preferences.SolutionStore.GetActiveProfileName()
             If Not SolutionProfilesComboBox.Items.Contains(name) Then
                 SolutionProfilesComboBox.SelectedItem = "default"
             Else
@@ -692,11 +813,11 @@ Partial Friend Class VSdocmanMainForm
             selectedProfile = CType(Me.SolutionProfilesComboBox.SelectedItem, String)
 
             'make currently selected combo item profile the current one
-            Preferences.SolutionSettings.SetCurrentProfileName(selectedProfile)
+            Preferences.SolutionStore.SetActiveProfileName(selectedProfile)
 
 
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionSettings.LoadSolutionProfile(selectedProfile, solProfile)
+            Preferences.SolutionStore.LoadProfile(selectedProfile, solProfile)
             'get the currently selected item
             Dim prjSelectedProfileName As String = solProfile.GetProjectInfo(Me.CurrentProject).ProfileName
 
@@ -715,8 +836,8 @@ Partial Friend Class VSdocmanMainForm
         Dim curPrjName As String
         Try
             Dim solProfile As New SolutionProfile
-            curPrjName = Preferences.SolutionSettings.GetCurrentProfileName()
-            Preferences.SolutionSettings.LoadSolutionProfile(curPrjName, solProfile)
+            curPrjName = Preferences.SolutionStore.GetActiveProfileName()
+            Preferences.SolutionStore.LoadProfile(curPrjName, solProfile)
 
             ' Any failure, such as a project the solution profile cannot resolve, falls back to
             ' "default".

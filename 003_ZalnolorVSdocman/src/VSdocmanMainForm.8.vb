@@ -77,7 +77,7 @@ Partial Friend Class VSdocmanMainForm
     Private Sub XmlPrefixTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles XMLprefixBoxCs.TextChanged
         ' Every handler here uses an empty Catch, so any exception is discarded without a message.
         Try
-            Preferences.Preferences_0.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
+            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
         Catch
         End Try
     End Sub
@@ -89,17 +89,17 @@ Partial Friend Class VSdocmanMainForm
     ''' </summary>
     Private Sub XmlPrefixValidated(ByVal sender As Object, ByVal e As EventArgs) Handles XMLprefixBoxCs.Leave
         Try
-            Preferences.Preferences_0.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
-            Preferences.Preferences_0.xmlCommentLinePrefixCsharp = VB.Trim(Preferences.Preferences_0.xmlCommentLinePrefixCsharp)
-            If Not Preferences.Preferences_0.xmlCommentLinePrefixCsharp.StartsWith("/") Then
+            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
+            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = VB.Trim(Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp)
+            If Not Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp.StartsWith("/") Then
                 ' Setting Text first also raises TextChanged. The next line then stores "///"
                 ' directly, so both orders end with the same value.
                 XMLprefixBoxCs.Text = "///"
-                Preferences.Preferences_0.xmlCommentLinePrefixCsharp = "///"
-            ElseIf Preferences.Preferences_0.xmlCommentLinePrefixCsharp <> XMLprefixBoxCs.Text Then
+                Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = "///"
+            ElseIf Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp <> XMLprefixBoxCs.Text Then
                 ' Writing the trimmed value back raises TextChanged, which stores the same trimmed
                 ' value again, so the box and the preference agree.
-                XMLprefixBoxCs.Text = Preferences.Preferences_0.xmlCommentLinePrefixCsharp
+                XMLprefixBoxCs.Text = Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp
             End If
 
         Catch

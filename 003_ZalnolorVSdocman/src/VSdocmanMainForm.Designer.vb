@@ -143,7 +143,7 @@ Partial Class VSdocmanMainForm
     Friend WithEvents Label78 As System.Windows.Forms.Label
     Friend WithEvents ProfilesComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents SolutionProfilesComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents FileIconsImageList As System.Windows.Forms.ImageList
+    Friend WithEvents FileIconList As System.Windows.Forms.ImageList
     Friend WithEvents FilesTree As Zalnolor.Controls.TreeView3State
     Friend WithEvents FilesStatisticsLabel As System.Windows.Forms.Label
     Friend WithEvents NavigationBar1 As ActiproSoftware.UIStudio.NavigationBar.NavigationBar

@@ -414,7 +414,7 @@ Friend Class VariableElement
     Protected Friend Overrides Function GenerateXmlComment() As LineList
         Try
             ' On an exception the function ends without a Return and yields Nothing.
-            Return Me.UserPreferences.fieldAutoCommentSettings.method_0(Me)
+            Return Me.UserPreferences.fieldAutoCommentSettings.GetComment(Me)
         Catch
         End Try
     End Function
@@ -434,11 +434,11 @@ Friend Class VariableElement
             shortPropname = Me.Name.Substring(0, Me.Name.Length - "Property".Length)
             ' This is an exact match on the full type name, so a field typed by another name
             ' for the same type does not qualify.
-            If Me.ReturnTypeParameter.TypeRef.String_0 <> "System.Windows.DependencyProperty" Then
+            If Me.ReturnTypeParameter.TypeRef.FullName <> "System.Windows.DependencyProperty" Then
                 Return False
             End If
             Dim key As String = (Me.ParentCrefId & "." & shortPropname)
-            Dim propElement As CodeMember2 = Me.Repository._properties.method_1(key)
+            Dim propElement As CodeMember2 = Me.Repository._properties.GetByParameterlessId(key)
             If propElement Is Nothing Then
                 Me.propertyCandidateState = TriState.[False]
             Else
@@ -455,13 +455,13 @@ Friend Class VariableElement
             ' Attached-property accessors follow the SetX/GetX pattern. For "WidthProperty" in
             ' parent P the key is "P.SetWidth".
             Dim keySet As String = ((Me.ParentCrefId & ".Set") & shortPropname)
-            Dim propSet As CodeMember2 = Me.Repository._methods.method_1(keySet)
+            Dim propSet As CodeMember2 = Me.Repository._methods.GetByParameterlessId(keySet)
             If propSet IsNot Nothing Then
                 result = True
                 Me.setMethod = DirectCast(propSet, MethodMember)
             End If
             Dim keyGet As String = ((Me.ParentCrefId & ".Get") & shortPropname)
-            propSet = Me.Repository._methods.method_1(keyGet)
+            propSet = Me.Repository._methods.GetByParameterlessId(keyGet)
             If propSet IsNot Nothing Then
                 result = True
                 Me.getMethod = DirectCast(propSet, MethodMember)

@@ -13,7 +13,7 @@ Friend Class VbDeclarationWriter
     Public Sub New(ByVal codeMember As CodeMember2)
         Me._member = codeMember
         Me._settings = codeMember.ProjectSettings
-        Me._converter = Me._member.Repository.Interface5_0
+        Me._converter = Me._member.Repository.TextConverter
     End Sub
 
 #Region "Private variables"
@@ -435,7 +435,7 @@ Friend Class VbDeclarationWriter
             builder.Append(" As ")
             builder.Append(Me.TypeLink(evt.ReturnTypeParameter.TypeRef))
         End If
-        If evt.GetImplements().Int32_0 > 0 Then
+        If evt.GetImplements().Count > 0 Then
             builder.Append(" Implements ")
             builder.Append(Me.EventImplementsList(evt))
         End If
@@ -495,7 +495,7 @@ Friend Class VbDeclarationWriter
         builder.Append(Me.FormatAttributes(prop.Attributes, "return"))
         builder.Append(Me.TypeLink(prop.ReturnTypeParameter.TypeRef))
         builder.Append(prop.ReturnTypeParameter.TypeRef.ArraySuffix)
-        If prop.GetImplements().Int32_0 > 0 Then
+        If prop.GetImplements().Count > 0 Then
             builder.Append(" Implements ")
             builder.Append(Me.PropertyImplementsList(prop))
         End If
@@ -692,14 +692,14 @@ Friend Class VbDeclarationWriter
             builder.Append(Me.TypeLink(method.ReturnTypeParameter.TypeRef))
             builder.Append(method.ReturnTypeParameter.TypeRef.ArraySuffix)
         End If
-        If method.GetImplements().Int32_0 > 0 Then
+        If method.GetImplements().Count > 0 Then
             builder.Append(" Implements ")
             builder.Append(Me.MethodImplementsList(method))
         End If
         ' Handles is only written for ordinary Sub procedures, never for constructors or other
         ' function kinds.
         If method.FunctionKind = EnvDTE.vsCMFunction.vsCMFunctionSub Then
-            If method.GetHandledEvents().Int32_0 > 0 Then
+            If method.GetHandledEvents().Count > 0 Then
                 builder.Append(" Handles ")
                 builder.Append(Me.HandlesList(method))
             End If
@@ -738,9 +738,9 @@ Friend Class VbDeclarationWriter
         builder.Append(Me.GetShadowsModifier()) ' Shadows
         Dim kind As OperatorKind
         If TypeOf method Is OperatorMember Then
-            kind = CType(method, OperatorMember).Enum7_0
+            kind = CType(method, OperatorMember).OperatorName
         ElseIf TypeOf method Is OperatorMethod Then
-            kind = CType(method, OperatorMethod).Enum7_0
+            kind = CType(method, OperatorMethod).Kind
         End If
         ' Conversion operators get a Widening or Narrowing prefix, and OperatorSymbol gives both
         ' "CType", so the result reads "Widening Operator CType(...)".
@@ -952,7 +952,7 @@ Friend Class VbDeclarationWriter
     ''' With no parameters this returns an empty string, so the result is just "()".
     ''' </summary>
     Private Function ParametersDeclaration() As String
-        If Me._member.GetParamCollection().Int32_0 <= 0 Then
+        If Me._member.GetParamCollection().Count <= 0 Then
             Return String.Empty
         End If
 
@@ -1015,7 +1015,7 @@ Friend Class VbDeclarationWriter
     ''' shown. For example, it gives "Integer, ByRef String()".
     ''' </summary>
     Private Function ParameterTypesList() As String
-        If Me._member.GetParamCollection().Int32_0 <= 0 Then
+        If Me._member.GetParamCollection().Count <= 0 Then
             Return String.Empty
         End If
 
@@ -1098,7 +1098,7 @@ Friend Class VbDeclarationWriter
         builder.Append("Structure ")
         builder.Append(Me._member.PureName)
         builder.Append(Me.TypeParametersDeclaration())
-        If structureItem.ImplementedInterfaces.Int32_0 > 0 Then
+        If structureItem.ImplementedInterfaces.Count > 0 Then
             builder.Append("$EOL$")
             ' Continuation lines carry 15 spaces, the width of "    Implements " (4 + 11), so each
             ' further interface lines up under the first.
@@ -1140,7 +1140,7 @@ Friend Class VbDeclarationWriter
                 builder.Append("    Inherits ")
                 builder.Append(Me.TypeLink(classItem.BaseType))
             End If
-            If classItem.ImplementedInterfaces.Int32_0 > 0 Then
+            If classItem.ImplementedInterfaces.Count > 0 Then
                 builder.Append("$EOL$")
                 builder.Append("    Implements ")
                 Dim isFirst As Boolean = True
@@ -1173,7 +1173,7 @@ Friend Class VbDeclarationWriter
         builder.Append("Interface ")
         builder.Append(Me._member.PureName)
         builder.Append(Me.TypeParametersDeclaration())
-        If interfaceItem.GetInherits().Int32_0 > 0 Then
+        If interfaceItem.GetInherits().Count > 0 Then
             builder.Append("$EOL$")
             builder.Append("    Inherits ")
             Dim isFirst As Boolean = True
@@ -1224,7 +1224,7 @@ Friend Class VbDeclarationWriter
     End Function
 
     Private Function TypeParametersDeclaration() As String
-        If Me._member.GetTypeParamCollection().Int32_0 > 0 Then
+        If Me._member.GetTypeParamCollection().Count > 0 Then
             Dim builder As New StringBuilder()
             Dim isFirst As Boolean = True
             builder.Append("(Of ")
@@ -1239,17 +1239,17 @@ Friend Class VbDeclarationWriter
                 builder.Append("$EOL$")
                 builder.Append("   ")
                 builder.Append("$i$")
-                builder.Append(typeParam.String_2)
+                builder.Append(typeParam.Name)
                 builder.Append("$ii$")
-                If typeParam.Class68_0.Int32_0 > 0 Then
+                If typeParam.Constraints.Count > 0 Then
                     builder.Append(" As ")
-                    ' Braces are written only when Int32_0 of Class68_0 is above one, for example
+                    ' Braces are written only when Count of Constraints is above one, for example
                     ' "T As {Class, New}" but "T As IComparable".
-                    If typeParam.Class68_0.Int32_0 > 1 Then
+                    If typeParam.Constraints.Count > 1 Then
                         builder.Append("{")
                     End If
                     Dim isFirstConstraint As Boolean = True
-                    For Each constraint As ParamInfo In typeParam.Class68_0
+                    For Each constraint As ParamInfo In typeParam.Constraints
                         If Not isFirstConstraint Then
                             builder.Append(", ")
                         End If
@@ -1267,7 +1267,7 @@ Friend Class VbDeclarationWriter
                                 builder.Append(Me.TypeLink(constraint.TypeRef))
                         End Select
                     Next
-                    If typeParam.Class68_0.Int32_0 > 1 Then
+                    If typeParam.Constraints.Count > 1 Then
                         builder.Append("}")
                     End If
                 End If
@@ -1290,7 +1290,7 @@ Friend Class VbDeclarationWriter
                 builder.Append(", ")
             End If
             isFirst = False
-            builder.Append(typeParam.String_2)
+            builder.Append(typeParam.Name)
         Next typeParam
         builder.Append(")")
         Return builder.ToString()

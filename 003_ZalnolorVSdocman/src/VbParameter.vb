@@ -13,7 +13,7 @@ Friend Class VbParameter
 	' ***************************************************************************
 	' Function	: VbParameter.Name
 	' ***************************************************************************
-	Protected Friend Overrides ReadOnly Property Name() As String
+	Protected Friend Overrides ReadOnly Property Name() As String Implements ITypeParameter.Name
 		Get
 			Dim result As String = _name
 			Return result

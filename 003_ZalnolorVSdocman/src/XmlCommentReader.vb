@@ -159,7 +159,7 @@ Friend Class XmlCommentReader
 
                             Me._xmlComment = ExpandLinks(Me._xmlComment)
                         Catch ex As Xml.XmlException
-                            If Profile IsNot Nothing Then HelpSettings.Logger.imethod_2("Wrong XML comment found at " & Profile.UniqueCrefId & "." & vbCrLf & ex.Message, Profile)
+                            If Profile IsNot Nothing Then HelpSettings.Logger.WriteProfile("Wrong XML comment found at " & Profile.UniqueCrefId & "." & vbCrLf & ex.Message, Profile)
                         Catch
                         End Try
                     End If
@@ -215,7 +215,7 @@ Friend Class XmlCommentReader
         _projectProfile = projectProfile
         _preferences = preferences
         _repository = repository
-        _textConverter = repository.Interface5_0
+        _textConverter = repository.TextConverter
     End Sub
 
 #End Region
@@ -283,11 +283,11 @@ Friend Class XmlCommentReader
                 str &= "$ELSEIF$"
                 str &= "$IMG$" & Zalnolor.ClassDiagram.ClassDiagram.getDiagramUniqueName(externalAssembliesPaths) & ".png$GMI$"
                 str &= "$END-IFNOTEMPTY$$DIAGRAM-END$ ]]>"
-                If diag.ErrorText.Length > 0 Then HelpSettings.Logger.imethod_1("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & diag.ErrorText, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
+                If diag.ErrorText.Length > 0 Then HelpSettings.Logger.WriteEntry("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & diag.ErrorText, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
                 diag.Dispose()
 
             Catch ex As Exception
-                HelpSettings.Logger.imethod_1("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & ex.Message, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
+                HelpSettings.Logger.WriteEntry("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & ex.Message, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
             End Try
         Else
             str = diagramText
@@ -883,7 +883,7 @@ Friend Class XmlCommentReader
                     tdn = tc.FormatTypeReference(param.TypeRef)
                     ' Array type
                     If Not param.IsParamArray Then
-                        tdn &= DeclarationWriter.ConvertArrayBrackets(param.TypeRef.String_4)
+                        tdn &= DeclarationWriter.ConvertArrayBrackets(param.TypeRef.ArraySuffix)
                         tm.Qualifier = tdn
                     Else
                         tm.Qualifier = tdn & "[]"
@@ -1177,7 +1177,7 @@ Friend Class XmlCommentReader
             Dim reader As New XmlTextReader(sr)
             reader.WhitespaceHandling = WhitespaceHandling.All
             reader.Read()
-            Dim root() As String = _preferences.UserTags.method_1
+            Dim root() As String = _preferences.UserTags.GetNames()
             Dim j, i As Integer
             i = 0
 

@@ -16,11 +16,18 @@ Namespace UIStudio.NavigationBar
     ''' </summary>
     Public Class NavigationBarPanel
         Inherits Panel
+        Implements System.ComponentModel.ISupportInitialize
 
         Private Const HeaderHeight As Integer = 22
 
         Public Sub New()
             SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer, True)
+        End Sub
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         End Sub
 
         Public Property Renderer As Office2003NavigationBarRenderer

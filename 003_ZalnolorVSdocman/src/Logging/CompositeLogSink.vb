@@ -26,6 +26,13 @@ Friend Class CompositeLogSink
         Next
     End Sub
 
+    ''' <summary>
+    ''' Writes a line of dashes between the parts of a compile log.
+    ''' </summary>
+    Public Sub WriteSeparator()
+        Write(New String("-"c, 60))
+    End Sub
+
     Public Overrides Sub Flush()
         For Each logger As ILogger In Sinks
             logger.Flush()

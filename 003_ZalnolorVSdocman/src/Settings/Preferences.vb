@@ -63,8 +63,8 @@ Partial Class Preferences
     ''' Templates are reached from outside only through the typed accessors above. Keep the string
     ''' key in step with the property name, as every setting here does.
     ''' </summary>
-    <Configuration.SettingsDescription("Comment templates")> _
-    <Configuration.UserScopedSetting()> _
+    <SettingsDescription("Comment templates")> _
+    <UserScopedSetting()> _
     Protected Property AutoCommentSettings() As CommentSettings
         Get
             Return CType(Me("AutoCommentSettings"), CommentSettings)
@@ -74,7 +74,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property UserTags() As UserTagList
         Get
             Return CType(Me("UserTags"), UserTagList)
@@ -84,7 +84,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property commentStyleRecognize() As OutputFormat
         Get
             Return CType(Me("commentStyleRecognize"), OutputFormat)
@@ -94,7 +94,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property xmlCommentLinePrefixVb() As String
         Get
             Return CStr(Me("xmlCommentLinePrefixVb"))
@@ -104,7 +104,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property xmlCommentLinePrefixCsharp() As String
         Get
             Return CStr(Me("xmlCommentLinePrefixCsharp"))
@@ -114,7 +114,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property autoUpdateParams() As Integer
         Get
             Return CInt(Me("autoUpdateParams"))
@@ -124,7 +124,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property wordWrapLength() As Integer
         Get
             Return CInt(Me("wordWrapLength"))
@@ -134,7 +134,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property autoInsertEol() As Integer
         Get
             Return CInt(Me("autoInsertEol"))
@@ -144,7 +144,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property HighlightRegionBorderColor() As Drawing.Color
         Get
             Dim col As Object = Me("HighlightRegionBorderColor")
@@ -158,7 +158,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property HighlightRegionNoneditableBgColor() As Drawing.Color
         Get
             Dim col As Object = Me("HighlightRegionNoneditableBgColor")
@@ -170,7 +170,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property useModalEditor() As Boolean
         Get
             Return CBool(Me("useModalEditor"))
@@ -180,7 +180,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property nonModalEditorAutoUpdate() As Boolean
         Get
             Return CBool(Me("nonModalEditorAutoUpdate"))
@@ -190,7 +190,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property nonModalEditorAutoApply() As Boolean
         Get
             Return CBool(Me("nonModalEditorAutoApply"))
@@ -200,7 +200,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property hxcompPath() As String
         Get
             Return CStr(Me("hxcompPath"))
@@ -210,7 +210,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property HhcPath() As String
         Get
             Return CStr(Me("HhcPath"))
@@ -220,7 +220,7 @@ Partial Class Preferences
         End Set
     End Property
 
-    <Configuration.UserScopedSetting()> _
+    <UserScopedSetting()> _
     Public Property checkForUpdatesInterval() As Integer
         Get
             Return CInt(Me("checkForUpdatesInterval"))

@@ -979,15 +979,15 @@ Friend Class ProjectProfile
     Private Sub SetDefaultCustomTopics()
         ' The root topic is titled after helpTitle and keyed by its hash. An empty helpTitle
         ' yields a root topic with an empty title.
-        Dim fldEmpty As New Topic2(Me.helpTitle, Topic2.SimpleHash(Me.helpTitle), LineList.FromText("<summary></summary>"), False, False, Me)
-        fldEmpty.Visible = True
+        Dim fldEmpty As New Topic2(Me.helpTitle, Topic2.StripTopicName(Me.helpTitle), LineList.FromText("<summary></summary>"), False, False, Me)
+        fldEmpty.IsDefault = True
 
         Dim emptyFolder As New Topic2(String.Empty, String.Empty, New LineList(), False, True, Me)
-        emptyFolder.Description = String.Empty
-        fldEmpty.Folder.Add(emptyFolder)
+        emptyFolder.Namespaces = String.Empty
+        fldEmpty.Topics.AddTopic(emptyFolder)
         ' A new collection replaces any existing topics rather than adding to them.
         Me.customTopics = New TopicCollection()
-        Me.customTopics.Add(fldEmpty)
+        Me.customTopics.AddTopic(fldEmpty)
     End Sub 'SetDefaultCustomTopics
 
     Protected Overrides Sub CopyTo(ByVal target As Profile, ByVal propsToCopy As System.Configuration.SettingsPropertyCollection)
@@ -1072,7 +1072,7 @@ Friend Class ProjectProfile
         End If
 
         If Me.customTopics IsNot Nothing AndAlso p.customTopics IsNot Nothing Then
-            If Me.customTopics.ToXmlString() <> p.customTopics.ToXmlString() Then
+            If Me.customTopics.Xml_SerializeTopic() <> p.customTopics.Xml_SerializeTopic() Then
                 Return False
             End If
         ElseIf Me.customTopics IsNot p.customTopics Then

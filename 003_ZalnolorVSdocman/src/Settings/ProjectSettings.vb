@@ -40,7 +40,7 @@ Namespace Settings
             ElseIf propValue.Property.PropertyType Is GetType(TopicCollection) Then
                 Dim classPropertiesOverride As New TopicCollection
                 Dim defProj As New ProjectProfile
-                classPropertiesOverride.LoadCoded(CStr(serializedValue), defProj)
+                classPropertiesOverride.Xml_DeserializeTopic(CStr(serializedValue), defProj)
                 propValue.PropertyValue = classPropertiesOverride
 
             ElseIf propValue.Property.PropertyType Is GetType(CommentSettings) Then
@@ -78,7 +78,7 @@ Namespace Settings
 
                 Dim classPropertiesOverride As TopicCollection = CType(value, TopicCollection)
 
-                Return classPropertiesOverride.GetCoded()
+                Return classPropertiesOverride.Xml_SerializeTopic()
 
             ElseIf TypeOf propValue.PropertyValue Is CommentSettings Then
                 Dim files As CommentSettings = CType(value, CommentSettings)

@@ -151,7 +151,7 @@ Friend Class ProjectSettings2
             End If
 
             If (.customTopics IsNot Nothing) Then
-                .customTopics = .customTopics.method_0(profile)
+                .customTopics = .customTopics.Clone(profile)
             End If
             If (Not codeFiles Is Nothing) Then
                 profile.SelectedCodeFiles = codeFiles

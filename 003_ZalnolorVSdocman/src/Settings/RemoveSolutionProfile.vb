@@ -62,7 +62,7 @@ Friend Class RemoveSolutionProfile
                 ' The previously active profile is set again only if it still exists, which means
                 ' it was not the one deleted.
                 If SettingsManager.ProfileExists(str_current_profile) Then
-                    SettingsManager.SetActiveProfile(str_current_profile)
+                    SettingsManager.SetActiveProfileName(str_current_profile)
                 End If
                 ' update list of profiles
                 RefreshProfileList()

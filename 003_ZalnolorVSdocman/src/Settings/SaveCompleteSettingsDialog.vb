@@ -44,21 +44,21 @@ Namespace Settings
       Try
         ListBox1.Items.Clear()
 
-        If _settings.method_7() Then
+        If _settings.AreProjectsModified() Then
           ListBox1.Items.Add("Project properties of:")
 
-          For Each pref As ProjectSettings2 In _settings.Dictionary_0.Values
+          For Each pref As ProjectSettings2 In _settings.ProjectSettingsData.Values
             If pref.IsModified Then
               ListBox1.Items.Add("  " & DteProjectHelper.GetFolderName(pref.Project.Name))
             End If
           Next
         End If
 
-        If _settings.Class99_0.Boolean_0 Then
+        If _settings.SolutionStore.IsModified Then
           ListBox1.Items.Add("Solution properties")
         End If
 
-        If _settings.Boolean_0 Then
+        If _settings.ArePreferencesModified Then
           ListBox1.Items.Add("VSdocman preferences")
         End If
       Catch

@@ -43,7 +43,7 @@ Namespace Settings
         ''' <summary>
         ''' Provides the common project settings stored with the solution (<see cref="ProjectProfile"/>).
         ''' </summary>
-        Private ReadOnly Property SolutionFolderSettings() As ProjectSettings2
+        Friend ReadOnly Property SolutionFolderSettings() As ProjectSettings2
             Get
                 ' Created on first use over the temporary solution provider, so edits to the
                 ' common project settings go to the temporary copy.

@@ -101,17 +101,30 @@ Namespace Settings
             LoadProfile(profileName, profile)
             ' The project's profile name inside the solution profile decides which project profile
             ' is loaded.
+            LoadProjectProfileFromSolutionProfile(profile, project, projectProfile)
+        End Sub
+
+        ''' <summary>
+        ''' Loads the project's profile named in the given solution profile.
+        ''' </summary>
+        Friend Sub LoadProjectProfileFromSolutionProfile(ByVal profile As SolutionProfile, ByVal project As EnvDTE.Project, ByVal projectProfile As ProjectProfile)
             ProjectSettings2.LoadProfileForProject(project, profile.GetProjectInfo(project).ProfileName, projectProfile)
         End Sub
+
+        ''' <summary>
+        ''' Loads the active profile of this store's solution.
+        ''' </summary>
+        Friend Function GetActiveSolutionProfile() As SolutionProfile
+            Dim profile As New SolutionProfile()
+            LoadProfile(GetActiveProfileName(), profile)
+            Return profile
+        End Function
 
         ''' <summary>
         ''' Loads the active solution profile and returns it inside the SolutionProfile instance.         
         ''' </summary>
         Friend Shared Function LoadActiveProfile(ByVal dte As DTE) As SolutionProfile
-            Dim store As New SolutionProfileStore(dte.Solution, False)
-            Dim profile As New SolutionProfile()
-            store.LoadProfile(store.GetActiveProfileName(), profile)
-            Return profile
+            Return New SolutionProfileStore(dte.Solution, False).GetActiveSolutionProfile()
         End Function
 
         ''' <summary>
@@ -155,8 +168,8 @@ Namespace Settings
             End If
         End Sub
 
-        Friend Function GetProfileNames() As ProfileNameCollection
-            Return ProfileNameCollection.smethod_2(ProfileProvider.GetAllProfileNames())
+        Friend Function GetProfileNames() As LineList
+            Return LineList.From(ProfileProvider.GetAllProfileNames())
         End Function
 
         Friend Function ProfileExists(ByVal profileName As String) As Boolean

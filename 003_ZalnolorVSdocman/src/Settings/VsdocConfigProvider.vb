@@ -283,8 +283,8 @@ Namespace Settings
             Return "/configuration/appSettings[@profile=""" & profileName & """]"
         End Function
 
-        Private Function getAvailableProfiles() As ProfileNameCollection
-            Dim list As New ProfileNameCollection()
+        Private Function getAvailableProfiles() As LineList
+            Dim list As New LineList()
             Try
                 list.Add(DefaultProfileName)
                 Dim nodes As XmlNodeList

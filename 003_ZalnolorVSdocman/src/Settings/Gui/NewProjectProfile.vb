@@ -102,14 +102,14 @@ Friend Class NewProjectProfile
                     solProfile = New SolutionProfile
                     ' An existing solution profile with this name is read and updated rather than
                     ' replaced. A new one starts from the solution's current project list.
-                    If Not Me.Settings.SolutionProfiles.Exists(Me.EnteredProfileName) Then
+                    If Not Me.Settings.SolutionStore.ProfileExists(Me.EnteredProfileName) Then
                         'if solution profile named as the project profile doesn't exist, then create it
                         solProfile.ResetProjects(CType(m_proj.DTE, EnvDTE.DTE).Solution)
                     Else
-                        Me.Settings.SolutionProfiles.ReadProfile(Me.EnteredProfileName, solProfile)
+                        Me.Settings.SolutionStore.LoadProfile(Me.EnteredProfileName, solProfile)
                     End If
                     solProfile.SetProjectInfo(m_proj, Me.EnteredProfileName, True)
-                    Me.Settings.SolutionProfiles.WriteProfile(solProfile)
+                    Me.Settings.SolutionStore.SaveProfile(solProfile)
                 End If
             End If
 

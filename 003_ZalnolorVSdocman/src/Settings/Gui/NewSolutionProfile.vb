@@ -33,7 +33,7 @@ Friend Class NewSolutionProfile
     Private Sub NewSolutionProfile_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim alist As New ArrayList
-            For Each s As String In Settings.SolutionSettings.GetProfileNames()
+            For Each s As String In Settings.SolutionStore.GetProfileNames()
                 ' "default" is skipped here and added first below, so it is listed once, ahead of
                 ' the sorted names.
                 If s = "default" Then
@@ -74,13 +74,13 @@ Friend Class NewSolutionProfile
                 Dim newProfile As New SolutionProfile
                 ' Fill the new profile with the chosen profile's settings, then rename it, so only
                 ' the name differs.
-                Settings.SolutionSettings.LoadProfile(CopyFromComboBox.Text, newProfile)
+                Settings.SolutionStore.LoadProfile(CopyFromComboBox.Text, newProfile)
                 newProfile.ProfileName = ProfileName
-                Settings.SolutionSettings.SaveProfile(newProfile)
+                Settings.SolutionStore.SaveProfile(newProfile)
 
                 ' Create new project profile definitions
                 If CreateProjectProfiles Then
-                    For Each projMgr As ProjectSettings2 In Settings.ProjectSettings.Values
+                    For Each projMgr As ProjectSettings2 In Settings.ProjectSettingsData.Values
                         Dim prj As EnvDTE.Project = projMgr.Project
                         Dim profile As New ProjectProfile
                         Dim included As Boolean
@@ -111,7 +111,7 @@ Friend Class NewSolutionProfile
 
                     ' Saved a second time because the project mappings were changed after the
                     ' first save.
-                    Settings.SolutionSettings.SaveProfile(newProfile)
+                    Settings.SolutionStore.SaveProfile(newProfile)
                 End If
 
             End If

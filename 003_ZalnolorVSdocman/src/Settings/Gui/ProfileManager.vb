@@ -52,8 +52,8 @@ Namespace Settings.Gui
             InitializeComponent()
             m_settings = settings
             ' Runs after InitializeComponent, because it adjusts the controls created there.
-            Zalnolor.Controls.FormFontAndScaleFixer.FixFont(Me)
-            Zalnolor.Controls.FormFontAndScaleFixer.FixDpiScale(Me)
+            FormFontAndScaleFixer.FixFont(Me)
+            FormFontAndScaleFixer.FixDpiScale(Me)
         End Sub
 
 #End Region
@@ -77,7 +77,7 @@ Namespace Settings.Gui
         Private Sub loadActiveSolutionProfile()
             initSolutionProfiles()
             Dim activeProfile As New SolutionProfile
-            Settings.SolutionProfiles.LoadProfile(Settings.SolutionProfiles.GetActiveProfileName(), activeProfile)
+            Settings.SolutionStore.LoadProfile(Settings.SolutionStore.GetActiveProfileName(), activeProfile)
             loadProjectInfo(activeProfile)
         End Sub
 
@@ -111,16 +111,16 @@ Namespace Settings.Gui
             Dim newProfile As New SolutionProfile
             ' Loads the stored profile first, so anything fillProfile does not overwrite keeps its
             ' saved value.
-            Settings.SolutionProfiles.LoadProfile(ActiveProfileComboBox.Text, newProfile)
+            Settings.SolutionStore.LoadProfile(ActiveProfileComboBox.Text, newProfile)
             fillProfile(newProfile)
             newProfile.ProfileName = ActiveProfileComboBox.Text
-            Settings.SolutionProfiles.SaveProfile(newProfile)
+            Settings.SolutionStore.SaveProfile(newProfile)
         End Sub
 
         Private Sub loadProjectInfo(ByVal solutionProfile As SolutionProfile)
             Dim listItem As ListViewItem
             ProjectListView.Items.Clear()
-            For Each projSettings As ProjectSettings2 In Settings.AllProjectSettings.Values
+            For Each projSettings As ProjectSettings2 In Settings.ProjectSettingsData.Values
                 Dim project As Project = projSettings.Project
                 Dim projInfo As SolutionProfile.ProjectInfo = solutionProfile.GetProjectInfo(project)
                 listItem = ProjectListView.Items.Add(DteProjectHelper.GetFolderName(project.Name))
@@ -257,7 +257,7 @@ Namespace Settings.Gui
             m_bIsInSettingsIniting = True
             Try
                 ' get solution profile list
-                Dim listSPTmp As ProfileNameCollection = Settings.SolutionProfiles.GetProfileNames()
+                Dim listSPTmp As LineList = Settings.SolutionStore.GetProfileNames()
 
                 ' fill combo with solution profiles
                 Dim profiles As New ArrayList
@@ -279,7 +279,7 @@ Namespace Settings.Gui
                 Me.ActiveProfileComboBox.Items.Add(m_strRemovePrjProfiles)
 
                 ' set current solution profile selected
-                Dim strActiveProfile As String = Settings.SolutionProfiles.GetActiveProfileName()
+                Dim strActiveProfile As String = Settings.SolutionStore.GetActiveProfileName()
                 If Me.ActiveProfileComboBox.Items.Contains(strActiveProfile) Then
                     Me.ActiveProfileComboBox.SelectedItem = strActiveProfile
                 Else
@@ -314,13 +314,13 @@ Namespace Settings.Gui
 
                     Case m_strRemovePrjProfiles
                         ' delete profile
-                        Dim rsp As New RemoveSolutionProfile(Settings.SolutionProfiles)
+                        Dim rsp As New RemoveSolutionProfile(Settings.SolutionStore)
                         rsp.ShowDialog()
 
                         loadActiveSolutionProfile()
                     Case Else
                         ' load project info
-                        Settings.SolutionProfiles.SetActiveProfile(ActiveProfileComboBox.Text)
+                        Settings.SolutionStore.SetActiveProfileName(ActiveProfileComboBox.Text)
                         loadActiveSolutionProfile()
                 End Select
             Catch

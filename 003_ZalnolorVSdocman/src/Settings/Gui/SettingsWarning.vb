@@ -22,8 +22,8 @@ Friend Class SettingsWarning
         _settingsFile = settingsFile
 
         ' Add any initialization after the InitializeComponent() call.
-        Engine.FormFontAndScaleFixer.FixFont(Me)
-        Engine.FormFontAndScaleFixer.FixDpiScale(Me)
+        FormFontAndScaleFixer.FixFont(Me)
+        FormFontAndScaleFixer.FixDpiScale(Me)
         ' With no control box, the dialog closes only through Button1, which is both the Accept
         ' and the Cancel button.
         Me.ControlBox = False

@@ -128,7 +128,7 @@ Namespace Vs.Dte
             Try
                 ' Profiles load before the logger is configured, so failures here are swallowed
                 ' before logging is set up for this run.
-                Dim solutionProfile As Settings.SolutionProfile = Settings.SolutionProfileStore.GetOpenSolutionProfile(_dte, solutionProfileName)
+                Dim solutionProfile As Settings.SolutionProfile = Settings.SolutionProfileStore.LoadNamedProfile(_dte, solutionProfileName)
                 Dim projectList As ProjectCollection = solutionProfile.GetIncludedProjects(_dte.Solution)
 
                 Dim projectProfileList As New List(Of Settings.ProjectProfile)
@@ -156,7 +156,7 @@ Namespace Vs.Dte
             '-----------------------------------------------------------------------
 
             Try
-                Dim solutionProfile As Settings.SolutionProfile = Settings.SolutionProfileStore.GetOpenSolutionProfile(_dte, solutionProfileName)
+                Dim solutionProfile As Settings.SolutionProfile = Settings.SolutionProfileStore.LoadNamedProfile(_dte, solutionProfileName)
                 Logging.LoggerSetup.Configure(HelpSettings.Logger, _dte, Me.CmdLineLogFile, Nothing, VsWindowUtil.IsInteractive(_dte), Me.Preferences)
                 Dim projectList As ProjectCollection = solutionProfile.GetIncludedProjects(_dte.Solution)
                 Dim projectProfileList As New List(Of Settings.ProjectProfile)
@@ -170,10 +170,10 @@ Namespace Vs.Dte
 
                 Try
                     ' The doc path is the folder of the running assembly: C:\Tools\vsdocman.dll
-                    ' becomes C:\Tools. With no backslash the full location stays; if the lookup
+                    ' becomes C:\Tools. With no separator the full location stays; if the lookup
                     ' throws, the earlier value is kept.
                     HelpSettings.CurrentDocPath = Reflection.Assembly.GetExecutingAssembly.Location
-                    Dim pos As Integer = InStrRev(HelpSettings.CurrentDocPath, "\")
+                    Dim pos As Integer = InStrRev(HelpSettings.CurrentDocPath, IO.Path.DirectorySeparatorChar)
                     If pos <> 0 Then
                         HelpSettings.CurrentDocPath = Left(HelpSettings.CurrentDocPath, pos - 1)
                     End If
@@ -220,7 +220,7 @@ Namespace Vs.Dte
                 Dim compiler As New HelpCompiler(Me.Preferences)
                 Try
                     HelpSettings.CurrentDocPath = Reflection.Assembly.GetExecutingAssembly.Location
-                    Dim pos As Integer = InStrRev(HelpSettings.CurrentDocPath, "\")
+                    Dim pos As Integer = InStrRev(HelpSettings.CurrentDocPath, IO.Path.DirectorySeparatorChar)
                     If pos <> 0 Then
                         HelpSettings.CurrentDocPath = Left(HelpSettings.CurrentDocPath, pos - 1)
                     End If
