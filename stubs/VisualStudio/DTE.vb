@@ -1,6 +1,7 @@
 ' Stand-in for Visual Studio: the automation model's root object (DTE) that the project's programs
 ' create through CreateObject with a ProgID (VisualStudio.DTE, VisualStudio.DTE.7 ... .14.0). It
-' loads the add-in that lies beside it, runs the add-in's commands and disconnects it on Quit.
+' loads the add-in that lies beside it, runs the add-in's commands and disconnects it on Quit. It
+' opens documents in windows that show nothing, and keeps the active window and document.
 ' Only the members that the project calls do work; every other member throws
 ' NotImplementedException.
 Imports System.IO
@@ -30,6 +31,9 @@ Public MustInherit Class DTEBase
     Private ReadOnly m_statusBar As New StatusBar()
     Private ReadOnly m_sourceControl As New SourceControl()
     Private ReadOnly m_undoContext As New UndoContext()
+    Private ReadOnly m_documents As Documents
+    Private m_activeWindow As Window = Nothing
+    Private m_activeDocument As Document = Nothing
     Private m_addIn As AddIn = Nothing
     Private m_suppressUI As Boolean = False
     Private m_userControl As Boolean = False
@@ -40,6 +44,7 @@ Public MustInherit Class DTEBase
         m_events = New Events(solutionEvents)
         m_solution = New Solution(Me, solutionEvents)
         m_windows = New Windows(Me)
+        m_documents = New Documents(Me)
         LoadAddIn()
     End Sub
 
@@ -73,12 +78,63 @@ Public MustInherit Class DTEBase
         End If
     End Sub
 
+    Friend ReadOnly Property EventsSource As Events
+        Get
+            Return m_events
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Makes a window the active one; a document's window makes its document the active one.
+    ''' </summary>
+    Friend Sub ActivateWindow(ByVal window As Window)
+        Dim previous As EnvDTE.Window = ActiveWindow
+        m_activeWindow = window
+        If window.Document IsNot Nothing Then
+            m_activeDocument = DirectCast(window.Document, Document)
+        End If
+        m_events.WindowEventsSource.OnWindowActivated(window, previous)
+    End Sub
+
+    ''' <summary>
+    ''' Lets the user work in the tool windows that are shown, until each is closed.
+    ''' </summary>
+    Friend Sub ShowToolWindows()
+        For Each window As Window In m_windows.Cast(Of Window)().ToList()
+            window.RunWhileShown()
+        Next
+    End Sub
+
+    Friend Sub CloseWindow(ByVal window As Window)
+        m_events.WindowEventsSource.OnWindowClosing(window)
+        m_windows.RemoveWindow(window)
+        If window Is m_activeWindow Then
+            m_activeWindow = Nothing
+        End If
+        If window.Document IsNot Nothing Then
+            m_documents.Remove(DirectCast(window.Document, Document))
+            If window.Document Is m_activeDocument Then
+                m_activeDocument = Nothing
+            End If
+        End If
+    End Sub
+
     Public Function GetObject(ByVal Name As String) As Object Implements EnvDTE.DTE.GetObject, EnvDTE80.DTE2.GetObject
         Throw New NotImplementedException()
     End Function
 
+    ''' <summary>
+    ''' Opens a file in a window and activates it, whatever the view asked for. A file of the
+    ''' solution opens as the document of its project item.
+    ''' </summary>
     Public Function OpenFile(ByVal ViewKind As String, ByVal FileName As String) As EnvDTE.Window Implements EnvDTE.DTE.OpenFile, EnvDTE80.DTE2.OpenFile
-        Throw New NotImplementedException()
+        Dim fullName As String = Path.GetFullPath(LocalPath(FileName))
+        Dim item As ProjectItem = m_solution.FindItem(fullName)
+        Dim document As Document = If(item IsNot Nothing, item.GetDocument(), New Document(Me, Nothing, fullName))
+        Dim window As Window = document.Open(m_windows)
+        m_documents.Add(document)
+        window.Activate()
+        Return window
     End Function
 
     Public Sub ExecuteCommand(ByVal CommandName As String, Optional ByVal CommandArgs As String = "") Implements EnvDTE.DTE.ExecuteCommand, EnvDTE80.DTE2.ExecuteCommand
@@ -151,8 +207,7 @@ Public MustInherit Class DTEBase
 
     Public ReadOnly Property ActiveWindow As EnvDTE.Window Implements EnvDTE.DTE.ActiveWindow, EnvDTE80.DTE2.ActiveWindow
         Get
-            ' No document or tool window is ever opened here.
-            Return m_windows.MainWindow
+            Return If(m_activeWindow, m_windows.MainWindow)
         End Get
     End Property
 
@@ -221,13 +276,13 @@ Public MustInherit Class DTEBase
 
     Public ReadOnly Property Documents As EnvDTE.Documents Implements EnvDTE.DTE.Documents, EnvDTE80.DTE2.Documents
         Get
-            Throw New NotImplementedException()
+            Return m_documents
         End Get
     End Property
 
     Public ReadOnly Property ActiveDocument As EnvDTE.Document Implements EnvDTE.DTE.ActiveDocument, EnvDTE80.DTE2.ActiveDocument
         Get
-            Throw New NotImplementedException()
+            Return m_activeDocument
         End Get
     End Property
 

@@ -1,16 +1,33 @@
-' Stand-in for Visual Studio: the IDE's event sources. Of these only the solution events are
-' raised, when a solution opens and closes. Only the members that the project calls do work; every
-' other member throws NotImplementedException.
+' Stand-in for Visual Studio: the IDE's event sources. The solution events are raised when a
+' solution opens and closes, the window events when a window is created, activated, shown,
+' hidden or closed. Only the members that the project calls do work; every other member throws
+' NotImplementedException.
 
 Public Class Events
     Implements EnvDTE.Events
     Implements EnvDTE80.Events2
 
     Private ReadOnly m_solutionEvents As SolutionEvents
+    Private ReadOnly m_windowEvents As New Global.VisualStudio.WindowEvents()
+    Private ReadOnly m_windowVisibilityEvents As New Global.VisualStudio.WindowVisibilityEvents()
+    Private ReadOnly m_dteEvents As New Global.VisualStudio.DTEEvents()
+    Private ReadOnly m_textDocumentKeyPressEvents As New Global.VisualStudio.TextDocumentKeyPressEvents()
 
     Friend Sub New(ByVal source As SolutionEvents)
         m_solutionEvents = source
     End Sub
+
+    Friend ReadOnly Property WindowEventsSource As Global.VisualStudio.WindowEvents
+        Get
+            Return m_windowEvents
+        End Get
+    End Property
+
+    Friend ReadOnly Property WindowVisibilityEventsSource As Global.VisualStudio.WindowVisibilityEvents
+        Get
+            Return m_windowVisibilityEvents
+        End Get
+    End Property
 
     Public Function GetObject(ByVal Name As String) As Object Implements EnvDTE.Events.GetObject, EnvDTE80.Events2.GetObject
         Throw New NotImplementedException()
@@ -48,7 +65,11 @@ Public Class Events
 
     Public ReadOnly Property WindowEvents(Optional ByVal WindowFilter As EnvDTE.Window = Nothing) As EnvDTE.WindowEvents Implements EnvDTE.Events.WindowEvents, EnvDTE80.Events2.WindowEvents
         Get
-            Throw New NotImplementedException()
+            ' Only the events of all windows are served, not those of one window.
+            If WindowFilter IsNot Nothing Then
+                Throw New NotImplementedException()
+            End If
+            Return m_windowEvents
         End Get
     End Property
 
@@ -72,7 +93,7 @@ Public Class Events
 
     Public ReadOnly Property DTEEvents As EnvDTE.DTEEvents Implements EnvDTE.Events.DTEEvents, EnvDTE80.Events2.DTEEvents
         Get
-            Throw New NotImplementedException()
+            Return m_dteEvents
         End Get
     End Property
 
@@ -126,7 +147,10 @@ Public Class Events
 
     Public ReadOnly Property TextDocumentKeyPressEvents(Optional ByVal TextDocument As EnvDTE.TextDocument = Nothing) As EnvDTE80.TextDocumentKeyPressEvents Implements EnvDTE80.Events2.TextDocumentKeyPressEvents
         Get
-            Throw New NotImplementedException()
+            If TextDocument IsNot Nothing Then
+                Throw New NotImplementedException()
+            End If
+            Return m_textDocumentKeyPressEvents
         End Get
     End Property
 
@@ -138,7 +162,10 @@ Public Class Events
 
     Public ReadOnly Property WindowVisibilityEvents(Optional ByVal WindowFilter As EnvDTE.Window = Nothing) As EnvDTE80.WindowVisibilityEvents Implements EnvDTE80.Events2.WindowVisibilityEvents
         Get
-            Throw New NotImplementedException()
+            If WindowFilter IsNot Nothing Then
+                Throw New NotImplementedException()
+            End If
+            Return m_windowVisibilityEvents
         End Get
     End Property
 
@@ -195,5 +222,81 @@ Public Class SolutionEvents
     Public Event ProjectRemoved As EnvDTE._dispSolutionEvents_ProjectRemovedEventHandler Implements EnvDTE._dispSolutionEvents_Event.ProjectRemoved
 
     Public Event ProjectRenamed As EnvDTE._dispSolutionEvents_ProjectRenamedEventHandler Implements EnvDTE._dispSolutionEvents_Event.ProjectRenamed
+
+End Class
+
+''' <summary>
+''' Raised when a window is created, activated or closed; no window is ever moved here.
+''' </summary>
+Public Class WindowEvents
+    Implements EnvDTE.WindowEvents
+
+    Public Event WindowClosing As EnvDTE._dispWindowEvents_WindowClosingEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowClosing
+
+    Public Event WindowMoved As EnvDTE._dispWindowEvents_WindowMovedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowMoved
+
+    Public Event WindowActivated As EnvDTE._dispWindowEvents_WindowActivatedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowActivated
+
+    Public Event WindowCreated As EnvDTE._dispWindowEvents_WindowCreatedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowCreated
+
+    Friend Sub OnWindowCreated(ByVal window As EnvDTE.Window)
+        RaiseEvent WindowCreated(window)
+    End Sub
+
+    Friend Sub OnWindowActivated(ByVal gotFocus As EnvDTE.Window, ByVal lostFocus As EnvDTE.Window)
+        RaiseEvent WindowActivated(gotFocus, lostFocus)
+    End Sub
+
+    Friend Sub OnWindowClosing(ByVal window As EnvDTE.Window)
+        RaiseEvent WindowClosing(window)
+    End Sub
+
+End Class
+
+''' <summary>
+''' Raised when a tool window is shown or hidden.
+''' </summary>
+Public Class WindowVisibilityEvents
+    Implements EnvDTE80.WindowVisibilityEvents
+
+    Public Event WindowHiding As EnvDTE80._dispWindowVisibilityEvents_WindowHidingEventHandler Implements EnvDTE80._dispWindowVisibilityEvents_Event.WindowHiding
+
+    Public Event WindowShowing As EnvDTE80._dispWindowVisibilityEvents_WindowShowingEventHandler Implements EnvDTE80._dispWindowVisibilityEvents_Event.WindowShowing
+
+    Friend Sub OnWindowShowing(ByVal window As EnvDTE.Window)
+        RaiseEvent WindowShowing(window)
+    End Sub
+
+    Friend Sub OnWindowHiding(ByVal window As EnvDTE.Window)
+        RaiseEvent WindowHiding(window)
+    End Sub
+
+End Class
+
+''' <summary>
+''' The IDE's own events. None is raised: the IDE stays in design mode and runs no macros.
+''' </summary>
+Public Class DTEEvents
+    Implements EnvDTE.DTEEvents
+
+    Public Event OnStartupComplete As EnvDTE._dispDTEEvents_OnStartupCompleteEventHandler Implements EnvDTE._dispDTEEvents_Event.OnStartupComplete
+
+    Public Event OnBeginShutdown As EnvDTE._dispDTEEvents_OnBeginShutdownEventHandler Implements EnvDTE._dispDTEEvents_Event.OnBeginShutdown
+
+    Public Event ModeChanged As EnvDTE._dispDTEEvents_ModeChangedEventHandler Implements EnvDTE._dispDTEEvents_Event.ModeChanged
+
+    Public Event OnMacrosRuntimeReset As EnvDTE._dispDTEEvents_OnMacrosRuntimeResetEventHandler Implements EnvDTE._dispDTEEvents_Event.OnMacrosRuntimeReset
+
+End Class
+
+''' <summary>
+''' Key presses in the text editor. None is raised: no one types in a document here.
+''' </summary>
+Public Class TextDocumentKeyPressEvents
+    Implements EnvDTE80.TextDocumentKeyPressEvents
+
+    Public Event BeforeKeyPress As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler Implements EnvDTE80._dispTextDocumentKeyPressEvents_Event.BeforeKeyPress
+
+    Public Event AfterKeyPress As EnvDTE80._dispTextDocumentKeyPressEvents_AfterKeyPressEventHandler Implements EnvDTE80._dispTextDocumentKeyPressEvents_Event.AfterKeyPress
 
 End Class

@@ -1,6 +1,7 @@
 ' Stand-in for Visual Studio: the start program (devenv.exe). It does what a person does in the IDE
 ' and no more: opens the solution or project named on its command line, opens a file at a line
-' when asked, runs one named command, and quits.
+' when asked, runs one named command, works in the tool windows that the command shows until they
+' are closed, saves the file it opened, and quits.
 
 Module Program
 
@@ -26,9 +27,11 @@ Module Program
             End If
 
             Dim fileName As String = ArgumentValue(args, "/edit")
+            Dim document As EnvDTE.Document = Nothing
             If fileName IsNot Nothing Then
                 dte.OpenFile(EnvDTE.Constants.vsViewKindTextView, fileName)
-                CType(dte.ActiveDocument.Selection, EnvDTE.TextSelection).GotoLine(CInt(If(ArgumentValue(args, "/line"), "1")))
+                document = dte.ActiveDocument
+                CType(document.Selection, EnvDTE.TextSelection).GotoLine(CInt(If(ArgumentValue(args, "/line"), "1")))
             End If
 
             ' The command's name ends at the first space; the rest are its arguments.
@@ -40,6 +43,11 @@ Module Program
                 Else
                     dte.ExecuteCommand(command.Substring(0, space), command.Substring(space + 1))
                 End If
+            End If
+
+            dte.ShowToolWindows()
+            If document IsNot Nothing AndAlso Not document.Saved Then
+                document.Save()
             End If
             Return 0
         Catch ex As Exception

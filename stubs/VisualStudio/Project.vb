@@ -20,6 +20,7 @@ Public Class Project
     Private ReadOnly m_projectItems As ProjectItems
     Private ReadOnly m_object As VSProject = Nothing
     Private ReadOnly m_outputPath As String = ""
+    Private m_compilation As ProjectCompilation = Nothing
 
     ''' <summary>
     ''' A solution folder. It has no file, and the projects nested in it are its items.
@@ -124,6 +125,18 @@ Public Class Project
     Friend ReadOnly Property OutputFile As String
         Get
             Return Path.Combine(Path.GetDirectoryName(m_fullName), LocalPath(m_outputPath), CStr(m_properties("OutputFileName")))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The compilation of the project's source files, on which their code models stand.
+    ''' </summary>
+    Friend ReadOnly Property CodeCompilation As ProjectCompilation
+        Get
+            If m_compilation Is Nothing Then
+                m_compilation = New ProjectCompilation(Me)
+            End If
+            Return m_compilation
         End Get
     End Property
 

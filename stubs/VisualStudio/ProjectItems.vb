@@ -1,7 +1,8 @@
 ' Stand-in for Visual Studio: the items of a project as Solution Explorer shows them, its folders
 ' and files, each with its items under it, and the projects nested in a solution folder. An item
-' knows its file; the code model and the text of a file are not served yet. Only the members that
-' the project calls do work; every other member throws NotImplementedException.
+' knows its file; a VB or C# file of a VB or C# project has a code model, and its text is read
+' into a document the first time it is wanted. Only the members that the project calls do work;
+' every other member throws NotImplementedException.
 Imports System.IO
 
 ''' <summary>
@@ -44,6 +45,24 @@ Public Class ProjectItems
         Next
         Dim fileName As String = names(names.Length - 1)
         Return items.AddItem(fileName, Path.Combine(fullPath, fileName), EnvDTE.Constants.vsProjectItemKindPhysicalFile, subType)
+    End Function
+
+    ''' <summary>
+    ''' The file item with this full path, here or under these items, or Nothing.
+    ''' </summary>
+    Friend Function FindFile(ByVal fullName As String) As ProjectItem
+        For Each item As ProjectItem In m_items
+            If item.SubProject Is Nothing Then
+                If String.Equals(item.FileNames(1), fullName, StringComparison.OrdinalIgnoreCase) Then
+                    Return item
+                End If
+                Dim found As ProjectItem = DirectCast(item.ProjectItems, ProjectItems).FindFile(fullName)
+                If found IsNot Nothing Then
+                    Return found
+                End If
+            End If
+        Next
+        Return Nothing
     End Function
 
     Public Function Item(ByVal index As Object) As EnvDTE.ProjectItem Implements EnvDTE.ProjectItems.Item
@@ -127,6 +146,8 @@ Public Class ProjectItem
     Private ReadOnly m_subType As String
     Private ReadOnly m_subProject As Project
     Private ReadOnly m_projectItems As ProjectItems
+    Private m_document As Document = Nothing
+    Private m_fileCodeModel As FileCodeModel = Nothing
 
     Friend Sub New(ByVal collection As ProjectItems, ByVal name As String, ByVal fullPath As String, ByVal kind As String, ByVal subType As String, ByVal subProject As Project)
         m_collection = collection
@@ -137,6 +158,29 @@ Public Class ProjectItem
         m_subProject = subProject
         m_projectItems = New ProjectItems(Me, DirectCast(collection.ContainingProject, Project))
     End Sub
+
+    ''' <summary>
+    ''' The file's document, read the first time it is wanted, open or not.
+    ''' </summary>
+    Friend Function GetDocument() As Document
+        If m_document Is Nothing Then
+            m_document = New Document(DirectCast(DTE, DTEBase), Me, m_fullPath)
+        End If
+        Return m_document
+    End Function
+
+    ''' <summary>
+    ''' Whether the item is a source file in the language of its project.
+    ''' </summary>
+    Private ReadOnly Property IsSourceFile As Boolean
+        Get
+            Dim projectKind As String = ContainingProject.Kind
+            Dim extension As String = Path.GetExtension(m_name).ToLowerInvariant()
+            Return m_kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile AndAlso _
+                ((extension = ".vb" AndAlso projectKind = VSLangProj.PrjKind.prjKindVBProject) OrElse _
+                 (extension = ".cs" AndAlso projectKind = VSLangProj.PrjKind.prjKindCSharpProject))
+        End Get
+    End Property
 
     Public Function SaveAs(ByVal NewFileName As String) As Boolean Implements EnvDTE.ProjectItem.SaveAs
         Throw New NotImplementedException()
@@ -224,13 +268,13 @@ Public Class ProjectItem
 
     Public ReadOnly Property IsOpen(Optional ByVal ViewKind As String = "{FFFFFFFF-FFFF-FFFF-FFFF-FFFFFFFFFFFF}") As Boolean Implements EnvDTE.ProjectItem.IsOpen
         Get
-            Throw New NotImplementedException()
+            Return m_document IsNot Nothing AndAlso m_document.IsOpen
         End Get
     End Property
 
     Public ReadOnly Property [Object] As Object Implements EnvDTE.ProjectItem.Object
         Get
-            Throw New NotImplementedException()
+            Return New VSProjectItem(Me)
         End Get
     End Property
 
@@ -269,13 +313,17 @@ Public Class ProjectItem
 
     Public ReadOnly Property FileCodeModel As EnvDTE.FileCodeModel Implements EnvDTE.ProjectItem.FileCodeModel
         Get
-            Throw New NotImplementedException()
+            If m_fileCodeModel Is Nothing AndAlso IsSourceFile Then
+                m_fileCodeModel = New FileCodeModel(Me)
+            End If
+            Return m_fileCodeModel
         End Get
     End Property
 
     Public ReadOnly Property Document As EnvDTE.Document Implements EnvDTE.ProjectItem.Document
         Get
-            Throw New NotImplementedException()
+            ' Nothing unless the document is open, as in Visual Studio.
+            Return If(IsOpen(), m_document, Nothing)
         End Get
     End Property
 

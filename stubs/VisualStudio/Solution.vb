@@ -30,6 +30,19 @@ Public Class Solution
         Return m_allProjects.Find(Function(p) String.Equals(p.FullName, fullName, StringComparison.OrdinalIgnoreCase))
     End Function
 
+    ''' <summary>
+    ''' The project item of a file in the solution, or Nothing.
+    ''' </summary>
+    Friend Function FindItem(ByVal fullName As String) As ProjectItem
+        For Each project As Project In m_allProjects
+            Dim found As ProjectItem = DirectCast(project.ProjectItems, ProjectItems).FindFile(fullName)
+            If found IsNot Nothing Then
+                Return found
+            End If
+        Next
+        Return Nothing
+    End Function
+
     Public Function Item(ByVal index As Object) As EnvDTE.Project Implements EnvDTE._Solution.Item
         Throw New NotImplementedException()
     End Function

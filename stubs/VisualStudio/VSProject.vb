@@ -426,3 +426,39 @@ Public Class [Imports]
     End Property
 
 End Class
+
+''' <summary>
+''' The language-project view of a project item (ProjectItem.Object).
+''' </summary>
+Public Class VSProjectItem
+    Implements VSLangProj.VSProjectItem
+
+    Private ReadOnly m_item As ProjectItem
+
+    Friend Sub New(ByVal item As ProjectItem)
+        m_item = item
+    End Sub
+
+    Public Sub RunCustomTool() Implements VSLangProj.VSProjectItem.RunCustomTool
+        Throw New NotImplementedException()
+    End Sub
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements VSLangProj.VSProjectItem.DTE
+        Get
+            Return m_item.DTE
+        End Get
+    End Property
+
+    Public ReadOnly Property ProjectItem As EnvDTE.ProjectItem Implements VSLangProj.VSProjectItem.ProjectItem
+        Get
+            Return m_item
+        End Get
+    End Property
+
+    Public ReadOnly Property ContainingProject As EnvDTE.Project Implements VSLangProj.VSProjectItem.ContainingProject
+        Get
+            Return m_item.ContainingProject
+        End Get
+    End Property
+
+End Class

@@ -1,7 +1,10 @@
-' Stand-in for Visual Studio: its windows. There are two, the main window and the Output window,
-' and neither is shown: the main window has no handle, and what is written to an Output pane goes
-' to the console. Only the members that the project calls do work; every other member throws
+' Stand-in for Visual Studio: its windows. The main window and the Output window are there from
+' the start and neither is shown: the main window has no handle, and what is written to an Output
+' pane goes to the console. An opened document gets a window, which shows nothing either. A tool
+' window hosts its user control in a plain form of its own, shown while the window is visible.
+' Only the members that the project calls do work; every other member throws
 ' NotImplementedException.
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' The IDE's windows, 1-based, or found by their kind.
@@ -17,6 +20,24 @@ Public Class Windows
         m_dte = dte
         m_windows.Add(New Window(Me, EnvDTE.Constants.vsWindowKindMainWindow, "Microsoft Visual Studio", Nothing))
         m_windows.Add(New Window(Me, EnvDTE.Constants.vsWindowKindOutput, "Output", New OutputWindow()))
+    End Sub
+
+    ''' <summary>
+    ''' Some of the IDE's windows, such as those of one document.
+    ''' </summary>
+    Friend Sub New(ByVal dte As DTEBase, ByVal windows As IEnumerable(Of Window))
+        m_dte = dte
+        m_windows.AddRange(windows)
+    End Sub
+
+    Friend Function AddWindow(ByVal window As Window) As Window
+        m_windows.Add(window)
+        m_dte.EventsSource.WindowEventsSource.OnWindowCreated(window)
+        Return window
+    End Function
+
+    Friend Sub RemoveWindow(ByVal window As Window)
+        m_windows.Remove(window)
     End Sub
 
     Friend ReadOnly Property MainWindow As Window
@@ -66,8 +87,19 @@ Public Class Windows
         End Get
     End Property
 
+    ''' <summary>
+    ''' Creates the user control of the class named, from the assembly file named, in a form that
+    ''' is shown when the window is made visible.
+    ''' </summary>
     Public Function CreateToolWindow2(ByVal Addin As EnvDTE.AddIn, ByVal Assembly As String, ByVal [Class] As String, ByVal Caption As String, ByVal GuidPosition As String, ByRef ControlObject As Object) As EnvDTE.Window Implements EnvDTE80.Windows2.CreateToolWindow2
-        Throw New NotImplementedException()
+        Dim control As Control = DirectCast(System.Reflection.Assembly.LoadFrom(Assembly).CreateInstance([Class], False), Control)
+        Dim form As New Form()
+        form.Text = Caption
+        form.ClientSize = control.Size
+        control.Dock = DockStyle.Fill
+        form.Controls.Add(control)
+        ControlObject = control
+        Return AddWindow(New Window(Me, GuidPosition, Caption, control, Nothing, form))
     End Function
 
 End Class
@@ -79,13 +111,35 @@ Public Class Window
     Private ReadOnly m_objectKind As String
     Private ReadOnly m_caption As String
     Private ReadOnly m_object As Object
+    Private ReadOnly m_document As Document
+    Private ReadOnly m_form As Form
 
-    Friend Sub New(ByVal collection As Windows, ByVal objectKind As String, ByVal caption As String, ByVal obj As Object)
+    ''' <summary>
+    ''' A window; a document's window has the document, a tool window the form that shows it.
+    ''' </summary>
+    Friend Sub New(ByVal collection As Windows, ByVal objectKind As String, ByVal caption As String, ByVal obj As Object, Optional ByVal document As Document = Nothing, Optional ByVal form As Form = Nothing)
         m_collection = collection
         m_objectKind = objectKind
         m_caption = caption
         m_object = obj
+        m_document = document
+        m_form = form
     End Sub
+
+    ''' <summary>
+    ''' For a tool window that is shown: runs the form until the user closes it.
+    ''' </summary>
+    Friend Sub RunWhileShown()
+        If m_form IsNot Nothing AndAlso Not m_form.IsDisposed AndAlso m_form.Visible Then
+            Application.Run(m_form)
+        End If
+    End Sub
+
+    Private ReadOnly Property Owner As DTEBase
+        Get
+            Return DirectCast(m_collection.DTE, DTEBase)
+        End Get
+    End Property
 
     Public Sub SetFocus() Implements EnvDTE.Window.SetFocus
         Throw New NotImplementedException()
@@ -104,11 +158,23 @@ Public Class Window
     End Sub
 
     Public Sub Activate() Implements EnvDTE.Window.Activate
-        Throw New NotImplementedException()
+        If m_form IsNot Nothing AndAlso m_form.Visible Then
+            m_form.Activate()
+        End If
+        Owner.ActivateWindow(Me)
     End Sub
 
     Public Sub Close(Optional ByVal SaveChanges As EnvDTE.vsSaveChanges = CType(2, EnvDTE.vsSaveChanges)) Implements EnvDTE.Window.Close
-        Throw New NotImplementedException()
+        If m_document IsNot Nothing AndAlso SaveChanges = EnvDTE.vsSaveChanges.vsSaveChangesYes Then
+            m_document.Save()
+        End If
+        Owner.CloseWindow(Me)
+        If m_document IsNot Nothing Then
+            m_document.Closed()
+        End If
+        If m_form IsNot Nothing Then
+            m_form.Dispose()
+        End If
     End Sub
 
     Public Sub SetSelectionContainer(ByRef Objects As Object()) Implements EnvDTE.Window.SetSelectionContainer
@@ -116,7 +182,7 @@ Public Class Window
     End Sub
 
     Public Sub SetTabPicture(ByVal Picture As Object) Implements EnvDTE.Window.SetTabPicture
-        Throw New NotImplementedException()
+        ' A window shows no tab here.
     End Sub
 
     Public ReadOnly Property Collection As EnvDTE.Windows Implements EnvDTE.Window.Collection
@@ -125,12 +191,28 @@ Public Class Window
         End Get
     End Property
 
+    ''' <summary>
+    ''' Only a tool window is ever shown; a document's window counts as visible while it is open.
+    ''' </summary>
     Public Property Visible As Boolean Implements EnvDTE.Window.Visible
         Get
-            Return False
+            If m_form IsNot Nothing Then
+                Return m_form.Visible
+            End If
+            Return m_document IsNot Nothing
         End Get
         Set(value As Boolean)
-            Throw New NotImplementedException()
+            If m_form Is Nothing Then
+                Throw New NotImplementedException()
+            End If
+            If value <> m_form.Visible Then
+                m_form.Visible = value
+                If value Then
+                    Owner.EventsSource.WindowVisibilityEventsSource.OnWindowShowing(Me)
+                Else
+                    Owner.EventsSource.WindowVisibilityEventsSource.OnWindowHiding(Me)
+                End If
+            End If
         End Set
     End Property
 
@@ -154,7 +236,10 @@ Public Class Window
 
     Public Property Width As Integer Implements EnvDTE.Window.Width
         Get
-            Throw New NotImplementedException()
+            If m_form Is Nothing Then
+                Throw New NotImplementedException()
+            End If
+            Return m_form.Width
         End Get
         Set(value As Integer)
             Throw New NotImplementedException()
@@ -163,7 +248,10 @@ Public Class Window
 
     Public Property Height As Integer Implements EnvDTE.Window.Height
         Get
-            Throw New NotImplementedException()
+            If m_form Is Nothing Then
+                Throw New NotImplementedException()
+            End If
+            Return m_form.Height
         End Get
         Set(value As Integer)
             Throw New NotImplementedException()
@@ -247,7 +335,7 @@ Public Class Window
 
     Public ReadOnly Property Document As EnvDTE.Document Implements EnvDTE.Window.Document
         Get
-            Throw New NotImplementedException()
+            Return m_document
         End Get
     End Property
 

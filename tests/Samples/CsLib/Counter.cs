@@ -1,10 +1,20 @@
 namespace Sample.CsLib
 {
     /// <summary>
-    /// Counts up from zero.
+    /// Counts from zero, up or down.
     /// </summary>
-    public class Counter
+    public class Counter : ICounter
     {
+        /// <summary>
+        /// Raised when the count changes.
+        /// </summary>
+        public event CountChangedHandler Changed;
+
+        /// <summary>
+        /// Which way the count goes.
+        /// </summary>
+        public Direction Direction = Direction.Up;
+
         /// <summary>
         /// The count so far.
         /// </summary>
@@ -16,7 +26,12 @@ namespace Sample.CsLib
         /// <returns>The new count.</returns>
         public int Increment()
         {
-            return ++Value;
+            Value += Direction == Direction.Up ? 1 : -1;
+            if (Changed != null)
+            {
+                Changed(Value);
+            }
+            return Value;
         }
     }
 }
