@@ -115,6 +115,12 @@ Friend Class ShellHelper
                 ' Shell execution must be off for the output and error redirection below to work.
                 .UseShellExecute = False
                 .FileName = fileName
+                ' Where no command interpreter runs batch files (Mono on Unix), the shell runs its
+                ' lines instead, without the "@" lines.
+                If IO.Path.DirectorySeparatorChar = "/"c Then
+                    .FileName = "/bin/sh"
+                    .Arguments = "-c ""tr '\r' '\n' < '" & fileName.Replace("\", "/") & "' | grep -v '^@' | sh"""
+                End If
             End With
             AddHandler proc.OutputDataReceived, AddressOf OnOutputReceived
             AddHandler proc.ErrorDataReceived, AddressOf OnOutputReceived

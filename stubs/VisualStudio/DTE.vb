@@ -45,7 +45,27 @@ Public MustInherit Class DTEBase
         m_solution = New Solution(Me, solutionEvents)
         m_windows = New Windows(Me)
         m_documents = New Documents(Me)
+        EnsureDisplay()
         LoadAddIn()
+    End Sub
+
+    ''' <summary>
+    ''' Visual Studio always runs on a screen, and the add-in's forms need one. Where no display is
+    ''' set, as in an unattended run on this machine, the stand-in starts a virtual one (Xvfb) for
+    ''' its process and stops it when the process ends.
+    ''' </summary>
+    Private Shared Sub EnsureDisplay()
+        If Environment.OSVersion.Platform <> PlatformID.Unix OrElse Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return
+        Try
+            Dim info As New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp")
+            info.UseShellExecute = False
+            info.RedirectStandardOutput = True
+            Dim server As Process = Process.Start(info)
+            Environment.SetEnvironmentVariable("DISPLAY", ":" & server.StandardOutput.ReadLine().Trim())
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
+        Catch ex As Exception
+            Console.WriteLine("No display for the add-in's windows: " & ex.Message)
+        End Try
     End Sub
 
     ''' <summary>

@@ -47,18 +47,29 @@ Public Class MainModuleTests
     End Sub
 
     ''' <summary>
-    ''' The Visual Studio stand-in is created through its ProgID and answers, but without the
-    ''' add-in no connector is there.
+    ''' The whole run: the stand-in is created through its ProgID, the add-in it loads hands over
+    ''' its connector, and the connector compiles the solution's projects into HTML pages.
     ''' </summary>
     <Fact>
-    Public Sub CompileSolutionWithoutTheAddinEndsAtTheConnectorLookup()
-        Dim solution As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "Samples", "Sample.sln"))
+    Public Sub CompileSolutionWritesAPageForEachDocumentedTypeAndMember()
+        Dim samples As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "Samples"))
+        Dim work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        For Each file As String In Directory.GetFiles(samples, "*", SearchOption.AllDirectories)
+            Dim target As String = Path.Combine(work, file.Substring(samples.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            IO.File.Copy(file, target)
+        Next
 
-        Dim result = Run("/operation", "compileSolution", "/profile", "default", solution)
+        Dim result = Run("/operation", "compileSolution", "/profile", "default", Path.Combine(work, "Sample.sln"))
 
-        Assert.Equal(3, result.Code)
-        Assert.Contains("Using the latest installed version which is Visual Studio 2015 (Microsoft Visual Studio 14.0).", result.Output)
-        Assert.Contains("ERROR: System.ApplicationException: VSdocman couldn't be found in Visual Studio process.", result.Output)
+        Assert.Equal(0, result.Code)
+        Dim vbPages As String = String.Join(vbLf, Directory.GetFiles(Path.Combine(work, "VbLib", "VSdoc"), "*.htm").Select(Function(f) IO.File.ReadAllText(f)))
+        Assert.Contains("<h1>Circle Class</h1>" & vbCrLf & "<p>A circle of a given radius.</p>", vbPages)
+        Assert.Contains("<h1>Circle.Area Method</h1>", vbPages)
+        Dim csPages As String = String.Join(vbLf, Directory.GetFiles(Path.Combine(work, "CsLib", "VSdoc"), "*.htm").Select(Function(f) IO.File.ReadAllText(f)))
+        Assert.Contains("<h1>Counter Class</h1>", csPages)
+        Assert.Contains("Documentation written to", result.Output)
+        Directory.Delete(work, True)
     End Sub
 
 End Class

@@ -179,6 +179,9 @@ Namespace Settings
                     'The property is simple, copy it's value to the profile
                     'Delete property value first from collection since it may not exist in the SettingsPropertyGroup
                     'Then, add the property value to the collection
+                    ' Reading the value first makes UsingDefaultValue report a value the provider
+                    ' never set; Mono sets that flag only on this read.
+                    Dim value As Object = propValue.PropertyValue
                     If Not propValue.UsingDefaultValue OrElse overwriteNotFoundProperties Then
                         ' Remove is harmless when the name is absent, and Add needs the name free.
                         ' With overwriteNotFoundProperties False, values the provider only filled

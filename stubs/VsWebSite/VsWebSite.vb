@@ -1,4 +1,4 @@
-' Stand-in for Visual Studio: the web-site project types (VsWebSite interop) that the add-in names,
+' Stand-in for Visual Studio's web-site project types (VsWebSite interop) that the add-in names,
 ' which no package registry serves. Only the members the add-in calls are declared. No project
 ' here is a web site, so nothing implements them.
 Namespace Global.VsWebSite
