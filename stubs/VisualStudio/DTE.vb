@@ -371,7 +371,12 @@ Public MustInherit Class DTEBase
 
     Public ReadOnly Property ActiveSolutionProjects As Object Implements EnvDTE.DTE.ActiveSolutionProjects, EnvDTE80.DTE2.ActiveSolutionProjects
         Get
-            ' Nothing is selected in a Solution Explorer that no one sees.
+            ' Solution Explorer has the active document's project selected, or, once a solution
+            ' opens, its first project (the startup project).
+            If m_activeDocument IsNot Nothing Then Return New Object() {m_activeDocument.ProjectItem.ContainingProject}
+            For Each project As EnvDTE.Project In m_solution.Projects
+                If project.Kind <> EnvDTE80.ProjectKinds.vsProjectKindSolutionFolder Then Return New Object() {project}
+            Next
             Return New Object() {}
         End Get
     End Property
