@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports Zalnolor.VSdocman.Settings
+
+''' <summary>
+''' The documentation compile as the add-in runs it, on a copy of the sample solution opened in the
+''' Visual Studio stand-in, and the settings it rests on.
+''' </summary>
+Public Class CompileTests
+
+    Private Shared ReadOnly Samples As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "Samples"))
+
+    ''' <summary>
+    ''' Copies the samples into a new folder, adds the extra VB files to VbLib and opens the
+    ''' solution in the stand-in.
+    ''' </summary>
+    Friend Shared Function OpenSample(ParamArray extraVbFiles As String()) As EnvDTE.DTE
+        Dim work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        For Each file As String In Directory.GetFiles(Samples, "*", SearchOption.AllDirectories)
+            Dim target As String = Path.Combine(work, file.Substring(Samples.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            IO.File.Copy(file, target)
+        Next
+        Dim vbproj As String = Path.Combine(work, "VbLib", "VbLib.vbproj")
+        For i As Integer = 0 To extraVbFiles.Length - 1
+            IO.File.WriteAllText(Path.Combine(work, "VbLib", "Extra" & i & ".vb"), extraVbFiles(i))
+            IO.File.WriteAllText(vbproj, IO.File.ReadAllText(vbproj).Replace("<Compile Include=", "<Compile Include=""Extra" & i & ".vb"" /><Compile Include="))
+        Next
+        Dim dte As EnvDTE.DTE = CType(CreateObject("VisualStudio.DTE"), EnvDTE.DTE)
+        dte.Solution.Open(Path.Combine(work, "Sample.sln"))
+        Return dte
+    End Function
+
+    Friend Shared Function FindProject(ByVal dte As EnvDTE.DTE, ByVal name As String) As EnvDTE.Project
+        Return DteProjectHelper.GetAllProjects(dte).Cast(Of EnvDTE.Project)().First(Function(p) p.Name = name)
+    End Function
+
+    ''' <summary>
+    ''' Compiles the project with its default profile, changed by adjust, and returns the pages by
+    ''' their titles.
+    ''' </summary>
+    Private Shared Function Compile(ByVal dte As EnvDTE.DTE, ByVal projectName As String, ByVal adjust As Action(Of ProjectProfile)) As Dictionary(Of String, String)
+        Dim project As EnvDTE.Project = FindProject(dte, projectName)
+        Dim profile As New ProjectProfile()
+        ProjectSettings2.LoadProfileForProject(project, "default", profile)
+        profile.emptyOutputFolder = True
+        adjust(profile)
+        ' The compile reports to the progress dialog; one made on this test's thread takes the
+        ' reports without waiting for another thread's message loop.
+        HelpSettings.ProgressDialog = New ProgressDlg()
+        Dim compiler As New HelpCompiler(New Preferences())
+        compiler.CompileProject(dte, profile, New List(Of ProjectProfile) From {profile})
+        Dim pages As New Dictionary(Of String, String)
+        For Each file As String In Directory.GetFiles(profile.ResolvedOutputPath.Replace("\", "/"), "*.htm")
+            ' Links are dropped, so the text reads as the page shows it.
+            Dim text As String = Regex.Replace(IO.File.ReadAllText(file), "<a [^>]*>|</a>", "")
+            Dim title As Match = Regex.Match(text, "<h1>(.*?)</h1>")
+            pages(title.Groups(1).Value) = text
+        Next
+        Return pages
+    End Function
+
+    <Fact>
+    Public Sub CompiledPagesCarryTheSummariesAndBothSyntaxBlocks()
+        Dim dte As EnvDTE.DTE = OpenSample()
+        Try
+            Dim vb = Compile(dte, "VbLib", Sub(p) Return)
+            Assert.Contains("<p>The area of the circle.</p>", vb("Circle.Area Method"))
+            Assert.Contains("<pre>Public Function Area() As Double", vb("Circle.Area Method"))
+            Assert.Contains("<pre>public double Area()", vb("Circle.Area Method"))
+            Assert.Contains("Public Class Circle", vb("Circle Class"))
+
+            Dim cs = Compile(dte, "CsLib", Sub(p) Return)
+            Assert.Contains("<p>Adds one to the count.</p>", cs("Counter.Increment Method"))
+            Assert.Contains("<pre>public int Increment()", cs("Counter.Increment Method"))
+            Assert.Contains("<pre>Public Function Increment() As Integer", cs("Counter.Increment Method"))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KindVisibilityAndRegexFiltersDecideWhichMembersGetPages()
+        Dim dte As EnvDTE.DTE = OpenSample()
+        Try
+            Dim defaults = Compile(dte, "VbLib", Sub(p) Return)
+            Assert.False(defaults.Keys.Any(Function(t) t.Contains("m_radius")))
+            Assert.True(defaults.ContainsKey("Circle.Area Method"))
+
+            Dim filtered = Compile(dte, "VbLib", Sub(p)
+                                                     p.comPrivate = True
+                                                     p.comMethod = False
+                                                     Dim exclude As New RegexFilter()
+                                                     exclude.IsInclude = False
+                                                     exclude.Condition = New RegexCondition("", ".*Radius")
+                                                     p.regexFilters.Add(exclude)
+                                                 End Sub)
+            Assert.True(filtered.Keys.Any(Function(t) t.Contains("m_radius")))
+            Assert.False(filtered.ContainsKey("Circle.Area Method"))
+            Assert.False(filtered.ContainsKey("Circle.Radius Property"))
+            Assert.True(filtered.ContainsKey("Circle.Kind Property"))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AMemberWithoutACommentInheritsTheOneItImplements()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "Namespace Shapes" & vbCrLf &
+            "    ''' <summary>A square.</summary>" & vbCrLf &
+            "    Public Class Square" & vbCrLf &
+            "        Implements IShape" & vbCrLf &
+            "        Public ReadOnly Property Kind() As ShapeKind Implements IShape.Kind" & vbCrLf &
+            "            Get" & vbCrLf &
+            "                Return ShapeKind.Angular" & vbCrLf &
+            "            End Get" & vbCrLf &
+            "        End Property" & vbCrLf &
+            "        Public Function Area() As Double Implements IShape.Area" & vbCrLf &
+            "            Return 1" & vbCrLf &
+            "        End Function" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        Try
+            Dim pages = Compile(dte, "VbLib", Sub(p) Return)
+            Dim interfaceSummary As String = Regex.Match(pages("IShape.Area Method"), "<h1>.*?</h1>\s*<p>(.*?)</p>").Groups(1).Value
+            Assert.NotEmpty(interfaceSummary)
+            Assert.Contains("<p>" & interfaceSummary & "</p>", pages("Square.Area Method"))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+End Class
