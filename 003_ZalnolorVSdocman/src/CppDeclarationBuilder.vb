@@ -881,7 +881,7 @@ Friend Class CppDeclarationBuilder
     End Function
 
     ''' <summary>
-    ''' const_8 and const_13 map to empty because conversion operators print the target type
+    ''' Explicit and Implicit map to empty because conversion operators print the target type
     ''' instead. Several kinds share the same symbol. Any kind without a case leaves the symbol as
     ''' Nothing, and appending Nothing adds no text.
     ''' </summary>

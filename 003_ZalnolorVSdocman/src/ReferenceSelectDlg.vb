@@ -237,7 +237,7 @@ Friend Class ReferenceSelectDlg
     End Sub
 
     ''' <summary>
-    ''' Builds the symbol tree and the tree nodes side by side. Topics with Boolean_1 set are
+    ''' Builds the symbol tree and the tree nodes side by side. Namespace placeholder topics are
     ''' skipped together with everything under them.
     ''' </summary>
     Private Sub AddTopicNodes(ByVal topics As TopicCollection, ByVal parentNode As TreeNode)
@@ -1475,7 +1475,7 @@ Friend Class ReferenceSelectDlg
         End Sub
 
         ''' <summary>
-        ''' A topic with Class62_0.Count above zero is a folder. Otherwise it is a leaf topic.
+        ''' A topic with child Topics is a folder. Otherwise it is a leaf topic.
         ''' </summary>
         Public Sub New(ByVal topic As Topic2)
             Me.clrType = Nothing

@@ -2,6 +2,10 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Zalnolor.VSdocman.Settings
 
+' The add-in runs on one thread inside its host, and its shared state (the log, the progress
+' dialog, the topic index) is built for that: its tests run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The documentation compile as the add-in runs it, on a copy of the sample solution opened in the
 ''' Visual Studio stand-in, and the settings it rests on.
