@@ -268,7 +268,7 @@ Friend Class CommentEditorHost
     End Function
 
     'Saves the editor settings and applies pending changes for the editor window
-    Private Sub DocChange(ByVal w As EnvDTE.Window)
+    Private Sub DocChange(ByVal w As EnvDTE.Window) Handles WindowsHandler.WindowClosing, VisibilityHandler.WindowHiding
         ' Errors are ignored because this can fire during init or shutdown, before or after
         ' editor exists.
         Try
@@ -291,11 +291,11 @@ Friend Class CommentEditorHost
         End Try
     End Sub
 
-    Private Sub DocOpen(ByVal document As EnvDTE.Window)
+    Private Sub DocOpen(ByVal document As EnvDTE.Window) Handles WindowsHandler.WindowCreated
     End Sub
 
     'Resizes the editor when its window is resized
-    Private Sub UpdatePosition(ByVal window As Window, ByVal wndTop As Integer, ByVal wndLeft As Integer, ByVal wndWidth As Integer, ByVal wndHeight As Integer)
+    Private Sub UpdatePosition(ByVal window As Window, ByVal wndTop As Integer, ByVal wndLeft As Integer, ByVal wndWidth As Integer, ByVal wndHeight As Integer) Handles WindowsHandler.WindowMoved
         ' Only the size follows the window. The position is left to the tool window.
         Try
             If window Is comEditorWnd Then
@@ -313,7 +313,7 @@ Friend Class CommentEditorHost
     End Sub
 
     'Reloads or applies comments when the editor window gets or loses focus
-    Private Sub DocActivate(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window)
+    Private Sub DocActivate(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window) Handles WindowsHandler.WindowActivated
         Try
             'First check if the handlers for the AutoUpdate option must be attached or detached
             AdviseDocumentChangedEvent()
@@ -342,7 +342,7 @@ Friend Class CommentEditorHost
     End Sub
 
     'Enables the editor only in design mode
-    Private Sub IDEmodeChanged(ByVal Mode As vsIDEMode)
+    Private Sub IDEmodeChanged(ByVal Mode As vsIDEMode) Handles DTEhandler.ModeChanged
         Try
             ' The current mode is read from DTE rather than from the Mode argument. The editor
             ' is editable only in design mode and disabled in debug and run modes.

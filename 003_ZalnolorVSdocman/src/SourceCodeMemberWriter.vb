@@ -56,7 +56,7 @@ Class SourceCodeMemberWriter
         Me.MemberInfo.HadComment = True
     End Sub
 
-    Private Sub AddLines(ByVal text As String, ByVal value As Zalnolor.CommentEditor.StringCollection)
+    Protected Overrides Sub AddLines(ByVal text As String, ByVal value As Zalnolor.CommentEditor.StringCollection)
         '-------------------------------------------------
         ' Adds each line of a string to the StringCollection
         '-------------------------------------------------

@@ -24,7 +24,7 @@ Friend Class TopicCommentWriter
         MemberInfo.HadComment = True
     End Sub
 
-    Private Sub lines2collection(ByVal text As String, ByVal c As CommentEditor.StringCollection)
+    Protected Overrides Sub AddLines(ByVal text As String, ByVal c As CommentEditor.StringCollection)
         ' With autoInsertEol = 1, "$EOL$" goes before each CRLF, so "a" & vbCrLf & "b" gives lines
         ' "a$EOL$" and "b"; the last line gets no marker.
         If _preferences.autoInsertEol = 1 Then text = text.Replace(vbCrLf, "$EOL$" & vbCrLf)

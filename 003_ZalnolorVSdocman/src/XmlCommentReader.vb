@@ -127,7 +127,8 @@ Friend Class XmlCommentReader
                             Dim writer As New IO.StringWriter
                             IncludeMacrosTransform.Transform(reader, Nothing, writer)
                             writer.Flush()
-                            Me._xmlComment = writer.GetStringBuilder().ToString
+                            ' The transform writes the system's line breaks; the comment keeps CR LF.
+                            Me._xmlComment = writer.GetStringBuilder().ToString.Replace(Environment.NewLine, vbCrLf)
                             ' set "preserve" space again
                             Me._xmlComment = Me._xmlComment.Replace("<xml_comment xml:space=""default"">", "<xml_comment xml:space=""preserve"">")
                         Catch

@@ -74,28 +74,30 @@ Public MustInherit Class MemberInfoWriter
         For Each include As IncludeInfo In info.Includes
             lines.Add("<include file=""" & Attr(include.File) & """ path=""" & Attr(include.Path) & """/>")
         Next
-        If info.UnknownTopLevelTags.Trim().Length > 0 Then
-            For Each line As String In SplitLines(info.UnknownTopLevelTags)
-                lines.Add(line)
-            Next
-        End If
+        If info.UnknownTopLevelTags.Trim().Length > 0 Then AddLines(info.UnknownTopLevelTags, lines)
         Return lines
     End Function
 
+    ''' <summary>
+    ''' Adds each line of a section's text. A writer whose comments mark the line ends that must
+    ''' stay (the $EOL$ markers) overrides it.
+    ''' </summary>
+    Protected Overridable Sub AddLines(ByVal text As String, ByVal value As StringCollection)
+        For Each line As String In SplitLines(text)
+            value.Add(line)
+        Next
+    End Sub
+
     ''' <summary>Adds "&lt;tag&gt;", the text's lines and "&lt;/tag&gt;", each on its own line.</summary>
-    Private Shared Sub AddBlock(ByVal lines As StringCollection, ByVal tag As String, ByVal text As String, ByVal always As Boolean)
+    Private Sub AddBlock(ByVal lines As StringCollection, ByVal tag As String, ByVal text As String, ByVal always As Boolean)
         If text.Trim().Length = 0 AndAlso Not always Then Return
         lines.Add("<" & tag & ">")
-        If text.Trim().Length > 0 Then
-            For Each line As String In SplitLines(text)
-                lines.Add(line)
-            Next
-        End If
+        If text.Trim().Length > 0 Then AddLines(text, lines)
         lines.Add("</" & tag & ">")
     End Sub
 
     ''' <summary>Adds a short element with its text, if it has any.</summary>
-    Private Shared Sub AddText(ByVal lines As StringCollection, ByVal tag As String, ByVal text As String)
+    Private Sub AddText(ByVal lines As StringCollection, ByVal tag As String, ByVal text As String)
         If text IsNot Nothing AndAlso text.Trim().Length > 0 Then AddElement(lines, tag, String.Empty, text, False)
     End Sub
 
@@ -103,13 +105,15 @@ Public MustInherit Class MemberInfoWriter
     ''' Adds "&lt;tag attributes&gt;text&lt;/tag&gt;"; a text of several lines spreads over as
     ''' many lines. Without text, selfClosing gives "&lt;tag attributes/&gt;".
     ''' </summary>
-    Private Shared Sub AddElement(ByVal lines As StringCollection, ByVal tag As String, ByVal attributes As String, _
-                                  ByVal text As String, ByVal selfClosing As Boolean)
+    Private Sub AddElement(ByVal lines As StringCollection, ByVal tag As String, ByVal attributes As String, _
+                           ByVal text As String, ByVal selfClosing As Boolean)
         If text.Length = 0 AndAlso selfClosing Then
             lines.Add("<" & tag & attributes & "/>")
             Return
         End If
-        Dim parts As String() = SplitLines(text)
+        Dim textLines As New StringCollection()
+        AddLines(text, textLines)
+        Dim parts As String() = textLines.ToArray()
         parts(0) = "<" & tag & attributes & ">" & parts(0)
         parts(parts.Length - 1) &= "</" & tag & ">"
         For Each part As String In parts

@@ -1,7 +1,9 @@
 ' Stand-in for Visual Studio: its windows. The main window and the Output window are there from
 ' the start and neither is shown: the main window has no handle, and what is written to an Output
-' pane goes to the console. An opened document gets a window, which shows nothing either. A tool
-' window hosts its user control in a plain form of its own, shown while the window is visible.
+' pane goes to the console. An opened document gets a window, which shows nothing either: its text
+' view is a hidden control that takes the focus when the window is activated, as a code editor
+' does. A tool window hosts its user control in a plain form of its own, shown while the window is
+' visible.
 ' Only the members that the project calls do work; every other member throws
 ' NotImplementedException.
 Imports System.Windows.Forms
@@ -89,7 +91,7 @@ Public Class Windows
 
     ''' <summary>
     ''' Creates the user control of the class named, from the assembly file named, in a form that
-    ''' is shown when the window is made visible.
+    ''' is shown when the window is made visible; closing the form hides the window.
     ''' </summary>
     Public Function CreateToolWindow2(ByVal Addin As EnvDTE.AddIn, ByVal Assembly As String, ByVal [Class] As String, ByVal Caption As String, ByVal GuidPosition As String, ByRef ControlObject As Object) As EnvDTE.Window Implements EnvDTE80.Windows2.CreateToolWindow2
         Dim control As Control = DirectCast(System.Reflection.Assembly.LoadFrom(Assembly).CreateInstance([Class], False), Control)
@@ -99,7 +101,10 @@ Public Class Windows
         control.Dock = DockStyle.Fill
         form.Controls.Add(control)
         ControlObject = control
-        Return AddWindow(New Window(Me, GuidPosition, Caption, control, Nothing, form))
+        Dim window As New Window(Me, GuidPosition, Caption, control, Nothing, form)
+        ' Closing a tool window hides it, as in Visual Studio.
+        AddHandler form.FormClosing, Sub() m_dte.EventsSource.WindowVisibilityEventsSource.OnWindowHiding(window)
+        Return AddWindow(window)
     End Function
 
 End Class
@@ -113,9 +118,11 @@ Public Class Window
     Private ReadOnly m_object As Object
     Private ReadOnly m_document As Document
     Private ReadOnly m_form As Form
+    Private ReadOnly m_view As Control
 
     ''' <summary>
-    ''' A window; a document's window has the document, a tool window the form that shows it.
+    ''' A window; a document's window has the document, a text window over it and its text view, a
+    ''' tool window the form that shows it.
     ''' </summary>
     Friend Sub New(ByVal collection As Windows, ByVal objectKind As String, ByVal caption As String, ByVal obj As Object, Optional ByVal document As Document = Nothing, Optional ByVal form As Form = Nothing)
         m_collection = collection
@@ -124,6 +131,11 @@ Public Class Window
         m_object = obj
         m_document = document
         m_form = form
+        If document IsNot Nothing Then
+            m_object = New TextWindow(Me)
+            m_view = New Control()
+            m_view.CreateControl()
+        End If
     End Sub
 
     ''' <summary>
@@ -162,6 +174,9 @@ Public Class Window
             m_form.Activate()
         End If
         Owner.ActivateWindow(Me)
+        If m_view IsNot Nothing Then
+            m_view.Focus()
+        End If
     End Sub
 
     Public Sub Close(Optional ByVal SaveChanges As EnvDTE.vsSaveChanges = CType(2, EnvDTE.vsSaveChanges)) Implements EnvDTE.Window.Close
@@ -174,6 +189,9 @@ Public Class Window
         End If
         If m_form IsNot Nothing Then
             m_form.Dispose()
+        End If
+        If m_view IsNot Nothing Then
+            m_view.Dispose()
         End If
     End Sub
 
@@ -287,6 +305,9 @@ Public Class Window
 
     Public ReadOnly Property HWnd As IntPtr Implements EnvDTE.Window.HWnd
         Get
+            If m_view IsNot Nothing Then
+                Return m_view.Handle
+            End If
             Return IntPtr.Zero
         End Get
     End Property
@@ -382,6 +403,50 @@ Public Class Window
     End Property
 
     Public ReadOnly Property ContextAttributes As EnvDTE.ContextAttributes Implements EnvDTE.Window.ContextAttributes
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+End Class
+
+''' <summary>
+''' The text window of a document's window: the document's selection.
+''' </summary>
+Public Class TextWindow
+    Implements EnvDTE.TextWindow
+
+    Private ReadOnly m_window As Window
+
+    Friend Sub New(ByVal window As Window)
+        m_window = window
+    End Sub
+
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE.TextWindow.DTE
+        Get
+            Return m_window.DTE
+        End Get
+    End Property
+
+    Public ReadOnly Property Parent As EnvDTE.Window Implements EnvDTE.TextWindow.Parent
+        Get
+            Return m_window
+        End Get
+    End Property
+
+    Public ReadOnly Property Selection As EnvDTE.TextSelection Implements EnvDTE.TextWindow.Selection
+        Get
+            Return DirectCast(m_window.Document.Selection, EnvDTE.TextSelection)
+        End Get
+    End Property
+
+    Public ReadOnly Property ActivePane As EnvDTE.TextPane Implements EnvDTE.TextWindow.ActivePane
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property Panes As EnvDTE.TextPanes Implements EnvDTE.TextWindow.Panes
         Get
             Throw New NotImplementedException()
         End Get
