@@ -114,8 +114,12 @@ Public NotInheritable Class FormFontAndScaleFixer
         ' are set to Inherit below so they follow this one instead of scaling again.
         If TypeOf ctrl Is Windows.Forms.ContainerControl Then
             Dim container As ContainerControl = CType(ctrl, ContainerControl)
+            ' Mono scales at once on each of the two settings, the first against the old mode;
+            ' with layout suspended it scales once, by DPI as Windows does.
+            container.SuspendLayout()
             container.AutoScaleDimensions = New SizeF(96.0F, 96.0F)
             container.AutoScaleMode = Windows.Forms.AutoScaleMode.Dpi
+            container.ResumeLayout(False)
         End If
         For Each control As Windows.Forms.Control In ctrl.Controls
             ' Children go through CancelFixDpiScale, not FixDpiScale, so only ctrl itself gets

@@ -254,6 +254,11 @@ Friend Class ProgressDlg
                 Case ".hxs", ".hxc", ".hxt", ".hxk"
                     Me.ShowHelp2Viewer()
                 Case Else
+                    ' Mono's shell execute runs no program for a document on Unix; xdg-open does.
+                    If IO.Path.DirectorySeparatorChar = "/"c Then
+                        Process.Start(New ProcessStartInfo("xdg-open", """" & path.Replace("\"c, "/"c) & """") With {.UseShellExecute = False})
+                        Exit Sub
+                    End If
                     Dim ret As Long, desktop As Int32
                     Dim sName As String = "Open"
                     Dim sAppPath As String = String.Empty

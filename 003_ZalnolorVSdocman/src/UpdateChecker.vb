@@ -30,7 +30,7 @@ Friend Class UpdateChecker
           Call Zalnolor.VSdocman.Settings.ProfileSettings.SaveLastUpdateCheck(dte, Today)
 
           dte.StatusBar.Text = "VSdocman - checking for updates"
-          Dim updatesProps As ReleaseInfo = CreateReleaseInfo(DownloadUpdateInfo())
+          Dim updatesProps As ReleaseInfo = CreateReleaseInfo(DownloadUpdateInfo(preferences.updateInfoUrl))
           If (Not updatesProps.IsUpdateAvailable()) Then
             dte.StatusBar.Text = "VSdocman - no updates available"
           Else
@@ -53,12 +53,12 @@ Friend Class UpdateChecker
 
   End Sub
 
-  Friend Sub CheckForUpdatesNow()
+  Friend Sub CheckForUpdatesNow(ByVal preferences As Zalnolor.VSdocman.Settings.Preferences)
 
     Try
 
       Dim dialog As New CheckUpdates
-      dialog.UpdateInfo = CreateReleaseInfo(DownloadUpdateInfo())
+      dialog.UpdateInfo = CreateReleaseInfo(DownloadUpdateInfo(preferences.updateInfoUrl))
       dialog.ShowDialog()
 
     Catch ex As Exception
@@ -82,11 +82,11 @@ Friend Class UpdateChecker
 
   End Sub
 
-  Private Function DownloadUpdateInfo() As System.Xml.XmlDocument
+  Private Function DownloadUpdateInfo(ByVal url As String) As System.Xml.XmlDocument
 
     Dim xmlDoc As New System.Xml.XmlDocument
     xmlDoc.XmlResolver = Nothing
-    xmlDoc.Load("https://www.vendor.example/files/vsdocman/update.xml")
+    xmlDoc.Load(url)
     Return xmlDoc
 
   End Function

@@ -345,7 +345,7 @@ Partial Friend Class VSdocmanMainForm
             If (Not CurrentProject Is Nothing) Then
 
                 ' The list offered for copying holds every project with stored settings, plus
-                ' Class99_0.Project_0 inserted at index 0 so it comes first.
+                ' SolutionStore.Project inserted at index 0 so it comes first.
                 Dim projectList As List(Of Project) = New List(Of Project)(Preferences.ProjectSettingsData.Keys)
                 projectList.Insert(0, Preferences.SolutionStore.Project)
 
@@ -394,8 +394,8 @@ Partial Friend Class VSdocmanMainForm
             End If
 
             ' Runs after the inner Try, so the controls are filled even if centering or help
-            ' registration failed.
-            LoadProfileIntoControls()
+            ' registration failed. The stored preferences are shown too, not only the profile.
+            LoadCurrentProjectProfile()
         Catch
         End Try
 

@@ -348,6 +348,9 @@ Partial Friend Class VSdocmanMainForm
   Private Sub DeselctAllBtn_Click(sender As Object, e As EventArgs) Handles DeselctAllBtn.Click
     Try
       For Each node As TreeNode In FilesTree.Nodes
+        ' Mono raises AfterCheck only for a changed Checked, and an indeterminate folder is
+        ' already unchecked: it is checked first, so that unchecking reaches its files.
+        node.Checked = True
         node.Checked = False
       Next
     Catch

@@ -293,7 +293,7 @@ Partial Friend Class VSdocmanMainForm
     Private Overloads Sub ButtonCheckUpdates_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonCheckUpdates.Click
         Try
             Dim _updateChecker As UpdateChecker = New UpdateChecker
-            _updateChecker.CheckForUpdatesNow()
+            _updateChecker.CheckForUpdatesNow(Preferences.CurrentPreferences)
         Catch
         End Try
     End Sub

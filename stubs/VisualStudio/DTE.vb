@@ -1,7 +1,8 @@
 ' Stand-in for Visual Studio: the automation model's root object (DTE) that the project's programs
 ' create through CreateObject with a ProgID (VisualStudio.DTE, VisualStudio.DTE.7 ... .14.0). It
 ' loads the add-in that lies beside it, runs the add-in's commands and disconnects it on Quit. It
-' opens documents in windows that show nothing, and keeps the active window and document.
+' opens documents in windows that show nothing, keeps the active window and document, and serves
+' the solution and type services (Services.vb) as a service provider.
 ' Only the members that the project calls do work; every other member throws
 ' NotImplementedException.
 Imports System.IO
@@ -16,6 +17,7 @@ Imports Extensibility
 Public MustInherit Class DTEBase
     Implements EnvDTE.DTE
     Implements EnvDTE80.DTE2
+    Implements Microsoft.VisualStudio.OLE.Interop.IServiceProvider
 
     ' The add-in loaded at start: its assembly beside this program and its connect class, whose
     ' name is also its ProgID.
@@ -38,8 +40,10 @@ Public MustInherit Class DTEBase
     Private m_suppressUI As Boolean = False
     Private m_userControl As Boolean = False
 
-    Protected Sub New(ByVal version As String)
+    ''' <param name="userControl">True when a person started the IDE, as the add-in sees at once.</param>
+    Protected Sub New(ByVal version As String, Optional ByVal userControl As Boolean = False)
         m_version = version
+        m_userControl = userControl
         Dim solutionEvents As New SolutionEvents()
         m_events = New Events(solutionEvents)
         m_solution = New Solution(Me, solutionEvents)
@@ -138,6 +142,24 @@ Public MustInherit Class DTEBase
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' The IDE's services by their GUID: the solution and the type service; no other is there.
+    ''' </summary>
+    Public Function QueryService(ByRef guidService As Guid, ByRef riid As Guid, ByRef ppvObject As IntPtr) As Integer Implements Microsoft.VisualStudio.OLE.Interop.IServiceProvider.QueryService
+        Dim service As Object = Nothing
+        If guidService = GetType(Microsoft.VisualStudio.Shell.Interop.SVsSolution).GUID Then
+            service = New SolutionService(m_solution)
+        ElseIf guidService = GetType(Microsoft.VisualStudio.Shell.Design.DynamicTypeService).GUID Then
+            service = TypeService.Create()
+        End If
+        If service Is Nothing Then
+            ppvObject = IntPtr.Zero
+            Return &H80004002 ' E_NOINTERFACE
+        End If
+        ppvObject = Marshal.GetIUnknownForObject(service)
+        Return 0
+    End Function
 
     Public Function GetObject(ByVal Name As String) As Object Implements EnvDTE.DTE.GetObject, EnvDTE80.DTE2.GetObject
         Throw New NotImplementedException()
@@ -452,6 +474,10 @@ Public Class DTELatest
 
     Public Sub New()
         MyBase.New("14.0")
+    End Sub
+
+    Friend Sub New(ByVal userControl As Boolean)
+        MyBase.New("14.0", userControl)
     End Sub
 End Class
 

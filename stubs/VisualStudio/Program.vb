@@ -16,9 +16,8 @@ Module Program
             Return 1
         End If
 
-        Dim dte As New DTELatest()
         ' Started by a person, not by automation.
-        dte.UserControl = True
+        Dim dte As New DTELatest(True)
         Try
             If args(0).EndsWith(".sln", StringComparison.OrdinalIgnoreCase) Then
                 dte.Solution.Open(args(0))

@@ -230,6 +230,19 @@ Partial Class Preferences
         End Set
     End Property
 
+    ''' <summary>
+    ''' Where the update check downloads the update information file.
+    ''' </summary>
+    <UserScopedSetting()> _
+    Public Property updateInfoUrl() As String
+        Get
+            Return CStr(Me("updateInfoUrl"))
+        End Get
+        Set(value As String)
+            Me("updateInfoUrl") = value
+        End Set
+    End Property
+
 #End Region
 
 #Region " Public methods "
@@ -279,6 +292,7 @@ Partial Class Preferences
                 .hxcompPath = SettingsBase.FindHxCompPath()
                 .HhcPath = SettingsBase.FindHhcPath()
                 .checkForUpdatesInterval = 7
+                .updateInfoUrl = "https://www.vendor.example/files/vsdocman/update.xml"
 
             End With
 
