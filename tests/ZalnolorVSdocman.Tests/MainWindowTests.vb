@@ -451,6 +451,8 @@ Public Class MainWindowTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _disposed = True
         _dte.Quit()
+        ' A compile leaves its log writing to its progress dialog, which is closed by now.
+        HelpSettings.Logger.Sinks.Clear()
         _server.Close()
         For i As Integer = 0 To EvaluationValues.Length - 1
             If _savedEvaluation(i) Is Nothing Then _evaluation.DeleteValue(EvaluationValues(i), False) Else _evaluation.SetValue(EvaluationValues(i), _savedEvaluation(i))
