@@ -1265,7 +1265,7 @@ Partial Class VSdocmanMainForm
         Me.CommentSettingsEditorMethods.Settings = Nothing
         Me.CommentSettingsEditorMethods.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorMethods.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorMethods.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorMethods.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.methods
         Me.CommentSettingsEditorMethods.Name = "CommentSettingsEditorMethods"
         Me.CommentSettingsEditorMethods.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorMethods.TabIndex = 0

@@ -188,7 +188,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorConstructors.Settings = Nothing
         Me.CommentSettingsEditorConstructors.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorConstructors.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorConstructors.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorConstructors.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.constructors
         Me.CommentSettingsEditorConstructors.Name = "CommentSettingsEditorConstructors"
         Me.CommentSettingsEditorConstructors.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorConstructors.TabIndex = 0
@@ -215,7 +215,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorProperties.Settings = Nothing
         Me.CommentSettingsEditorProperties.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorProperties.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorProperties.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorProperties.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.properties
         Me.CommentSettingsEditorProperties.Name = "CommentSettingsEditorProperties"
         Me.CommentSettingsEditorProperties.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorProperties.TabIndex = 0
@@ -242,7 +242,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorEvents.Settings = Nothing
         Me.CommentSettingsEditorEvents.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorEvents.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorEvents.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorEvents.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.events
         Me.CommentSettingsEditorEvents.Name = "CommentSettingsEditorEvents"
         Me.CommentSettingsEditorEvents.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorEvents.TabIndex = 0
@@ -296,7 +296,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorInterfaces.Settings = Nothing
         Me.CommentSettingsEditorInterfaces.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorInterfaces.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorInterfaces.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorInterfaces.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.interfaces
         Me.CommentSettingsEditorInterfaces.Name = "CommentSettingsEditorInterfaces"
         Me.CommentSettingsEditorInterfaces.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorInterfaces.TabIndex = 0
@@ -323,7 +323,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorStructures.Settings = Nothing
         Me.CommentSettingsEditorStructures.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorStructures.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorStructures.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorStructures.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.structures
         Me.CommentSettingsEditorStructures.Name = "CommentSettingsEditorStructures"
         Me.CommentSettingsEditorStructures.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorStructures.TabIndex = 0
@@ -350,7 +350,7 @@ Partial Friend Class VSdocmanMainForm
         Me.CommentSettingsEditorFields.Settings = Nothing
         Me.CommentSettingsEditorFields.Font = New System.Drawing.Font("Tahoma", 8.0!)
         Me.CommentSettingsEditorFields.Location = New System.Drawing.Point(0, 0)
-        Me.CommentSettingsEditorFields.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+        Me.CommentSettingsEditorFields.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.fields
         Me.CommentSettingsEditorFields.Name = "CommentSettingsEditorFields"
         Me.CommentSettingsEditorFields.Size = New System.Drawing.Size(400, 336)
         Me.CommentSettingsEditorFields.TabIndex = 0

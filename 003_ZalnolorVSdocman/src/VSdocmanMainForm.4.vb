@@ -599,7 +599,7 @@ Partial Friend Class VSdocmanMainForm
     Me.CommentSettingsEditorParameters.Settings = Nothing
     Me.CommentSettingsEditorParameters.Font = New System.Drawing.Font("Tahoma", 8.0!)
     Me.CommentSettingsEditorParameters.Location = New System.Drawing.Point(0, 0)
-    Me.CommentSettingsEditorParameters.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
+    Me.CommentSettingsEditorParameters.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.parameters
     Me.CommentSettingsEditorParameters.Name = "CommentSettingsEditorParameters"
   End Sub
 

@@ -535,23 +535,14 @@ Partial Friend Class VSdocmanMainForm
         NumericUpDownDays.Value = Math.Abs(pref.checkForUpdatesInterval)
 
         ' Each template editor edits its member kind's settings in place.
-        CommentSettingsEditorMethods.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.methods
         CommentSettingsEditorMethods.Settings = pref.methodAutoCommentSettings
-        CommentSettingsEditorConstructors.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.constructors
         CommentSettingsEditorConstructors.Settings = pref.constructorAutoCommentSettings
-        CommentSettingsEditorProperties.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.properties
         CommentSettingsEditorProperties.Settings = pref.propertyAutoCommentSettings
-        CommentSettingsEditorEvents.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.events
         CommentSettingsEditorEvents.Settings = pref.eventAutoCommentSettings
-        CommentSettingsEditorClasses.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.classes
         CommentSettingsEditorClasses.Settings = pref.classAutoCommentSettings
-        CommentSettingsEditorInterfaces.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.interfaces
         CommentSettingsEditorInterfaces.Settings = pref.interfaceAutoCommentSettings
-        CommentSettingsEditorStructures.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.structures
         CommentSettingsEditorStructures.Settings = pref.structureAutoCommentSettings
-        CommentSettingsEditorFields.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.fields
         CommentSettingsEditorFields.Settings = pref.fieldAutoCommentSettings
-        CommentSettingsEditorParameters.SettingsKind = MemberAutoCommentSettingsEditor.AutoCommentSettingsKind.parameters
         CommentSettingsEditorParameters.Settings = pref.parameterAutoCommentSettings
     End Sub
 
