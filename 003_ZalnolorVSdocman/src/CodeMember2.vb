@@ -2615,7 +2615,7 @@ Friend MustInherit Class CodeMember2
         template.SetValue("MEMBER-LINK", Me.EncodedLink)
         template.SetValue("MEMBER-CREF", Me.CrefPrefix & Me.UniqueCrefId)
         template.SetValue("MEMBER-CREF-NOPREFIX-NOPARAMS", Me.UniqueCrefIdParameterless)
-        template.SetValue("MEMBER-PARENT", Me.ParentName)
+        template.SetValue("MEMBER-PARENT", If(Me.ParentElement Is Nothing, String.Empty, Me.ParentName))
         template.SetValue("MEMBER-PARENT-CREF", Me.ParentCrefLink)
         template.SetValue("MEMBER-NAMESPACE", Me.NamespaceName)
         template.SetValue("MEMBER-ASSEMBLY-NAME", Me.GetAssemblyLabel())

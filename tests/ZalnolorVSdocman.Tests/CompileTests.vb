@@ -135,4 +135,18 @@ Public Class CompileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TypesOutsideANamespaceBlockGetTheRootNamespacePage()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "''' <summary>An order.</summary>" & vbCrLf &
+            "Public Class Order" & vbCrLf &
+            "End Class" & vbCrLf)
+        Try
+            Dim pages = Compile(dte, "VbLib", Sub(p) Return)
+            Assert.Contains("Order", pages("Sample.VbLib Namespace"))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
 End Class
