@@ -52,6 +52,13 @@ Friend Class ProgressDlg
             ' ThreadState is a flag set, so each abort state is tested by its bit rather than
             ' by equality.
             If (m_thread.ThreadState And System.Threading.ThreadState.AbortRequested) <> 0 Or (m_thread.ThreadState And System.Threading.ThreadState.Aborted) <> 0 Then
+                ' Mono raises an abort again at the end of a Catch only above the outermost Catch
+                ' that the thread ever ran, so an empty Catch deep in the compile keeps it. The
+                ' caller thread raises it afresh here, and it unwinds to the dispatcher.
+                If m_thread Is Thread.CurrentThread Then
+                    Thread.ResetAbort()
+                    m_thread.Abort("VSdocman stopped")
+                End If
                 Return False
             End If
             Return True
@@ -218,6 +225,9 @@ Friend Class ProgressDlg
             End If
 
             Me.Activate()
+        Catch ex As TypeLoadException
+            ' Without user32 (Mono), an active form of this process stands for the foreground one.
+            If Form.ActiveForm IsNot Nothing Then Me.Activate()
         Catch ex As Exception
 
         End Try

@@ -342,6 +342,65 @@ Public Class MainWindowTests
         Assert.True(help2Shown)
     End Sub
 
+    ''' <summary>
+    ''' Cancel, pressed while the compile analyses its first file, stops the compile before any page
+    ''' is written; the dialog says so, and its OK closes it and gives the main window back.
+    ''' </summary>
+    <Fact>
+    Public Sub CancelStopsTheCompileAndOkClosesTheDialog()
+        Dim dialog As ProgressDlg = Nothing
+        Dim title As String = Nothing
+        Dim log As String = Nothing
+        Dim mainWindowEnabled As Boolean = False
+        Dim previousOut As TextWriter = Console.Out
+        Console.SetOut(New CancelWhileAnalysing())
+        Try
+            OpenMainWindow(Sub(f)
+                               Dim watcher As New Threading.Thread(Sub()
+                                                                       WaitFor(Function() HelpSettings.ProgressDialog.Visible AndAlso HelpSettings.ProgressDialog.Text = "Compilation aborted by user" AndAlso Not VSdocmanDispatcher.GetDispatcher(_dte)._isCompiling)
+                                                                       dialog = HelpSettings.ProgressDialog
+                                                                       dialog.Invoke(New MethodInvoker(Sub()
+                                                                                                           title = dialog.Text
+                                                                                                           log = dialog.Text1.Text
+                                                                                                           If dialog.OKButton.Enabled Then dialog.OKButton.PerformClick() Else dialog.Close()
+                                                                                                       End Sub))
+                                                                   End Sub)
+                               watcher.IsBackground = True
+                               watcher.Start()
+                               f.CompileButton.PerformClick()
+                               Application.DoEvents()
+                               mainWindowEnabled = f.Enabled
+                               f.cmdOK.PerformClick()
+                           End Sub)
+        Finally
+            Console.SetOut(previousOut)
+        End Try
+        Assert.Equal("Compilation aborted by user", title)
+        Assert.DoesNotContain("Finished", log)
+        Assert.False(File.Exists(Path.Combine(Path.GetDirectoryName(CompileTests.FindProject(_dte, "VbLib").FullName), "VSdoc", "VbLib.htm")))
+        Assert.True(dialog.IsFormDisposed())
+        Assert.True(mainWindowEnabled)
+    End Sub
+
+    ''' <summary>
+    ''' Stands for the console, where the stand-in's output pane prints the compile's log: once the
+    ''' compile writes its project line, the progress dialog's Cancel is pressed while the dialog
+    ''' shows the first file being analysed, and the compile waits for it.
+    ''' </summary>
+    Private Class CancelWhileAnalysing
+        Inherits StringWriter
+
+        Private _watching As Boolean
+
+        Public Overrides Sub Write(ByVal value As String)
+            If Not _watching AndAlso value IsNot Nothing AndAlso value.Contains("Project:") Then
+                _watching = True
+                Dim d As ProgressDlg = HelpSettings.ProgressDialog
+                d.Invoke(New MethodInvoker(Sub() AddHandler d.StatusBar1.Invalidated, Sub() If d.CancelButtn.Enabled AndAlso d.StatusBar1.Panels(0).Text.Contains("Analysing - ") Then d.CancelButtn.PerformClick()))
+            End If
+        End Sub
+    End Class
+
     <Fact>
     Public Sub UpdateCheckShowsANewerVersionAndTheStatusBarReportsNone()
         Dim status As String = Nothing
