@@ -6,6 +6,9 @@ Public Class FlatButton
 
     Public Sub New()
         FlatStyle = FlatStyle.Flat
+        ' Mono keeps the caption 4 pixels inside each edge and draws none that is taller than
+        ' the room left; this gives a caption the height of a button as low as its font.
+        Padding = New Padding(0, -3, 0, -3)
     End Sub
 
     ''' <summary>
