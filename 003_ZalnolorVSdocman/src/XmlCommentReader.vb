@@ -153,8 +153,8 @@ Friend Class XmlCommentReader
                             Dim writer As New IO.StringWriter
                             MacroTransform.Transform(reader, Nothing, writer)
                             writer.Flush()
-                            ' save processed comment
-                            Me._xmlComment = writer.GetStringBuilder().ToString
+                            ' save processed comment, with CR LF line breaks as above
+                            Me._xmlComment = writer.GetStringBuilder().ToString.Replace(Environment.NewLine, vbCrLf)
 
                             Me._xmlComment = ExpandDiagrams(Me._xmlComment)
 

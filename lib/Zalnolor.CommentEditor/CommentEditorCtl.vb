@@ -316,8 +316,9 @@ Public Class CommentEditorCtl
         Return result
     End Function
 
+    ''' <summary>A picked link shows, and is written, by its full id (the links dialog's has its "T:").</summary>
     Private Sub AddLinkRow(ByVal item As ListMemberItem)
-        Dim row As Integer = SeeAlsoGrid.Rows.Add(item.Name, item.Label)
+        Dim row As Integer = SeeAlsoGrid.Rows.Add(item.Fullname, item.Label)
         SeeAlsoGrid.Rows(row).Tag = item
         modified = True
     End Sub

@@ -124,9 +124,18 @@ Public Class EditingTests
                         "        <System.ComponentModel.Description(""The area of the circle."")> _" & vbLf & _
                         "        Public Function Area", SaveAndQuit(dte))
 
+        ' A summary on two lines makes an attribute on one.
         dte = Open("CsLib/Counter.cs", "public int Increment")
+        Dim point As EnvDTE.EditPoint = Caret(dte).ActivePoint.CreateEditPoint()
+        Dim memberLine As Integer = point.Line
+        point.StartOfDocument()
+        point.FindPattern(" to the count.")
+        point.Insert(vbCrLf & "        ///")
+        Caret(dte).GotoLine(memberLine + 1)
         dte.ExecuteCommand("Zalnolor.VSdocman.Connect.AddDescriptionAttribute")
-        Assert.Contains("        /// <returns>The new count.</returns>" & vbLf & _
+        Assert.Contains("        /// to the count." & vbLf & _
+                        "        /// </summary>" & vbLf & _
+                        "        /// <returns>The new count.</returns>" & vbLf & _
                         "        [System.ComponentModel.Description(""Adds one to the count."")]" & vbLf & _
                         "        public int Increment()", SaveAndQuit(dte))
     End Sub
@@ -203,9 +212,10 @@ Public Class EditingTests
         buttons(3).PerformClick()
         Assert.Equal({"Area [implemented]"}, links)
         editor.Apply(False)
+        ' The links dialog's picks are written by their full ids, with the "T:" it gives them.
         Assert.Contains("        ''' The area of the circle.<see cref=""T:System.String""/>" & vbLf & _
                         "        ''' </summary>" & vbLf & _
-                        "        ''' <seealso cref=", SaveAndQuit(dte))
+                        "        ''' <seealso cref=""T:Sample.VbLib.Shapes.IShape.Area"">IShape.Area</seealso>", SaveAndQuit(dte))
     End Sub
 
 #End Region
