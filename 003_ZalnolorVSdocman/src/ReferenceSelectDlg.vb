@@ -1070,6 +1070,8 @@ Friend Class ReferenceSelectDlg
                 End If
             Next item
             TextBoxFilter.Width = remainingWidth
+            ' Mono lays a hosted box out at its preferred size, which only a minimum size widens.
+            TextBoxFilter.TextBox.MinimumSize = New Size(remainingWidth, 0)
         Catch
         End Try
     End Sub

@@ -194,6 +194,8 @@ Public Class EditingTests
         WhenShown(Of ReferenceSelectDlg)(Sub(dialog)
                                              GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {EventArgs.Empty})
                                              Dim tree As TreeView = CType(Find(dialog, "TreeView1"), TreeView)
+                                             ' The search box spans the dialog, so a click reaches it.
+                                             Assert.True(dialog.TextBoxFilter.TextBox.Width > 200)
                                              roots = tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
                                              Assert.Contains("Circle", tree.Nodes(0).Nodes(0).Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
                                              Assert.Contains("VbLib Reference", tree.Nodes(2).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
