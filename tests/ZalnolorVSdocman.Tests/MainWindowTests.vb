@@ -356,17 +356,12 @@ Public Class MainWindowTests
         Console.SetOut(New CancelWhileAnalysing())
         Try
             OpenMainWindow(Sub(f)
-                               Dim watcher As New Threading.Thread(Sub()
-                                                                       WaitFor(Function() HelpSettings.ProgressDialog.Visible AndAlso HelpSettings.ProgressDialog.Text = "Compilation aborted by user" AndAlso Not VSdocmanDispatcher.GetDispatcher(_dte)._isCompiling)
-                                                                       dialog = HelpSettings.ProgressDialog
-                                                                       dialog.Invoke(New MethodInvoker(Sub()
-                                                                                                           title = dialog.Text
-                                                                                                           log = dialog.Text1.Text
-                                                                                                           If dialog.OKButton.Enabled Then dialog.OKButton.PerformClick() Else dialog.Close()
-                                                                                                       End Sub))
-                                                                   End Sub)
-                               watcher.IsBackground = True
-                               watcher.Start()
+                               WhenCompiled(Sub(d)
+                                                dialog = d
+                                                title = d.Text
+                                                log = d.Text1.Text
+                                                If d.OKButton.Enabled Then d.OKButton.PerformClick() Else d.Close()
+                                            End Sub, "Compilation aborted by user")
                                f.CompileButton.PerformClick()
                                Application.DoEvents()
                                mainWindowEnabled = f.Enabled
@@ -652,12 +647,12 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
-    ''' Runs the step on the progress dialog's own thread once the compile has ended and its OK
-    ''' button is enabled.
+    ''' Runs the step on the progress dialog's own thread once the compile has ended with this
+    ''' title and its OK button is enabled.
     ''' </summary>
-    Private Shared Sub WhenCompiled(ByVal [step] As Action(Of ProgressDlg))
+    Private Sub WhenCompiled(ByVal [step] As Action(Of ProgressDlg), Optional ByVal title As String = "Compilation status:")
         Dim watcher As New Threading.Thread(Sub()
-                                                WaitFor(Function() HelpSettings.ProgressDialog IsNot Nothing AndAlso HelpSettings.ProgressDialog.Visible AndAlso HelpSettings.ProgressDialog.Text = "Compilation status:")
+                                                WaitFor(Function() HelpSettings.ProgressDialog IsNot Nothing AndAlso HelpSettings.ProgressDialog.Visible AndAlso HelpSettings.ProgressDialog.Text = title AndAlso Not VSdocmanDispatcher.GetDispatcher(_dte)._isCompiling)
                                                 Dim d As ProgressDlg = HelpSettings.ProgressDialog
                                                 d.BeginInvoke(New MethodInvoker(Sub() [step](d)))
                                             End Sub)
