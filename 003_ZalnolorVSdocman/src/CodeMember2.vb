@@ -2637,6 +2637,7 @@ Friend MustInherit Class CodeMember2
         template.SetValue("MEMBER-AUTHOR", reader.GetCopyright())
         template.SetValue("MEMBER-REVISION", reader.GetFooter())
         template.SetObjectValue("PARAM-LIST", Me.GetParameterLinks(reader))
+        template.SetObjectValue("TYPE-PARAM-LIST", reader.GetStylesheet())
         template.SetObjectValue("EXCEPTIONS-LIST", reader.GetCommentsFile())
         template.SetObjectValue("PERMISSIONS-LIST", reader.GetIndexFile())
         template.SetObjectValue("USER-TAGS-LIST", reader.GetRootItem())

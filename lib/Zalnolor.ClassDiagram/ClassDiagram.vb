@@ -96,7 +96,10 @@ Public Class ClassDiagram
     ''' </summary>
     Public Sub ExportAsPng(ByVal folder As String)
         Directory.CreateDirectory(folder)
-        _image.Save(Path.Combine(folder, _name & ".png"), ImageFormat.Png)
+        ' Saved through a stream: GDI+ opens a named file itself, past the runtime's path mapping.
+        Using stream As FileStream = File.Create(Path.Combine(folder, _name & ".png"))
+            _image.Save(stream, ImageFormat.Png)
+        End Using
     End Sub
 
     ''' <summary>

@@ -149,4 +149,64 @@ Public Class CompileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AClassDiagramBecomesAnImageWithItsMapInTheDefaultOutputFolder()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "Namespace Shapes" & vbCrLf &
+            "    ''' <summary>An order.</summary>" & vbCrLf &
+            "    ''' <remarks>Overview: $DIAGRAM$Shop.cd$DIAGRAM-END$</remarks>" & vbCrLf &
+            "    Public Class Order" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        Try
+            IO.File.WriteAllText(Path.Combine(Path.GetDirectoryName(FindProject(dte, "VbLib").FullName), "Shop.cd"),
+                "<ClassDiagram><Class Name=""Sample.VbLib.Shapes.Order""><Position X=""0.5"" Y=""0.5"" /></Class></ClassDiagram>")
+            Dim outputPath As String = Nothing
+            Dim pages = Compile(dte, "VbLib", Sub(p)
+                                                  p.allowMacrosInComments = True
+                                                  outputPath = p.ResolvedOutputPath
+                                              End Sub)
+            Assert.Single(Directory.GetFiles(outputPath.Replace("\", "/"), "diagram_Shop_*.png"))
+            Assert.Matches("<img src=""diagram_Shop_\w+\.png"" usemap=""#diagram_Shop_\w+""", pages("Order Class"))
+            Assert.Contains("<area shape=""rect"" coords=""58,58,202,100"" alt=""Sample.VbLib.Shapes.Order""", pages("Order Class"))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FormsOtherSyntaxesUserTagsTypeParametersAndPlatformsShowOnThePages()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "Namespace Model" & vbCrLf &
+            "    ''' <summary>The main form.</summary>" & vbCrLf &
+            "    Public Class MainForm" & vbCrLf &
+            "        Inherits System.Windows.Forms.Form" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "    ''' <summary>An order.</summary>" & vbCrLf &
+            "    Public Class Order" & vbCrLf &
+            "        ''' <summary>Adds a line.</summary>" & vbCrLf &
+            "        ''' <typeparam name=""T"">The line's kind.</typeparam>" & vbCrLf &
+            "        ''' <user1>Checked by QA.</user1>" & vbCrLf &
+            "        Public Sub AddLine(Of T)(ByVal price As Decimal)" & vbCrLf &
+            "        End Sub" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        Try
+            Dim pages = Compile(dte, "VbLib", Sub(p)
+                                                  p.showFormsSeparate = True
+                                                  p.supportedXnaFramework = "4.0"
+                                              End Sub)
+            Assert.Matches("<h2>Forms</h2><table>\s*<tr><td>MainForm</td>", pages("Sample.VbLib.Model Namespace"))
+            Dim addLine As String = pages.First(Function(page) page.Key.StartsWith("Order.AddLine")).Value
+            Assert.Contains("<h3>C++</h3>", addLine)
+            Assert.Contains("<h3>JScript</h3>", addLine)
+            Assert.Contains("<h2>User Field 1</h2>" & vbCrLf & "<p>Checked by QA.</p>", addLine)
+            Assert.DoesNotContain("User Field 2", addLine)
+            Assert.Matches("<h2>Type Parameters</h2>\s*<dl>\s*<dt><i>T</i></dt><dd>The line's kind.</dd>", addLine)
+            Assert.Contains("<h2>XNA Framework</h2>" & vbCrLf & "<p>4.0</p>", addLine)
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
 End Class
