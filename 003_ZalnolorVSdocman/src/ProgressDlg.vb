@@ -227,7 +227,10 @@ Friend Class ProgressDlg
             Me.Activate()
         Catch ex As TypeLoadException
             ' Without user32 (Mono), an active form of this process stands for the foreground one.
-            If Form.ActiveForm IsNot Nothing Then Me.Activate()
+            ' Mono hands the activation back to the disabled main window, so the dialog also stays
+            ' on top while this process is in front.
+            Me.TopMost = Form.ActiveForm IsNot Nothing
+            If Me.TopMost Then Me.Activate()
         Catch ex As Exception
 
         End Try
