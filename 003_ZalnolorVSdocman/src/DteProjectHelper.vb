@@ -261,7 +261,7 @@ Public Class DteProjectHelper
             Dim origPath As String = projectItem.FileNames(0)
 
             Dim origfullpath As String = projectFullPath
-            Dim i As Integer = projectFullPath.LastIndexOf("\"c)
+            Dim i As Integer = projectFullPath.LastIndexOf(IO.Path.DirectorySeparatorChar)
             If i >= 0 Then
                 projectFullPath = projectFullPath.Substring(0, i)
             End If
@@ -285,11 +285,11 @@ Public Class DteProjectHelper
                     vtpFullPath = vtpFullPath & projectItem.Name
                 Else ' parent is in some subfolder aswell
                     ' Recursion climbs the parents until one lies under the project folder. The
-                    ' parent's relative path is cut after its last backslash, and this item's name
+                    ' parent's relative path is cut after its last separator, and this item's name
                     ' is appended.
                     relativePath = GetProjectItemRelativePath(containerprojectitem, origfullpath)
 
-                    i = relativePath.LastIndexOf("\"c)
+                    i = relativePath.LastIndexOf(IO.Path.DirectorySeparatorChar)
 
                     If i >= 0 Then
                         relativePath = relativePath.Substring(0, i + 1)

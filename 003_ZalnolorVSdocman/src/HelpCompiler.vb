@@ -1773,7 +1773,7 @@ Friend Class HelpCompiler
                 ' For a project, the file goes in the project's folder and is named after its
                 ' AssemblyName. For example, "C:\src\App\App.vbproj" with AssemblyName "MyLib"
                 ' gives "C:\src\App\MyLib.xml".
-                lastBackslash = InStrRev(fileName, "\")
+                lastBackslash = InStrRev(fileName, IO.Path.DirectorySeparatorChar)
                 If lastBackslash <> 0 Then fileName = Left(fileName, lastBackslash)
 
                 assemblyName = CStr(project.Properties.Item("AssemblyName").Value)

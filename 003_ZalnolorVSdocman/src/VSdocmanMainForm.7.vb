@@ -693,9 +693,9 @@ Partial Friend Class VSdocmanMainForm
   ''' <param name="fullPath">A string with path and file name.</param>
   ''' <returns>A string with path.</returns>
   Private Function GetParentPath(fullPath As String) As String
-    ' Chr(92) is the backslash. "A\B\c.vb" gives "A\B", and a bare "c.vb" gives an empty string,
+    ' Split at the platform's separator. "A\B\c.vb" gives "A\B", and a bare "c.vb" gives an empty string,
     ' so that file goes at the root.
-    Dim i As Integer = fullPath.LastIndexOf(Chr(92))
+    Dim i As Integer = fullPath.LastIndexOf(IO.Path.DirectorySeparatorChar)
     If i < 0 Then Return String.Empty
     Return fullPath.Substring(0, i)
   End Function
@@ -707,8 +707,8 @@ Partial Friend Class VSdocmanMainForm
   ''' <param name="fullPath">A string with path and filename.</param>
   ''' <returns>A string with filename (without path).</returns>
   Private Function GetFileNamePart(fullPath As String) As String
-    ' "A\B\c.vb" gives "c.vb". With no backslash, the whole string is the name.
-    Dim i As Integer = fullPath.LastIndexOf(Chr(92))
+    ' "A\B\c.vb" gives "c.vb". With no separator, the whole string is the name.
+    Dim i As Integer = fullPath.LastIndexOf(IO.Path.DirectorySeparatorChar)
     If i < 0 Then Return fullPath
     Return fullPath.Substring(i + 1)
   End Function
@@ -723,7 +723,7 @@ Partial Friend Class VSdocmanMainForm
     Dim i As Integer
     ' Each segment is found or created under the previous one, so "A\B" makes or reuses A, then
     ' B inside A.
-    Dim p() As String = folderPath.Split(New Char() {Chr(92)})
+    Dim p() As String = folderPath.Split(New Char() {IO.Path.DirectorySeparatorChar})
     Dim collection As TreeNodeCollection = FilesTree.Nodes
     Dim NewNode As TreeNode = Nothing
     For i = 0 To p.Length - 1

@@ -19,6 +19,13 @@ Public Class CompileTests
     ''' solution in the stand-in.
     ''' </summary>
     Friend Shared Function OpenSample(ParamArray extraVbFiles As String()) As EnvDTE.DTE
+        Return OpenSample(extraVbFiles.Select(Function(text, i) New KeyValuePair(Of String, String)("Extra" & i & ".vb", text)).ToArray())
+    End Function
+
+    ''' <summary>
+    ''' Opens the samples with extra VbLib files, given by their paths in the project.
+    ''' </summary>
+    Friend Shared Function OpenSample(ByVal extraVbFiles As KeyValuePair(Of String, String)()) As EnvDTE.DTE
         Dim work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         For Each file As String In Directory.GetFiles(Samples, "*", SearchOption.AllDirectories)
             Dim target As String = Path.Combine(work, file.Substring(Samples.Length + 1))
@@ -26,9 +33,11 @@ Public Class CompileTests
             IO.File.Copy(file, target)
         Next
         Dim vbproj As String = Path.Combine(work, "VbLib", "VbLib.vbproj")
-        For i As Integer = 0 To extraVbFiles.Length - 1
-            IO.File.WriteAllText(Path.Combine(work, "VbLib", "Extra" & i & ".vb"), extraVbFiles(i))
-            IO.File.WriteAllText(vbproj, IO.File.ReadAllText(vbproj).Replace("<Compile Include=", "<Compile Include=""Extra" & i & ".vb"" /><Compile Include="))
+        For Each extra As KeyValuePair(Of String, String) In extraVbFiles
+            Dim target As String = Path.Combine(work, "VbLib", extra.Key.Replace("\", "/"))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            IO.File.WriteAllText(target, extra.Value)
+            IO.File.WriteAllText(vbproj, IO.File.ReadAllText(vbproj).Replace("<Compile Include=", "<Compile Include=""" & extra.Key & """ /><Compile Include="))
         Next
         Dim dte As EnvDTE.DTE = CType(CreateObject("VisualStudio.DTE"), EnvDTE.DTE)
         dte.Solution.Open(Path.Combine(work, "Sample.sln"))
@@ -204,6 +213,24 @@ Public Class CompileTests
             Assert.DoesNotContain("User Field 2", addLine)
             Assert.Matches("<h2>Type Parameters</h2>\s*<dl>\s*<dt><i>T</i></dt><dd>The line's kind.</dd>", addLine)
             Assert.Contains("<h2>XNA Framework</h2>" & vbCrLf & "<p>4.0</p>", addLine)
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FilesOfOneNameInTwoFoldersGetTheirPagesAndTheXmlDocumentationFileIsNamedByTheAssembly()
+        Dim dte As EnvDTE.DTE = OpenSample({
+            New KeyValuePair(Of String, String)("A\Item.vb", "Namespace Alpha" & vbCrLf & "    ''' <summary>An alpha item.</summary>" & vbCrLf & "    Public Class AlphaItem" & vbCrLf & "    End Class" & vbCrLf & "End Namespace" & vbCrLf),
+            New KeyValuePair(Of String, String)("B\Item.vb", "Namespace Beta" & vbCrLf & "    ''' <summary>A beta item.</summary>" & vbCrLf & "    Public Class BetaItem" & vbCrLf & "    End Class" & vbCrLf & "End Namespace" & vbCrLf)})
+        Try
+            Dim pages = Compile(dte, "VbLib", Sub(p) p.comWriteDescription = True)
+            Assert.Contains("AlphaItem", pages("Sample.VbLib.Alpha Namespace"))
+            Assert.Contains("BetaItem", pages("Sample.VbLib.Beta Namespace"))
+            Assert.True(pages.ContainsKey("BetaItem Class"))
+
+            Dim xml As String = IO.File.ReadAllText(Path.Combine(Path.GetDirectoryName(FindProject(dte, "VbLib").FullName), "Sample.VbLib.xml"))
+            Assert.Matches("<member name=""T:Sample.VbLib.Beta.BetaItem"">\s*<summary>\s*A beta item.</summary>", xml)
         Finally
             dte.Quit()
         End Try

@@ -279,7 +279,8 @@ Public Class MainWindowTests
     Public Sub TheFilesTreeChoosesTheDocumentedFilesAndDeselectAllClearsAFolderInPart()
         OpenMainWindow(Sub(f)
                            ShowPage(f, f.NavTree, "Code Members", "Files")
-                           f.FilesTree.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Circle.vb").Checked = False
+                           Dim shapes As TreeNode = f.FilesTree.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("Shapes"))
+                           shapes.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Circle.vb").Checked = False
                            f.cmdOK.PerformClick()
                        End Sub)
         Assert.Equal({"Geometry.vb"}, StoredProject("VbLib").comCodeFiles.Cast(Of EnvDTE.ProjectItem)().Select(Function(i) i.Name).ToArray())
@@ -287,11 +288,7 @@ Public Class MainWindowTests
         OpenMainWindow(Sub(f)
                            ShowPage(f, f.NavTree, "Code Members", "Files")
                            ' A folder with one of its two files checked is indeterminate and unchecked.
-                           Dim folder As TreeNode = f.FilesTree.Nodes.Add("Shapes")
-                           For Each file As TreeNode In f.FilesTree.Nodes.Cast(Of TreeNode)().Where(Function(n) n IsNot folder).ToList()
-                               file.Remove()
-                               folder.Nodes.Add(file)
-                           Next
+                           Dim folder As TreeNode = f.FilesTree.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("Shapes"))
                            folder.Nodes(0).Checked = True
                            Assert.True(folder.Checked)
                            folder.Nodes(0).Checked = False
