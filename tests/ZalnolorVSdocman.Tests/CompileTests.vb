@@ -236,4 +236,38 @@ Public Class CompileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ThreadSafetyAuthorVersionRevisionPermissionsAndObsoleteShowOnlyWhereGiven()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "''' <summary>A store.</summary>" & vbCrLf &
+            "''' <threadsafety static=""true"" instance=""false"">Lock before use.</threadsafety>" & vbCrLf &
+            "''' <author>Ann Smith</author>" & vbCrLf &
+            "''' <version>2.1</version>" & vbCrLf &
+            "''' <revision>7</revision>" & vbCrLf &
+            "''' <permission cref=""System.Security.PermissionSet"">Full trust.</permission>" & vbCrLf &
+            "Public Class Store" & vbCrLf &
+            "    ''' <summary>Looks an item up.</summary>" & vbCrLf &
+            "    <Obsolete(""Use Find instead."")>" & vbCrLf &
+            "    Public Sub Lookup()" & vbCrLf &
+            "    End Sub" & vbCrLf &
+            "End Class" & vbCrLf)
+        Try
+            Dim pages = Compile(dte, "VbLib", Sub(p) Return)
+            Dim store As String = pages("Store Class")
+            Assert.Matches("<h2>Thread Safety</h2>\s*<p>\s*Static members of this type are safe for multithreaded operations.\s*Instance members of this type are not safe for multithreaded operations.\s*Lock before use.</p>", store)
+            Assert.Matches("<h2>Author</h2>\s*<p>Ann Smith</p>", store)
+            Assert.Matches("<h2>Version</h2>\s*<p>2.1</p>", store)
+            Assert.Matches("<h2>Revision</h2>\s*<p>7</p>", store)
+            Assert.Matches("<h2>Permissions</h2>\s*<ul>\s*<li>Full trust.</li>", store)
+            Assert.Contains("Use Find instead.", pages("Store.Lookup Method"))
+
+            Dim circle As String = pages("Circle Class")
+            For Each heading As String In {"Thread Safety", "Author", "Version", "Revision", "Permissions"}
+                Assert.DoesNotContain("<h2>" & heading & "</h2>", circle)
+            Next
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
 End Class
