@@ -57,16 +57,16 @@ namespace Zalnolor.MsdnLinksResolver
             var tocInfo = helper.GetToc(subTreeId, locale, version);
 
             // Process used links.
-            if (tocInfo.usedLinks != null)
+            if (tocInfo.usedLinks != null && tocInfo.usedLinks.links != null)
             {
-                // usedLinks can be present with a null links array, which would throw here.
+                // usedLinks can be present with a null links array, which is skipped.
                 foreach (var usedLink in tocInfo.usedLinks.links)
                     addLink(usedLink);
             }
 
 
             // Process TOC subtrees recursively.
-            if (tocInfo.toc != null)
+            if (tocInfo.toc != null && tocInfo.toc.Children != null)
             {
                 // Depth follows the TOC; every subtree costs one web service call.
                 foreach (var tocItem in tocInfo.toc.Children)
