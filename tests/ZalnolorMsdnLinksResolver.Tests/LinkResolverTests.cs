@@ -50,6 +50,9 @@ namespace Zalnolor.MsdnLinksResolver.Tests
             Assert.Equal(new[] { "n:demo=a1=demo", "t:demo.widget=a2=demo.widget",
                 "m:demo.widget.spin(system.int32)=a3=demo.widget.spin", "p:demo.widget.size=a4=Demo.Widget.Size" }, all);
             Assert.Equal(new[] { "p:demo.widget.size=a4" }, File.ReadAllLines(Path.Combine(AppPath, "MsdnLinks.txt")));
+
+            // A subtree without topics has a links document with no link elements.
+            Assert.Empty(Resolve(""));
         }
 
         [Fact]
