@@ -1,4 +1,0 @@
-Partial Class VSdocmanMainForm
-    Inherits System.Windows.Forms.Form
-
-End Class
