@@ -50,15 +50,15 @@ namespace Zalnolor.MsdnLinksResolver
                 // assetid can be in form "namespace:apiname" or "namespace:apiname(1,2)"
                 // the apiname is send as a contentalias of the topic wich represents the assetid topic
                 // so the check is if the assetid and contentalias are equal
-                int colon;
+                int pos;
                 // assetid must not be null here; a link without one would throw on IndexOf.
                 string tmp = assetid;
-                colon = tmp.IndexOf(":");
-                if (colon >= 0)
-                    tmp = tmp.Substring(colon + 1);
-                colon = tmp.IndexOf("(");
-                if (colon >= 0)
-                    tmp = tmp.Substring(0, colon);
+                pos = tmp.IndexOf(":");
+                if (pos >= 0)
+                    tmp = tmp.Substring(pos + 1);
+                pos = tmp.IndexOf("(");
+                if (pos >= 0)
+                    tmp = tmp.Substring(0, pos);
                 // Ordinal, case-sensitive compare; assetid is lowercased when added, so an alias
                 // with capitals never matches.
                 return (contentalias == tmp);

@@ -162,7 +162,7 @@ namespace Zalnolor.MsdnLinksResolver
                 var swLinks = System.IO.File.CreateText(linksFilePath);
                 var swLinksLib = System.IO.File.CreateText(linksFilePathLib);
                 // Counts links written to the first file, meaning those whose alias check failed.
-                int ignored = 0;
+                int badAliasCount = 0;
                 // Write all links.
                 foreach (var link in allLinksByAssetId)
                 {
@@ -173,7 +173,7 @@ namespace Zalnolor.MsdnLinksResolver
                     {
                         //  Log only 'bad' links.
                         swLinks.WriteLine(l.assetid + "=" + l.contentid);
-                        ignored += 1;
+                        badAliasCount += 1;
                     }
                     // All links.
                     swLinksLib.WriteLine(l.assetid + "=" + l.contentid + "=" + l.contentalias);
@@ -190,7 +190,7 @@ namespace Zalnolor.MsdnLinksResolver
                 if (System.IO.File.Exists(linksFileBackupLib))
                     System.IO.File.Delete(linksFileBackupLib);
                 // Reached only on success; a failure prints the exception instead.
-                Console.WriteLine("API topics without correct alias: " + ignored);
+                Console.WriteLine("API topics without correct alias: " + badAliasCount);
             }
             catch (Exception ex)
             {

@@ -113,8 +113,7 @@ namespace Zalnolor.MsdnLinksResolver
                 XmlNodeReader r = new XmlNodeReader(linksElement);
                 links = (Links)LinksSerializer.Deserialize(r);
             }
-            TocInfo info = new TocInfo(toc, links);
-            return info;
+            return new TocInfo(toc, links);
         }
 
         /// <summary>
@@ -249,7 +248,7 @@ namespace Zalnolor.MsdnLinksResolver
             // Detail can be null for a fault without detail, which would throw below.
             XmlNode detailNode = e.Detail;
             string eventId = null;
-            string packageName = null;
+            string helpLink = null;
             string errorMessage = null;
             string source = null;
             // Check for namespace and local name of the <Detail/> element to see if it's an MTPS exception
@@ -264,7 +263,7 @@ namespace Zalnolor.MsdnLinksResolver
                 {
                     XmlNode helpLinkNode = detailNode.SelectSingleNode("mtps:helpLink", namespaceManager);
                     if (helpLinkNode != null)
-                        packageName = helpLinkNode.InnerText;
+                        helpLink = helpLinkNode.InnerText;
                     XmlNode eventIdNode = detailNode.SelectSingleNode("mtps:eventId", namespaceManager);
                     if (eventIdNode != null)
                         eventId = eventIdNode.InnerText;
@@ -283,8 +282,8 @@ namespace Zalnolor.MsdnLinksResolver
                 errorMessage += "\nNo event ID was reported.";
             if ((source != null) && (source.Length > 0))
                 errorMessage += "\nThe source was " + source;
-            if ((packageName != null) && (packageName.Length > 0))
-                errorMessage += "\nFor more infomation, see " + packageName;
+            if ((helpLink != null) && (helpLink.Length > 0))
+                errorMessage += "\nFor more infomation, see " + helpLink;
             // The original fault is kept as the inner exception.
             return new MtpsClientException(errorMessage, e);
         }
