@@ -260,13 +260,13 @@ Public Class Installer
     Private Sub removeVBdocmanCommands(ByVal dteObject As Object)
         Try
             ' Find VBdocman commands and remove them.
-            Dim cmdCol As New Collection
+            Dim commandNames As New Collection
             ' Names are copied out first, because deleting commands while enumerating
             ' dteObject.Commands would change the collection being enumerated.
-            For Each commandBarObj As Object In dteObject.Commands
-                cmdCol.Add(commandBarObj.Name)
+            For Each commandObj As Object In dteObject.Commands
+                commandNames.Add(commandObj.Name)
             Next
-            For Each cmdstr As String In cmdCol
+            For Each cmdstr As String In commandNames
                 Try
                     ' The prefix is the add-in's name from ResetAddinInIde plus a dot. Each
                     ' deletion has its own Try, so one failure doesn't stop the rest.
@@ -442,9 +442,9 @@ Friend Class RegistryOperation
             ' returned.
             Dim lpData As New System.Text.StringBuilder(1024)
             Dim length As Int32 = lpData.Capacity
-            Dim reference As UInt32
+            Dim valueType As UInt32
             Dim result As Int32
-            result = RegQueryValueEx(hkResult, ValueName, 0, reference, lpData, length)
+            result = RegQueryValueEx(hkResult, ValueName, 0, valueType, lpData, length)
             If (result = 0) Then
                 Dim data As String = lpData.ToString
                 RegCloseKey(hkResult)
