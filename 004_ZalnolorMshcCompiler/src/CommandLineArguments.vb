@@ -112,7 +112,7 @@ Friend Class CommandLineArguments
                ' If a parameter that needs a value is the last argument, "" is returned, the
                ' same as when it is absent.
                If i < args.Length - 1 Then 'if argument value exists
-                  value = CType(args(i + 1), String)
+                  value = args(i + 1)
                   args(i + 1) = " * " + args(i + 1)
                End If
             Else 'if it has no value, set dummy non-empty value
@@ -130,7 +130,6 @@ Friend Class CommandLineArguments
       ' A fresh clone on every call leaves original_args unmarked, so repeated checks give the
       ' same answer.
       Dim tmp_args() As String = CType(original_args.Clone, String())
-      Dim result As String = getArgValue(tmp_args, argName, False)
-      Return (result.Length > 0)
+      Return getArgValue(tmp_args, argName, False).Length > 0
    End Function
 End Class

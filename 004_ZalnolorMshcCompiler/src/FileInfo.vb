@@ -54,13 +54,13 @@ Friend Class FileInfo
 
       ' On any exception the result stays the unchanged full path.
       Try
-         Dim absolutePathInUri, relativePath As System.Uri
+         Dim absolutePathInUri, baseUri As System.Uri
          absolutePathInUri = New System.Uri(absoluteFilePath)
          ' The trailing backslash makes the Uri a directory; without it "C:\doc" would be
          ' resolved from C:\ and the result would start with "doc/".
          If Not basePath.EndsWith("\") Then basePath += "\"
-         relativePath = New System.Uri(basePath)
-         result = relativePath.MakeRelativeUri(absolutePathInUri).ToString()
+         baseUri = New System.Uri(basePath)
+         result = baseUri.MakeRelativeUri(absolutePathInUri).ToString()
 
          ' MakeRelativeUri uses forward slashes, so they are turned back into backslashes.
          If basePath.Contains("\") Then result = result.Replace("/", "\")
