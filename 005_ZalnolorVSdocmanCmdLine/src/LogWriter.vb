@@ -78,8 +78,7 @@ Public Class LogWriter
     Private Sub checkLogFile()
 
         Try
-            Dim txt As String = Me.sr.ReadToEnd
-            Console.Write(txt)
+            Console.Write(Me.sr.ReadToEnd)
         Catch ex As Exception
         End Try
 

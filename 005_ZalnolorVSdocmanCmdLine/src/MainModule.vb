@@ -111,19 +111,19 @@ Module MainModule
             'When user doesn't specify the VS version, just tell what is current version
             If arguments.vsVersion = vsVersions.latest Then
                 Console.Write("INFO: /vs was not specified. Using the latest installed ")
-                Console.Write("version which is " & getPrettyVsName(CType(objDTE, _DTE).Version))
-                Console.WriteLine(" (" & CType(objDTE, _DTE).Name & " " & CType(objDTE, _DTE).Version & ").")
+                Console.Write("version which is " & getPrettyVsName(objDTE.Version))
+                Console.WriteLine(" (" & objDTE.Name & " " & objDTE.Version & ").")
             End If
 
             ' A failure here is ignored. If the add-in did not load, the missing connector global
             ' below reports it.
             Try
-                CType(objDTE, _DTE).ExecuteCommand("VSdocman.OpenVSdocman", "")
+                objDTE.ExecuteCommand("VSdocman.OpenVSdocman", "")
             Catch ex As Exception
             End Try
 
             ' Call IDE procedures
-            Dim vsdocmanConnectObj As Object = CType(objDTE, _DTE).Globals.VariableValue("VSdocmanConnector")
+            Dim vsdocmanConnectObj As Object = objDTE.Globals.VariableValue("VSdocmanConnector")
             Dim logWriter As New LogWriter()
 
             ' Thrown as a general exception, so the outer handler closes the IDE and returns
@@ -137,7 +137,7 @@ Module MainModule
             logWriter.startLogging()
 
             ' Keeps the IDE from showing dialogs that would block an unattended run.
-            CType(objDTE, _DTE).SuppressUI = True
+            objDTE.SuppressUI = True
 
             Select Case arguments.operation
 
@@ -286,16 +286,16 @@ Module MainModule
     End Function
 
     Private Sub showHelp()
-        Dim title As String = Environment.GetCommandLineArgs()(0)
-        title = System.IO.Path.GetFileName(title)
+        Dim exeName As String = Environment.GetCommandLineArgs()(0)
+        exeName = System.IO.Path.GetFileName(exeName)
         ' Spaces as wide as the program name, so the continuation lines of the usage text line up
         ' under the first line.
-        Dim emptyName As String = New String(" "c, title.Length)
+        Dim emptyName As String = New String(" "c, exeName.Length)
 
         Console.WriteLine("VSdocman command line compiler - without any GUI")
         Console.WriteLine("")
         Console.WriteLine("Usage:")
-        Console.WriteLine(title & " [/?] [/vs 2005 | 2008 | 2010 | 2012 | 2013 | 2015] [/operation  compileProject |")
+        Console.WriteLine(exeName & " [/?] [/vs 2005 | 2008 | 2010 | 2012 | 2013 | 2015] [/operation  compileProject |")
         Console.WriteLine(emptyName & " compileSolution | compileSolutionToSingle]")
         Console.WriteLine(emptyName & " [/profile ""PROFILE_NAME""]")
         Console.WriteLine(emptyName & " ""PROJECT_OR_SOLUTION""")

@@ -37,8 +37,7 @@ Class ProcessEx
         Try
             Using searcher As New ManagementObjectSearcher( _
             "SELECT * FROM Win32_Process WHERE ProcessId = " & proc.Id)
-                Dim retObjectCollection As ManagementObjectCollection = searcher.Get()
-                For Each retObject As ManagementObject In retObjectCollection
+                For Each retObject As ManagementObject In searcher.Get()
                     m_CommandLine = CType(retObject("CommandLine"), String)
                     ' WMI returns ParentProcessId as a boxed UInteger, so the DirectCast to
                     ' UInteger has to come before the conversion to Integer.

@@ -4,15 +4,15 @@
 Public Class VisualStudioNotFoundException
     Inherits ApplicationException
 
-    Private version As String
+    Private ideName As String
     Private additionalInfo As String = Nothing
 
-    Public Sub New(ByVal vsVersion As String)
-        version = vsVersion
+    Public Sub New(ByVal name As String)
+        ideName = name
     End Sub
 
-    Public Sub New(ByVal vsVersion As String, ByVal additionalInformation As String)
-        version = vsVersion
+    Public Sub New(ByVal name As String, ByVal additionalInformation As String)
+        ideName = name
         additionalInfo = additionalInformation
     End Sub
 
@@ -20,7 +20,7 @@ Public Class VisualStudioNotFoundException
         Get
             Dim returnValue As String
 
-            returnValue = "The " & version & " couldn't be found or started."
+            returnValue = "The " & ideName & " couldn't be found or started."
 
             If additionalInfo Is Nothing = False Then
                 returnValue &= vbCrLf & additionalInfo
