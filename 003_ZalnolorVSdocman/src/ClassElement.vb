@@ -633,9 +633,9 @@ Friend Class ClassElement
     Return cmc
   End Function
 
-  Friend Overrides Function CreateResult(ByVal interf As IProjectDocumentation) As GenerationOptions
+  Friend Overrides Function GetThreadSafety(ByVal interf As IProjectDocumentation) As GenerationOptions
 
-    Return interf.GetOptions()
+    Return interf.GetThreadSafety()
 
   End Function
 

@@ -187,12 +187,12 @@ Friend MustInherit Class CodeMember2
                     Me._commentText = String.Empty
                 Else
                     Dim reader As IProjectDocumentation = Me.CreateCommentReader
-                    ' The reader's GetProjectName, GetVersion and GetAuthor results fill the
+                    ' The reader's GetOverloadsSummary, GetOverloadsRemarks and GetOverloadsExample results fill the
                     ' comment text, the remarks and the returns. All three are filled in one
                     ' read, which Remarks and Returns depend on.
-                    Me._commentText = reader.GetProjectName
-                    Me._remarks = reader.GetVersion
-                    Me._returns = reader.GetAuthor
+                    Me._commentText = reader.GetOverloadsSummary
+                    Me._remarks = reader.GetOverloadsRemarks
+                    Me._returns = reader.GetOverloadsExample
 
                     ' _commentText is already non-Nothing at this point, so the search below
                     ' cannot pick this member again. That ends the chain of recursive reads
@@ -1022,8 +1022,8 @@ Friend MustInherit Class CodeMember2
         Return "<doc>" & comm & "</doc>"
     End Function
 
-    Friend Overridable Function CreateResult(ByVal reader As IProjectDocumentation) As GenerationOptions
-        Return New GenerationOptions() With {.SkipEmpty = False, .IncludeHidden = False, .UseFolders = False, .OutputPath = String.Empty}
+    Friend Overridable Function GetThreadSafety(ByVal reader As IProjectDocumentation) As GenerationOptions
+        Return New GenerationOptions() With {.IsDefined = False, .IsStatic = False, .IsInstance = False, .CustomText = String.Empty}
     End Function
 
     '''<summary>
@@ -1042,9 +1042,9 @@ Friend MustInherit Class CodeMember2
                 If reader Is Nothing Then
                     reader = Me.CreateCommentReader
                 End If
-                ' GetOutputFolder is the reader call that supplies the summary text. A Nothing
+                ' GetSummary is the reader call that supplies the summary text. A Nothing
                 ' result is stored as an empty string, so the value is cached either way.
-                str = reader.GetOutputFolder
+                str = reader.GetSummary
                 If str Is Nothing Then
                     str = String.Empty
                 End If
@@ -1065,10 +1065,10 @@ Friend MustInherit Class CodeMember2
                 links = New EntryCollection
                 If reader Is Nothing Then
                     reader = Me.CreateCommentReader
-                    reader.Project = Me.CommentLines
-                    reader.Profile = Me
+                    reader.CommentLines = Me.CommentLines
+                    reader.Member = Me
                 End If
-                links = reader.GetStylesheet
+                links = reader.GetTypeParams
                 If links Is Nothing Then
                     links = New EntryCollection
                 End If
@@ -1093,7 +1093,7 @@ Friend MustInherit Class CodeMember2
                 If reader Is Nothing Then
                     reader = Me.CreateCommentReader
                 End If
-                links = reader.GetTemplateFile
+                links = reader.GetParams
                 If links Is Nothing Then
                     links = New EntryCollection
                 End If
@@ -1121,8 +1121,8 @@ Friend MustInherit Class CodeMember2
         End If
         ' The reader is bound to the current CommentLines list, so CommentLines has to be
         ' filled before the reader is created.
-        reader.Project = Me.CommentLines
-        reader.Profile = Me
+        reader.CommentLines = Me.CommentLines
+        reader.Member = Me
 
         Return reader
     End Function
@@ -1636,8 +1636,8 @@ Friend MustInherit Class CodeMember2
             If (Me.CommentFormat = OutputFormat.Chm) Then
                 reader.IsEnabled = True
             End If
-            reader.Project = Me.CommentLines
-            reader.Profile = Me
+            reader.CommentLines = Me.CommentLines
+            reader.Member = Me
             ' Entries are separated with vbCr only, and a section is written only when its
             ' text is not blank.
             builder = New Text.StringBuilder("    <member name=""")
@@ -1663,7 +1663,7 @@ Friend MustInherit Class CodeMember2
                 builder.Append("</summary>")
                 builder.Append(vbCr)
             End If
-            text = reader.GetSolutionName
+            text = reader.GetRemarks
             If text.Trim.Length > 0 Then
                 builder.Append("      <remarks>")
                 builder.Append(vbCr)
@@ -1671,7 +1671,7 @@ Friend MustInherit Class CodeMember2
                 builder.Append("</remarks>")
                 builder.Append(vbCr)
             End If
-            text = reader.GetCompany
+            text = reader.GetReturns
             If text.Trim.Length > 0 Then
                 ' Property members write the third text as <value>; every other member writes
                 ' it as <returns>.
@@ -1689,7 +1689,7 @@ Friend MustInherit Class CodeMember2
                     builder.Append(vbCr)
                 End If
             End If
-            links = reader.GetDocumentRoot
+            links = reader.GetSeeAlso
             For Each link As DocReference In links
                 builder.Append("      <seealso cref=""")
                 Try
@@ -1725,7 +1725,7 @@ Friend MustInherit Class CodeMember2
                 builder.Append("</param>")
                 builder.Append(vbCr)
             Next
-            links = reader.GetCommentsFile
+            links = reader.GetExceptions
             For Each link As DocReference In links
                 builder.Append("      <exception cref=""")
                 Try
@@ -2630,23 +2630,23 @@ Friend MustInherit Class CodeMember2
         template.SetValue("MEMBER-OBSOLETE", Me.ObsoleteMessage)
         template.SetValue("MEMBER-FLAGS-ATTRIBUTE", Me.FlagsAttributeValue)
         template.SetValue("MEMBER-DESCRIPTION", summary)
-        template.SetValue("MEMBER-REMARKS", reader.GetSolutionName())
-        template.SetValue("MEMBER-EXAMPLE", reader.GetTitle())
-        template.SetValue("MEMBER-RETURN", reader.GetCompany())
-        template.SetValue("MEMBER-VERSION", reader.GetHeader())
-        template.SetValue("MEMBER-AUTHOR", reader.GetCopyright())
-        template.SetValue("MEMBER-REVISION", reader.GetFooter())
-        Dim threadSafety As GenerationOptions = Me.CreateResult(reader)
-        template.SetValue("MEMBER-THREADSAFETY-DEFINED", If(threadSafety.SkipEmpty, "y", ""))
-        template.SetValue("MEMBER-THREADSAFETY-STATIC", If(threadSafety.IncludeHidden, "y", ""))
-        template.SetValue("MEMBER-THREADSAFETY-INSTANCE", If(threadSafety.UseFolders, "y", ""))
-        template.SetValue("MEMBER-THREADSAFETY-CUSTOM", threadSafety.OutputPath)
+        template.SetValue("MEMBER-REMARKS", reader.GetRemarks())
+        template.SetValue("MEMBER-EXAMPLE", reader.GetExample())
+        template.SetValue("MEMBER-RETURN", reader.GetReturns())
+        template.SetValue("MEMBER-VERSION", reader.GetVersion())
+        template.SetValue("MEMBER-AUTHOR", reader.GetAuthor())
+        template.SetValue("MEMBER-REVISION", reader.GetRevision())
+        Dim threadSafety As GenerationOptions = Me.GetThreadSafety(reader)
+        template.SetValue("MEMBER-THREADSAFETY-DEFINED", If(threadSafety.IsDefined, "y", ""))
+        template.SetValue("MEMBER-THREADSAFETY-STATIC", If(threadSafety.IsStatic, "y", ""))
+        template.SetValue("MEMBER-THREADSAFETY-INSTANCE", If(threadSafety.IsInstance, "y", ""))
+        template.SetValue("MEMBER-THREADSAFETY-CUSTOM", threadSafety.CustomText)
         template.SetObjectValue("PARAM-LIST", Me.GetParameterLinks(reader))
-        template.SetObjectValue("TYPE-PARAM-LIST", reader.GetStylesheet())
-        template.SetObjectValue("EXCEPTIONS-LIST", reader.GetCommentsFile())
-        template.SetObjectValue("PERMISSIONS-LIST", reader.GetIndexFile())
-        template.SetObjectValue("USER-TAGS-LIST", reader.GetRootItem())
-        template.SetObjectValue("SEE-LINK-LIST", reader.GetDocumentRoot())
+        template.SetObjectValue("TYPE-PARAM-LIST", reader.GetTypeParams())
+        template.SetObjectValue("EXCEPTIONS-LIST", reader.GetExceptions())
+        template.SetObjectValue("PERMISSIONS-LIST", reader.GetPermissions())
+        template.SetObjectValue("USER-TAGS-LIST", reader.GetUserTags())
+        template.SetObjectValue("SEE-LINK-LIST", reader.GetSeeAlso())
         template.SetObjectValue("IMPLEMENTS-LINK-LIST", Me.GetImplements())
         Dim area As CommentRepository = Me.Repository
         template.SetObjectValue("NAMESPACES-LINK-LIST", area.GetNamespaceChildren(Me))

@@ -2350,7 +2350,7 @@ Friend Class CommentRepository
             Else
                 Dim cc As String
                 Dim cci As IProjectDocumentation = _codeElement.CreateCommentReader()
-                cc = cci.GetDescription().Trim()
+                cc = cci.GetCompileWhen().Trim()
                 ' The pending comment is cleared after the description has been read.
                 _codeElement.PendingComment = Nothing
                 If cc.Length <> 0 Then

@@ -19,19 +19,19 @@ Partial Friend Class CommentTagReader
             _boolXmlEncoding = Value
         End Set
     End Property
-    Dim _mobjCFragment As LineList
+    Dim _commentLines As LineList
     ''' <summary>
     ''' The readers below index these lines from 1 to Count.
     ''' </summary>
-    Public Property Project() As LineList Implements IProjectDocumentation.Project
+    Public Property CommentLines() As LineList Implements IProjectDocumentation.CommentLines
         Get
-            Return _mobjCFragment
+            Return _commentLines
         End Get
         Set(ByVal Value As LineList)
 
             Try
                 ' Joining, protecting, optional encoding and re-splitting all happen at
-                ' assignment. IsEnabled must therefore be set before Project, and changing it
+                ' assignment. IsEnabled must therefore be set before CommentLines, and changing it
                 ' later does not re-encode the stored lines.
                 Dim strComment As New StringBuilder(ProtectCodeBlocks(Value.Join(vbCr)))
                 If IsEnabled Then
@@ -56,20 +56,20 @@ Partial Friend Class CommentTagReader
 
                 End If
 
-                _mobjCFragment = SplitLines(strComment.ToString)
+                _commentLines = SplitLines(strComment.ToString)
             Catch
-                _mobjCFragment = New LineList
+                _commentLines = New LineList
             End Try
 
         End Set
     End Property
-    Dim _mobjParentElement As CodeMember2
-    Public Property Profile() As CodeMember2 Implements IProjectDocumentation.Profile
+    Dim _member As CodeMember2
+    Public Property Member() As CodeMember2 Implements IProjectDocumentation.Member
         Get
-            Return _mobjParentElement
+            Return _member
         End Get
         Set(ByVal Value As CodeMember2)
-            _mobjParentElement = Value
+            _member = Value
         End Set
     End Property
     Sub New(ByVal profileSettings As Settings.ProjectProfile, ByVal userPreferences As Settings.Preferences, _
@@ -79,7 +79,7 @@ Partial Friend Class CommentTagReader
         _mobjRepository = sourceRepository
     End Sub
     ''' <summary>
-    ''' Splits on vbCr only, matching the join done in the Project setter.
+    ''' Splits on vbCr only, matching the join done in the CommentLines setter.
     ''' </summary>
     Private Function SplitLines(ByVal text As String) As LineList
         Dim result As New LineList
@@ -258,9 +258,9 @@ Partial Friend Class CommentTagReader
         End Try
 
     End Function
-    Friend Function GetDocumentRoot() As EntryCollection Implements IProjectDocumentation.GetDocumentRoot
+    Friend Function GetSeeAlso() As EntryCollection Implements IProjectDocumentation.GetSeeAlso
         Dim result As New EntryCollection
-        For Each line As String In Project
+        For Each line As String In CommentLines
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -294,12 +294,12 @@ Partial Friend Class CommentTagReader
 
         Return result
     End Function
-    Public Function GetCommentsFile() As EntryCollection Implements IProjectDocumentation.GetCommentsFile
+    Public Function GetExceptions() As EntryCollection Implements IProjectDocumentation.GetExceptions
         Dim result As New EntryCollection
         Try
             'cycle thru stream
-            For i As Integer = 1 To Project.Count
-                Dim line As String = Project(i)
+            For i As Integer = 1 To CommentLines.Count
+                Dim line As String = CommentLines(i)
                 line = Trim(line)
                 line = StringHelper.TrimLeadingBlanks(line)
                 If line.StartsWith("@exception") Then
@@ -324,8 +324,8 @@ Partial Friend Class CommentTagReader
                     ' FormatContinuationLine. The loop stops on the next tag line. Stepping i back
                     ' afterwards lets the outer For reach that line instead of skipping it.
                     i += 1
-                    Do While (i <= Project.Count)
-                        line = Project(i)
+                    Do While (i <= CommentLines.Count)
+                        line = CommentLines(i)
                         If IsTagLine(line) Then Exit Do
                         line = FormatContinuationLine(line)
                         refDrThrowExcp.Label = refDrThrowExcp.Label + vbCr + line
@@ -347,7 +347,7 @@ Partial Friend Class CommentTagReader
 
         Return result
     End Function
-    Public Function GetIndexFile() As EntryCollection Implements IProjectDocumentation.GetIndexFile
+    Public Function GetPermissions() As EntryCollection Implements IProjectDocumentation.GetPermissions
 
         Return New EntryCollection() 'we don't support any equivalent tag in VB.NET
 
@@ -357,11 +357,11 @@ Partial Friend Class CommentTagReader
         Return New Zalnolor.CommentEditor.IncludeInfoCollection
 
     End Function
-    Friend Function GetStylesheet() As EntryCollection Implements IProjectDocumentation.GetStylesheet
+    Friend Function GetTypeParams() As EntryCollection Implements IProjectDocumentation.GetTypeParams
         Dim result As New EntryCollection
         Try
-            For i As Integer = 1 To Project.Count
-                Dim line As String = Project(i)
+            For i As Integer = 1 To CommentLines.Count
+                Dim line As String = CommentLines(i)
                 line = Trim(line)
                 line = StringHelper.TrimLeadingBlanks(line)
                 If line.StartsWith("@typeparam") Then
@@ -380,8 +380,8 @@ Partial Friend Class CommentTagReader
                     End If
 
                     i += 1
-                    Do While i <= Project.Count
-                        line = Project(i)
+                    Do While i <= CommentLines.Count
+                        line = CommentLines(i)
                         If Me.IsTagLine(line) Then
                             Exit Do
                         End If
@@ -398,7 +398,7 @@ Partial Friend Class CommentTagReader
         End Try
 
         Try
-            Dim typeParams As TypeParamCollection = Me.Profile.GetTypeParamCollection
+            Dim typeParams As TypeParamCollection = Me.Member.GetTypeParamCollection
             If typeParams.Count > 0 Then
                 'typeParams to EntryCollection
                 Dim resultTypeParams As New EntryCollection
@@ -427,12 +427,12 @@ Partial Friend Class CommentTagReader
             Return New EntryCollection
         End Try
     End Function
-    Friend Function GetTemplateFile() As EntryCollection Implements IProjectDocumentation.GetTemplateFile
+    Friend Function GetParams() As EntryCollection Implements IProjectDocumentation.GetParams
         Dim result As New EntryCollection
         Try
             'cycle thru stream
-            For i As Integer = 1 To Project.Count
-                Dim line As String = Project(i)
+            For i As Integer = 1 To CommentLines.Count
+                Dim line As String = CommentLines(i)
                 line = Trim(line)
                 line = StringHelper.TrimLeadingBlanks(line)
                 If (line.StartsWith("@param")) Then
@@ -452,8 +452,8 @@ Partial Friend Class CommentTagReader
 
                     i += 1
                     'scan next lines
-                    Do While (i <= Project.Count)
-                        line = Project(i)
+                    Do While (i <= CommentLines.Count)
+                        line = CommentLines(i)
                         If IsTagLine(line) Then Exit Do
                         line = FormatContinuationLine(line)
                         refDrParam.Label = refDrParam.Label + vbCr + line
@@ -472,8 +472,8 @@ Partial Friend Class CommentTagReader
         Try
             'If object is of "method-like" type then create new DR collection
             'with ParamArray parameters prepared for XML output
-            If TypeOf Profile Is MethodMember Or TypeOf Profile Is PropertyDocumenter Or TypeOf Profile Is EventMember Or TypeOf Profile Is MethodDocumentation Or TypeOf _
-             Profile Is DelegateMember Then
+            If TypeOf Member Is MethodMember Or TypeOf Member Is PropertyDocumenter Or TypeOf Member Is EventMember Or TypeOf Member Is MethodDocumentation Or TypeOf _
+             Member Is DelegateMember Then
 
                 Dim drResult As New EntryCollection
 
@@ -483,14 +483,14 @@ Partial Friend Class CommentTagReader
                 Dim boolParamListIsOptional As Boolean = False
                 'find out whether this is an overload with strict param list
                 '(if one of params is optional, all params should be optional)
-                For Each methodParam As ParamInfo In Profile.GetParamCollection
+                For Each methodParam As ParamInfo In Member.GetParamCollection
                     If methodParam.IsOptional Then
                         boolParamListIsOptional = True
                         Exit For
                     End If
                 Next
 
-                For Each methodParam As ParamInfo In Profile.GetParamCollection
+                For Each methodParam As ParamInfo In Member.GetParamCollection
 
                     Dim refDrParam As New DocReference(Repository)
                     refDrParam.ParameterName = methodParam.Name
@@ -673,7 +673,7 @@ Partial Friend Class CommentTagReader
             Return False
         End If
     End Function
-    Friend Function GetItemList() As List(Of EntryCollection) Implements IProjectDocumentation.GetItemList
+    Friend Function GetSettingsLists() As List(Of EntryCollection) Implements IProjectDocumentation.GetSettingsLists
 
         Dim strPropName As String = String.Empty
         Dim strEventName As String = String.Empty
@@ -687,8 +687,8 @@ Partial Friend Class CommentTagReader
         drsResult.Add(eventDrCollection)
         drsResult.Add(methodDrCollection)
 
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -728,8 +728,8 @@ Partial Friend Class CommentTagReader
                 End If
 
                 i += 1
-                Do While i <= Project.Count
-                    line = Project(i)
+                Do While i <= CommentLines.Count
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     refDrObject.Label = refDrObject.Label + vbCr + line
@@ -769,10 +769,10 @@ Partial Friend Class CommentTagReader
     ''' FormatFirstLine; the rest go through FormatContinuationLine. Lines are joined with vbCr and the
     ''' trailing vbCr is dropped.
     ''' </summary>
-    Friend Function GetOutputFolder() As String Implements IProjectDocumentation.GetOutputFolder
+    Friend Function GetSummary() As String Implements IProjectDocumentation.GetSummary
         Dim boolFirstRecord As Boolean = True
         Dim strResult As String = String.Empty
-        For Each line As String In Project
+        For Each line As String In CommentLines
             If (IsTagLine(line)) Then Exit For
             If boolFirstRecord Then
                 line = FormatFirstLine(line)
@@ -788,18 +788,18 @@ Partial Friend Class CommentTagReader
 
         Return strResult
     End Function
-    Friend Function GetProjectName() As String Implements IProjectDocumentation.GetProjectName
+    Friend Function GetOverloadsSummary() As String Implements IProjectDocumentation.GetOverloadsSummary
 
         Return String.Empty 'VB.NET comments doesn't have ID of referenced element.
         'Pls note that this is different from C# comments, which has "cref" attribute
         'usually on the same line as the comment keyword itself.
 
     End Function
-    Friend Function GetTitle() As String Implements IProjectDocumentation.GetTitle
+    Friend Function GetExample() As String Implements IProjectDocumentation.GetExample
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -811,8 +811,8 @@ Partial Friend Class CommentTagReader
                 Dim strExampleDescr As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strExampleDescr = strExampleDescr + vbCr + line
@@ -828,17 +828,17 @@ Partial Friend Class CommentTagReader
         Return strResult
     End Function
 
-    Friend Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
+    Friend Function GetOverloadsExample() As String Implements IProjectDocumentation.GetOverloadsExample
 
         Return String.Empty 'VB doesn't support "example" tag
 
     End Function
 
-    Friend Function GetSolutionName() As String Implements IProjectDocumentation.GetSolutionName
+    Friend Function GetRemarks() As String Implements IProjectDocumentation.GetRemarks
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -850,8 +850,8 @@ Partial Friend Class CommentTagReader
                 Dim strRemDescr As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strRemDescr = strRemDescr + vbCr + line
@@ -867,16 +867,16 @@ Partial Friend Class CommentTagReader
         Return strResult
     End Function
 
-    Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
+    Friend Function GetOverloadsRemarks() As String Implements IProjectDocumentation.GetOverloadsRemarks
 
         Return String.Empty 'supported by Summary-object id ("summary = description" on the same comment stream line)
 
     End Function
-    Friend Function GetCompany() As String Implements IProjectDocumentation.GetCompany
+    Friend Function GetReturns() As String Implements IProjectDocumentation.GetReturns
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -888,8 +888,8 @@ Partial Friend Class CommentTagReader
                 Dim strReturnDescr As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strReturnDescr = strReturnDescr + vbCr + line
@@ -906,19 +906,19 @@ Partial Friend Class CommentTagReader
     End Function
 
     ''' <summary>
-    ''' Same text as GetCompany.
+    ''' Same text as GetReturns.
     ''' </summary>
-    Friend Function GetFileExtension() As String Implements IProjectDocumentation.GetFileExtension
+    Friend Function GetValue() As String Implements IProjectDocumentation.GetValue
 
-        Return GetCompany()
+        Return GetReturns()
 
     End Function
 
-    Friend Function GetCopyright() As String Implements IProjectDocumentation.GetCopyright
+    Friend Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -930,8 +930,8 @@ Partial Friend Class CommentTagReader
                 Dim strResultTmp As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strResultTmp = strResultTmp + vbCr + line
@@ -946,11 +946,11 @@ Partial Friend Class CommentTagReader
 
         Return strResult
     End Function
-    Friend Function GetFooter() As String Implements IProjectDocumentation.GetFooter
+    Friend Function GetRevision() As String Implements IProjectDocumentation.GetRevision
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -962,8 +962,8 @@ Partial Friend Class CommentTagReader
                 Dim strResultTmp As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strResultTmp = strResultTmp + vbCr + line
@@ -979,11 +979,11 @@ Partial Friend Class CommentTagReader
         Return strResult
     End Function
 
-    Friend Function GetHeader() As String Implements IProjectDocumentation.GetHeader
+    Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
         'cycle thru stream
         Dim strResult As String = String.Empty
-        For i As Integer = 1 To Project.Count
-            Dim line As String = Project(i)
+        For i As Integer = 1 To CommentLines.Count
+            Dim line As String = CommentLines(i)
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -995,8 +995,8 @@ Partial Friend Class CommentTagReader
                 Dim strResultTmp As String = line
 
                 i += 1
-                Do While (i <= Project.Count)
-                    line = Project(i)
+                Do While (i <= CommentLines.Count)
+                    line = CommentLines(i)
                     If (IsTagLine(line)) Then Exit Do
                     line = FormatContinuationLine(line)
                     strResultTmp = strResultTmp + vbCr + line
@@ -1017,7 +1017,7 @@ Partial Friend Class CommentTagReader
     ''' absent tag gets an empty Qualifier. A failure stops the loop and returns the entries built
     ''' so far.
     ''' </summary>
-    Friend Function GetRootItem() As EntryCollection Implements IProjectDocumentation.GetRootItem
+    Friend Function GetUserTags() As EntryCollection Implements IProjectDocumentation.GetUserTags
         Dim drs As New EntryCollection
         Try
             For i As Integer = 1 To _preferences.UserTags.Count
@@ -1046,8 +1046,8 @@ Partial Friend Class CommentTagReader
             'cycle thru stream
 
             Dim intStreamIdx As Integer
-            For intStreamIdx = 1 To Project.Count
-                Dim strLine As String = Project(intStreamIdx)
+            For intStreamIdx = 1 To CommentLines.Count
+                Dim strLine As String = CommentLines(intStreamIdx)
                 strLine = Trim(strLine)
                 strLine = StringHelper.TrimLeadingBlanks(strLine)
 
@@ -1061,8 +1061,8 @@ Partial Friend Class CommentTagReader
 
                     intStreamIdx += 1
                     'locate tag ending  (by finding another tag)
-                    Do While (intStreamIdx <= Project.Count)
-                        strLine = Project(intStreamIdx)
+                    Do While (intStreamIdx <= CommentLines.Count)
+                        strLine = CommentLines(intStreamIdx)
                         If (IsTagLine(strLine)) Then Exit Do
                         strLine = FormatContinuationLine(strLine)
                         strResult = strResult + vbCr + strLine
@@ -1080,9 +1080,9 @@ Partial Friend Class CommentTagReader
 
     End Function
 
-    Friend Function GetNamespacePrefix() As String Implements IProjectDocumentation.GetNamespacePrefix
+    Friend Function GetIncludeSource() As String Implements IProjectDocumentation.GetIncludeSource
         Dim strResult As String = String.Empty
-        For Each line As String In Project
+        For Each line As String In CommentLines
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -1095,9 +1095,9 @@ Partial Friend Class CommentTagReader
         Return strResult
     End Function
 
-    Friend Function GetDescription() As String Implements IProjectDocumentation.GetDescription
+    Friend Function GetCompileWhen() As String Implements IProjectDocumentation.GetCompileWhen
         Dim strResult As String = String.Empty
-        For Each line As String In Project
+        For Each line As String In CommentLines
             line = Trim(line)
             line = StringHelper.TrimLeadingBlanks(line)
 
@@ -1109,18 +1109,18 @@ Partial Friend Class CommentTagReader
 
         Return strResult
     End Function
-    Friend Function GetOptions() As GenerationOptions Implements IProjectDocumentation.GetOptions
+    Friend Function GetThreadSafety() As GenerationOptions Implements IProjectDocumentation.GetThreadSafety
 
         Dim ifDef As New GenerationOptions
-        ifDef.SkipEmpty = False
-        ifDef.IncludeHidden = False
-        ifDef.UseFolders = False
-        ifDef.OutputPath = String.Empty
+        ifDef.IsDefined = False
+        ifDef.IsStatic = False
+        ifDef.IsInstance = False
+        ifDef.CustomText = String.Empty
 
         Return ifDef
 
     End Function
-    Friend Function GetLanguage() As String Implements IProjectDocumentation.GetLanguage
+    Friend Function GetUnknownTopLevelTags() As String Implements IProjectDocumentation.GetUnknownTopLevelTags
         Return String.Empty
     End Function
     Private Function ProtectCodeBlocks(ByVal text As String) As String

@@ -519,7 +519,7 @@ Friend Class HelpCompiler
     Private Function GetFooterText(ByVal repository As CommentRepository) As String
         If EditorBusyState.IsRegistered() Then
             Dim reader As XmlCommentReader = New XmlCommentReader(CurrentProfile, UserPreferences, repository)
-            reader.Profile = Nothing
+            reader.Member = Nothing
             Return DynamicCodeLoader.GetFormattedFooter(reader)
         Else
             Dim unregVerMsg As String = "$color$FF0000$color2$" & _

@@ -112,17 +112,17 @@ Friend Interface IAttachedPropertyElement
 End Interface
 
 ''' <summary>
-''' A value type, so GetOptions hands back a copy and changing its fields does not change the
-''' source. OutputPath is Nothing until set.
+''' A value type, so GetThreadSafety hands back a copy and changing its fields does not change the
+''' source. CustomText is Nothing until set.
 ''' </summary>
 Friend Structure GenerationOptions
 
 #Region "Public fields"
 
-    Public SkipEmpty As Boolean
-    Public IncludeHidden As Boolean
-    Public UseFolders As Boolean
-    Public OutputPath As String
+    Public IsDefined As Boolean
+    Public IsStatic As Boolean
+    Public IsInstance As Boolean
+    Public CustomText As String
 
 #End Region 'Public fields
 
@@ -176,43 +176,43 @@ Friend Interface IProjectDocumentation
 
 #Region "Properties"
 
-    Property Project() As LineList
+    Property CommentLines() As LineList
     Property IsEnabled() As Boolean
-    Property Profile() As CodeMember2
+    Property Member() As CodeMember2
 
 #End Region 'Properties
 
 #Region "Methods"
 
-    Function GetDocumentRoot() As EntryCollection
-    Function GetCommentsFile() As EntryCollection
-    Function GetIndexFile() As EntryCollection
+    Function GetSeeAlso() As EntryCollection
+    Function GetExceptions() As EntryCollection
+    Function GetPermissions() As EntryCollection
     Function GetIncludes() As IncludeInfoCollection
-    Function GetTitle() As String
+    Function GetExample() As String
+    Function GetOverloadsExample() As String
+    Function GetParams() As EntryCollection
+    Function GetTypeParams() As EntryCollection
+    Function GetSettingsLists() As System.Collections.Generic.List(Of EntryCollection)
+    Function GetSummary() As String
+    Function GetOverloadsSummary() As String
+    Function GetRemarks() As String
+    Function GetOverloadsRemarks() As String
+    Function GetReturns() As String
     Function GetAuthor() As String
-    Function GetTemplateFile() As EntryCollection
-    Function GetStylesheet() As EntryCollection
-    Function GetItemList() As System.Collections.Generic.List(Of EntryCollection)
-    Function GetOutputFolder() As String
-    Function GetProjectName() As String
-    Function GetSolutionName() As String
+    Function GetValue() As String
+    Function GetRevision() As String
     Function GetVersion() As String
-    Function GetCompany() As String
-    Function GetCopyright() As String
-    Function GetFileExtension() As String
-    Function GetFooter() As String
-    Function GetHeader() As String
 
-    Function GetRootItem() As EntryCollection
-    Function GetNamespacePrefix() As String
-    Function GetDescription() As String
-    Function GetLanguage() As String
+    Function GetUserTags() As EntryCollection
+    Function GetIncludeSource() As String
+    Function GetCompileWhen() As String
+    Function GetUnknownTopLevelTags() As String
 
 
     ''' <summary>
     ''' Returns a structure, so every call gives a separate copy.
     ''' </summary>
-    Function GetOptions() As GenerationOptions
+    Function GetThreadSafety() As GenerationOptions
 #End Region 'Methods
 
 

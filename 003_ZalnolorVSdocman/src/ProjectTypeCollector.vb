@@ -800,9 +800,9 @@ Friend Class ProjectTypeCollector
                 Dim lines As New LineList
                 lines.Add(includeElement)
                 Dim reader As New XmlCommentReader(m_projectProfile, m_preferences, Repository)
-                reader.Project = lines
-                reader.Profile = Nothing
-                Return reader.GetOutputFolder
+                reader.CommentLines = lines
+                reader.Member = Nothing
+                Return reader.GetSummary
             End If
         Catch
         End Try

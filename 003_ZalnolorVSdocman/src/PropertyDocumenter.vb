@@ -1056,12 +1056,12 @@ Friend Class PropertyDocumenter
         CompileBasicMacros(template)
         Dim reader As IProjectDocumentation
         Dim returnText As String
-        ' MEMBER-RETURN is always set when GetCompany is empty. Otherwise it is set only to a
+        ' MEMBER-RETURN is always set when GetReturns is empty. Otherwise it is set only to a
         ' non-empty text, so an empty text never clears a value already in the template.
         Try
             reader = CreateCommentReader()
-            returnText = reader.GetFileExtension
-            If reader.GetCompany.Length = 0 Then
+            returnText = reader.GetValue
+            If reader.GetReturns.Length = 0 Then
                 template.SetValue("MEMBER-RETURN", returnText)
             ElseIf returnText.Length Then
                 template.SetValue("MEMBER-RETURN", returnText)

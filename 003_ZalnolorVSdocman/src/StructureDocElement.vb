@@ -249,8 +249,8 @@ Friend Class StructureDocElement
         If text.StartsWith("Inherits ") Or text.StartsWith("Inherits" & vbTab) Or text.StartsWith("Implements ") Or text.StartsWith("Implements" & vbTab) Or text.Length = 0 Then flag = True
         Return flag
     End Function
-    Friend Overrides Function CreateResult(ByVal project As IProjectDocumentation) As GenerationOptions
-        Return project.GetOptions()
+    Friend Overrides Function GetThreadSafety(ByVal project As IProjectDocumentation) As GenerationOptions
+        Return project.GetThreadSafety()
     End Function
 
     Protected Friend Overrides Function GenerateXmlComment() As LineList

@@ -37,16 +37,16 @@ Partial Friend Class Topic2
     ''' </summary>
     Private Function CompileTitleText(ByVal area As CommentRepository, ByVal context As TemplateExpander) As String
         Dim reader As New XmlCommentReader(Me.ProjectProfile, area.Preferences, area)
-        reader.Project = Me.Comment
-        reader.Profile = Nothing
+        reader.CommentLines = Me.Comment
+        reader.Member = Nothing
         context.SetValue("MEMBER-NAME", Me.Title)
         context.SetValue("MEMBER-FULLNAME", Me.Title)
         context.SetValue("MEMBER-LINK", Me.EncodedLink)
         context.SetValue("MEMBER-CREF", Me.Id)
-        context.SetValue("MEMBER-DESCRIPTION", reader.GetOutputFolder())
-        context.SetValue("MEMBER-REMARKS", reader.GetSolutionName())
-        context.SetValue("MEMBER-EXAMPLE", reader.GetTitle())
-        context.SetObjectValue("SEE-LINK-LIST", reader.GetDocumentRoot())
+        context.SetValue("MEMBER-DESCRIPTION", reader.GetSummary())
+        context.SetValue("MEMBER-REMARKS", reader.GetRemarks())
+        context.SetValue("MEMBER-EXAMPLE", reader.GetExample())
+        context.SetObjectValue("SEE-LINK-LIST", reader.GetSeeAlso())
         Return context.GetValue("vbdoc-custom-topic-body", False)
     End Function
 

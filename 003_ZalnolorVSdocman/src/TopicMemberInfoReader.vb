@@ -112,12 +112,12 @@ Friend Class TopicMemberInfoReader
             xmlConvert = New XmlCommentReader(projectProfile, preferences, Repository)
          End If
          xmlConvert.IsEnabled = True
-         xmlConvert.Profile = Nothing
-         xmlConvert.Project = comment
+         xmlConvert.Member = Nothing
+         xmlConvert.CommentLines = comment
 
          '--- Select the sections one at a time.
 
-         MemberInfo.Summary = xmlConvert.GetOutputFolder()
+         MemberInfo.Summary = xmlConvert.GetSummary()
          ' Only the summary loses one trailing CR, and this happens before newline conversion. For
          ' example, "Text" followed by a CR becomes "Text".
          If MemberInfo.Summary.EndsWith(vbCr) Then
@@ -125,14 +125,14 @@ Friend Class TopicMemberInfoReader
          End If
          MemberInfo.Summary = ParseNewlineValues(MemberInfo.Summary)
 
-         MemberInfo.Remarks = ParseNewlineValues(xmlConvert.GetSolutionName())
-         MemberInfo.Example = ParseNewlineValues(xmlConvert.GetTitle())
-         MemberInfo.Version = ParseNewlineValues(xmlConvert.GetHeader())
-         MemberInfo.Author = ParseNewlineValues(xmlConvert.GetCopyright())
-         MemberInfo.Revision = ParseNewlineValues(xmlConvert.GetFooter())
+         MemberInfo.Remarks = ParseNewlineValues(xmlConvert.GetRemarks())
+         MemberInfo.Example = ParseNewlineValues(xmlConvert.GetExample())
+         MemberInfo.Version = ParseNewlineValues(xmlConvert.GetVersion())
+         MemberInfo.Author = ParseNewlineValues(xmlConvert.GetAuthor())
+         MemberInfo.Revision = ParseNewlineValues(xmlConvert.GetRevision())
 
          ' UserTagValues.
-         Dim userTags As EntryCollection = xmlConvert.GetRootItem()
+         Dim userTags As EntryCollection = xmlConvert.GetUserTags()
          ' With zero user tags the upper bound is -1, which gives an empty array. userTags is
          ' indexed from 1, while the array is indexed from 0.
          ReDim MemberInfo.UserTagValues(userTags.Count - 1)
@@ -141,7 +141,7 @@ Friend Class TopicMemberInfoReader
             MemberInfo.UserTagValues(i - 1) = value
          Next
 
-         MemberInfo.See = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetDocumentRoot())
+         MemberInfo.See = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetSeeAlso())
          For Each mi As CommentEditor.ListMemberItem In MemberInfo.See
             ' The flag is set before labels are converted, so an item whose label is empty stays
             ' empty.
@@ -149,13 +149,13 @@ Friend Class TopicMemberInfoReader
          Next
          MemberInfo.See = ParseListMemberItemCollection(MemberInfo.See)
 
-         MemberInfo.Exceptions = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetCommentsFile())
+         MemberInfo.Exceptions = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetExceptions())
          For Each mi As CommentEditor.ListMemberItem In MemberInfo.Exceptions
             mi.DontAutoGenerateLabelIfEmpty = True
          Next
          MemberInfo.Exceptions = ParseListMemberItemCollection(MemberInfo.Exceptions)
 
-         MemberInfo.Permissions = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetIndexFile())
+         MemberInfo.Permissions = ListMemberConverter.ToListMemberItemCollection(xmlConvert.GetPermissions())
          For Each mi As CommentEditor.ListMemberItem In MemberInfo.Permissions
             mi.DontAutoGenerateLabelIfEmpty = True
          Next
@@ -165,23 +165,23 @@ Friend Class TopicMemberInfoReader
          MemberInfo.Params = New CommentEditor.ListMemberItemCollection()
          MemberInfo.Settings = New CommentEditor.ListMemberItemCollectionCollection()
 
-         MemberInfo.Returns = ParseNewlineValues(xmlConvert.GetCompany())
+         MemberInfo.Returns = ParseNewlineValues(xmlConvert.GetReturns())
 
-         ' A non-empty value here overrides the Returns text taken from GetCompany.
-         Dim tmp As String = xmlConvert.GetFileExtension()
+         ' A non-empty value here overrides the Returns text taken from GetReturns.
+         Dim tmp As String = xmlConvert.GetValue()
          If tmp.Length() <> 0 Then
             MemberInfo.Returns = ParseNewlineValues(tmp)
          End If
 
          MemberInfo.Includesource = ""
 
-         MemberInfo.Compilewhen = ParseNewlineValues(xmlConvert.GetDescription())
+         MemberInfo.Compilewhen = ParseNewlineValues(xmlConvert.GetCompileWhen())
 
          MemberInfo.ThreadSafety.IsDefined = False
 
          MemberInfo.Includes = xmlConvert.GetIncludes()
 
-         MemberInfo.UnknownTopLevelTags = ParseNewlineValues(xmlConvert.GetLanguage())
+         MemberInfo.UnknownTopLevelTags = ParseNewlineValues(xmlConvert.GetUnknownTopLevelTags())
 
          projectProfile.indentMode = mustUnindent
 

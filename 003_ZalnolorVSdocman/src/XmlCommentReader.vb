@@ -31,8 +31,8 @@ Friend Class XmlCommentReader
     Private Shared _macroTransform As XslCompiledTransform = Nothing
     Private Shared _includeTransform As XslCompiledTransform = Nothing
 
-    Private _project As LineList
-    Private _profile As CodeMember2
+    Private _commentLines As LineList
+    Private _member As CodeMember2
     Private _preferences As Preferences
     Private _projectProfile As ProjectProfile
 
@@ -107,15 +107,15 @@ Friend Class XmlCommentReader
 
                 ' Reuse the comment cached on the member.
                 ' If IsEnabled = true, the cached comment cannot be used because it does not include extracted HTML and the CDATA is already removed.
-                If Not IsEnabled AndAlso (Profile IsNot Nothing AndAlso Profile.PendingComment IsNot Nothing) Then
-                    Me._xmlComment = Profile.PendingComment
+                If Not IsEnabled AndAlso (Member IsNot Nothing AndAlso Member.PendingComment IsNot Nothing) Then
+                    Me._xmlComment = Member.PendingComment
                     Return Me._xmlComment
                 End If
 
-                If Me._project IsNot Nothing Then
+                If Me._commentLines IsNot Nothing Then
 
                     Me._xmlComment = "<xml_comment xml:space=""preserve"">"
-                    Me._xmlComment &= Project.Join(vbCrLf)
+                    Me._xmlComment &= CommentLines.Join(vbCrLf)
                     Me._xmlComment &= "</xml_comment>"
 
                     If IsEnabled Then
@@ -140,7 +140,7 @@ Friend Class XmlCommentReader
                             Dim includer As New DocumentIncluder
                             Dim memberFilePath As String = String.Empty
                             Try
-                                memberFilePath = Profile.FileNames
+                                memberFilePath = Member.FileNames
                             Catch
                                 memberFilePath = DteProjectHelper.GetProjectPath(_projectProfile.Project)
                             End Try
@@ -160,7 +160,7 @@ Friend Class XmlCommentReader
 
                             Me._xmlComment = ExpandLinks(Me._xmlComment)
                         Catch ex As Xml.XmlException
-                            If Profile IsNot Nothing Then HelpSettings.Logger.WriteProfile("Wrong XML comment found at " & Profile.UniqueCrefId & "." & vbCrLf & ex.Message, Profile)
+                            If Member IsNot Nothing Then HelpSettings.Logger.WriteProfile("Wrong XML comment found at " & Member.UniqueCrefId & "." & vbCrLf & ex.Message, Member)
                         Catch
                         End Try
                     End If
@@ -168,7 +168,7 @@ Friend Class XmlCommentReader
                     ' Cache the processed comment on the member.
                     ' Don't cache it if IsEnabled = true, because the comment then contains the extracted HTML
                     ' and the CDATA sections are removed.
-                    If Not IsEnabled AndAlso Profile IsNot Nothing Then Profile.PendingComment = Me._xmlComment
+                    If Not IsEnabled AndAlso Member IsNot Nothing Then Member.PendingComment = Me._xmlComment
                 Else
 
                     Return String.Empty
@@ -179,12 +179,12 @@ Friend Class XmlCommentReader
         End Get
     End Property
 
-    Public Property Project() As LineList Implements IProjectDocumentation.Project
+    Public Property CommentLines() As LineList Implements IProjectDocumentation.CommentLines
         Get
-            Return _project
+            Return _commentLines
         End Get
         Set(ByVal value As LineList)
-            _project = value
+            _commentLines = value
             Me._xmlComment = Nothing
         End Set
     End Property
@@ -193,12 +193,12 @@ Friend Class XmlCommentReader
 
     Private Property SummaryText() As String
         Get
-            Return Me.GetOutputFolder
+            Return Me.GetSummary
         End Get
         Set(ByVal Value As String)
             Dim clc As New LineList
             clc.Add(Value)
-            Me.Project = clc
+            Me.CommentLines = clc
         End Set
     End Property
 
@@ -363,19 +363,19 @@ Friend Class XmlCommentReader
             tr.Label = content
             tr.CrefName = methodName
         Else
-            tr = New DocReference(New Topic2(content, methodName.Substring(2), New LineList, False, False, _projectProfile), Repository, Profile)
+            tr = New DocReference(New Topic2(content, methodName.Substring(2), New LineList, False, False, _projectProfile), Repository, Member)
         End If
 
         Return TextConverter.ConvertItem(tr)
 
     End Function
 
-    Public Property Profile() As CodeMember2 Implements IProjectDocumentation.Profile
+    Public Property Member() As CodeMember2 Implements IProjectDocumentation.Member
         Get
-            Return _profile
+            Return _member
         End Get
         Set(ByVal value As CodeMember2)
-            _profile = value
+            _member = value
         End Set
     End Property
 
@@ -538,7 +538,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetDocumentRoot() As EntryCollection Implements IProjectDocumentation.GetDocumentRoot
+    Public Function GetSeeAlso() As EntryCollection Implements IProjectDocumentation.GetSeeAlso
         Dim clu As New EntryCollection
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -567,7 +567,7 @@ Friend Class XmlCommentReader
                         If str.Length <> 0 Then tm1.Label = str
                         tm1.CrefName = s
                     Else
-                        tm1 = New DocReference(New Topic2(str, s.Substring(2), New LineList, False, False, _projectProfile), Repository, Me.Profile)
+                        tm1 = New DocReference(New Topic2(str, s.Substring(2), New LineList, False, False, _projectProfile), Repository, Me.Member)
                     End If
 
                     If Not s.Length = 0 Then
@@ -588,7 +588,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetCommentsFile() As EntryCollection Implements IProjectDocumentation.GetCommentsFile
+    Public Function GetExceptions() As EntryCollection Implements IProjectDocumentation.GetExceptions
         Dim clu As New EntryCollection
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -626,7 +626,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetIndexFile() As EntryCollection Implements IProjectDocumentation.GetIndexFile
+    Public Function GetPermissions() As EntryCollection Implements IProjectDocumentation.GetPermissions
         Dim clu As New EntryCollection
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -700,7 +700,7 @@ Friend Class XmlCommentReader
         Return clu
     End Function
 
-    Public Function GetTitle() As String Implements IProjectDocumentation.GetTitle
+    Public Function GetExample() As String Implements IProjectDocumentation.GetExample
         Dim str As String = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -715,7 +715,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
+    Public Function GetOverloadsExample() As String Implements IProjectDocumentation.GetOverloadsExample
         Dim str As String = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -739,7 +739,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetStylesheet() As EntryCollection Implements IProjectDocumentation.GetStylesheet
+    Public Function GetTypeParams() As EntryCollection Implements IProjectDocumentation.GetTypeParams
         Dim clu As New EntryCollection
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -781,7 +781,7 @@ Friend Class XmlCommentReader
         ' Combine the documented type parameters with those declared by the member.
         Try
 
-            clF = Profile.GetTypeParamCollection
+            clF = Member.GetTypeParamCollection
             If clF.Count <= 0 Then
                 clu = New EntryCollection
                 Return clu
@@ -818,7 +818,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetTemplateFile() As EntryCollection Implements IProjectDocumentation.GetTemplateFile
+    Public Function GetParams() As EntryCollection Implements IProjectDocumentation.GetParams
         Dim clu As New EntryCollection
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
@@ -857,7 +857,7 @@ Friend Class XmlCommentReader
         Try
 
             ' Only members with parameters get the parameter list.
-            If Not (TypeOf Me.Profile Is MethodMember Or TypeOf Me.Profile Is PropertyDocumenter Or TypeOf Me.Profile Is EventMember Or TypeOf Me.Profile Is MethodDocumentation Or TypeOf Me.Profile Is DelegateMember) Then
+            If Not (TypeOf Me.Member Is MethodMember Or TypeOf Me.Member Is PropertyDocumenter Or TypeOf Me.Member Is EventMember Or TypeOf Me.Member Is MethodDocumentation Or TypeOf Me.Member Is DelegateMember) Then
                 clu = New EntryCollection
                 Return clu
 
@@ -868,8 +868,8 @@ Friend Class XmlCommentReader
                 Dim tm As DocReference
                 Dim str1 As String
 
-                Dim tc As New DeclarationWriter(Profile)
-                For Each param As ParamInfo In Profile.GetParamCollection()
+                Dim tc As New DeclarationWriter(Member)
+                For Each param As ParamInfo In Member.GetParamCollection()
                     tm = New DocReference(Repository)
                     tm.ParameterName = param.Name
                     str1 = String.Empty
@@ -904,7 +904,7 @@ Friend Class XmlCommentReader
         Return clu
     End Function
 
-    Public Function GetItemList() As System.Collections.Generic.List(Of EntryCollection) Implements IProjectDocumentation.GetItemList
+    Public Function GetSettingsLists() As System.Collections.Generic.List(Of EntryCollection) Implements IProjectDocumentation.GetSettingsLists
         Dim documentationParam As String = String.Empty
         Dim conditionsParam As String = String.Empty
         Dim returnedParam As String = String.Empty
@@ -1000,7 +1000,7 @@ Friend Class XmlCommentReader
 
     End Function
 
-    Public Function GetOutputFolder() As String Implements IProjectDocumentation.GetOutputFolder
+    Public Function GetSummary() As String Implements IProjectDocumentation.GetSummary
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1014,7 +1014,7 @@ Friend Class XmlCommentReader
         Return str
     End Function
 
-    Public Function GetProjectName() As String Implements IProjectDocumentation.GetProjectName
+    Public Function GetOverloadsSummary() As String Implements IProjectDocumentation.GetOverloadsSummary
         Dim result As String = String.Empty
 
 
@@ -1049,7 +1049,7 @@ Friend Class XmlCommentReader
         Return result
     End Function
 
-    Friend Function GetSolutionName() As String Implements IProjectDocumentation.GetSolutionName
+    Friend Function GetRemarks() As String Implements IProjectDocumentation.GetRemarks
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1065,7 +1065,7 @@ Friend Class XmlCommentReader
     End Function
 
 
-    Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
+    Friend Function GetOverloadsRemarks() As String Implements IProjectDocumentation.GetOverloadsRemarks
         Dim result As String = String.Empty
 
         Try
@@ -1089,7 +1089,7 @@ Friend Class XmlCommentReader
         Return result
     End Function
 
-    Friend Function GetCompany() As String Implements IProjectDocumentation.GetCompany
+    Friend Function GetReturns() As String Implements IProjectDocumentation.GetReturns
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1104,7 +1104,7 @@ Friend Class XmlCommentReader
         Return str
     End Function
 
-    Friend Function GetFileExtension() As String Implements IProjectDocumentation.GetFileExtension
+    Friend Function GetValue() As String Implements IProjectDocumentation.GetValue
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1119,7 +1119,7 @@ Friend Class XmlCommentReader
     End Function
 
 
-    Friend Function GetCopyright() As String Implements IProjectDocumentation.GetCopyright
+    Friend Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
         Dim tr As IO.StringReader
         Dim reader As XmlTextReader
         Dim str As String = String.Empty
@@ -1134,7 +1134,7 @@ Friend Class XmlCommentReader
     End Function
 
 
-    Friend Function GetFooter() As String Implements IProjectDocumentation.GetFooter
+    Friend Function GetRevision() As String Implements IProjectDocumentation.GetRevision
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1148,7 +1148,7 @@ Friend Class XmlCommentReader
         Return str
     End Function
 
-    Friend Function GetHeader() As String Implements IProjectDocumentation.GetHeader
+    Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1163,7 +1163,7 @@ Friend Class XmlCommentReader
     End Function
 
 
-    Friend Function GetRootItem() As EntryCollection Implements IProjectDocumentation.GetRootItem
+    Friend Function GetUserTags() As EntryCollection Implements IProjectDocumentation.GetUserTags
         Dim clu As New EntryCollection
         Try
 
@@ -1204,7 +1204,7 @@ Friend Class XmlCommentReader
     End Function
 
 
-    Friend Function GetNamespacePrefix() As String Implements IProjectDocumentation.GetNamespacePrefix
+    Friend Function GetIncludeSource() As String Implements IProjectDocumentation.GetIncludeSource
         Dim str As String = String.Empty
 
         ' <includesource>html_text</includesource>
@@ -1222,7 +1222,7 @@ Friend Class XmlCommentReader
     End Function
 
     ' <compilewhen>html_text</compilewhen>
-    Friend Function GetDescription() As String Implements IProjectDocumentation.GetDescription
+    Friend Function GetCompileWhen() As String Implements IProjectDocumentation.GetCompileWhen
         Dim str As String = String.Empty
         Try
             Dim tr As IO.StringReader
@@ -1237,10 +1237,10 @@ Friend Class XmlCommentReader
         Return str
     End Function
 
-    Friend Function GetOptions() As GenerationOptions Implements IProjectDocumentation.GetOptions
+    Friend Function GetThreadSafety() As GenerationOptions Implements IProjectDocumentation.GetThreadSafety
         Dim returnFromInterface As New GenerationOptions
-        returnFromInterface.SkipEmpty = False
-        returnFromInterface.OutputPath = String.Empty
+        returnFromInterface.IsDefined = False
+        returnFromInterface.CustomText = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
             Dim reader As New XmlTextReader(sr)
@@ -1249,11 +1249,11 @@ Friend Class XmlCommentReader
 
             ' <threadsafety>
             If FindElement(reader, "threadsafety") Then
-                returnFromInterface.SkipEmpty = True
+                returnFromInterface.IsDefined = True
 
-                returnFromInterface.IncludeHidden = (ReadAttribute(reader, "static")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
-                returnFromInterface.UseFolders = (ReadAttribute(reader, "instance")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
-                returnFromInterface.OutputPath = ReadCurrentElementText(reader)
+                returnFromInterface.IsStatic = (ReadAttribute(reader, "static")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                returnFromInterface.IsInstance = (ReadAttribute(reader, "instance")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                returnFromInterface.CustomText = ReadCurrentElementText(reader)
             End If
 
         Catch
@@ -1262,13 +1262,13 @@ Friend Class XmlCommentReader
         Return returnFromInterface
     End Function
 
-    Friend Function GetLanguage() As String Implements IProjectDocumentation.GetLanguage
+    Friend Function GetUnknownTopLevelTags() As String Implements IProjectDocumentation.GetUnknownTopLevelTags
         Dim str As String = String.Empty
         Try
             Dim document As New Xml.XmlDocument
             document.PreserveWhitespace = True
             Dim comment As String = "<xml_comment xml:space=""preserve"">"
-            comment &= Project.Join(vbCrLf)
+            comment &= CommentLines.Join(vbCrLf)
             comment &= "</xml_comment>"
             document.LoadXml(comment)
 
