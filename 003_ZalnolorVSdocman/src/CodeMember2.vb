@@ -14,28 +14,28 @@ Imports Zalnolor.VSdocman.Settings
 Friend MustInherit Class CodeMember2
     Friend CachedSummary As String = Nothing
     Friend Parameters As EntryCollection = Nothing
-    Friend ReturnLinks As EntryCollection = Nothing
-    Friend SeeAlsoLinks As EntryCollection = Nothing
-    Friend ExceptionLinks As EntryCollection = Nothing
-    Friend ImplementsLinks As EntryCollection = Nothing
-    Friend ImplementedByLinks As EntryCollection = Nothing
-    Friend ParameterTypeLinks As EntryCollection = Nothing
-    Friend UsedObjectLinks As EntryCollection = Nothing
-    Friend ReturnTypeLinks As EntryCollection = Nothing
-    Friend ConstructorLinks As EntryCollection = Nothing
-    Friend DelegateLinks As EntryCollection = Nothing
-    Friend EventLinks As EntryCollection = Nothing
+    Friend TypeParamLinks As EntryCollection = Nothing
+    Friend ParentLinks As EntryCollection = Nothing
     Friend PropertyLinks As EntryCollection = Nothing
-    Friend FieldLinks As EntryCollection = Nothing
+    Friend AttachedPropertyLinks As EntryCollection = Nothing
     Friend MethodLinks As EntryCollection = Nothing
-    Friend ClassLinks As EntryCollection = Nothing
-    Friend InterfaceLinks As EntryCollection = Nothing
+    Friend EventLinks As EntryCollection = Nothing
+    Friend ConstructorLinks As EntryCollection = Nothing
     Friend StructureLinks As EntryCollection = Nothing
+    Friend InterfaceLinks As EntryCollection = Nothing
+    Friend DelegateLinks As EntryCollection = Nothing
     Friend EnumLinks As EntryCollection = Nothing
-    Friend NamespaceLinks As EntryCollection = Nothing
+    Friend FormLinks As EntryCollection = Nothing
+    Friend ClassLinks As EntryCollection = Nothing
     Friend ModuleLinks As EntryCollection = Nothing
+    Friend VariableLinks As EntryCollection = Nothing
+    Friend ConstantLinks As EntryCollection = Nothing
+    Friend VariableAndConstantLinks As EntryCollection = Nothing
+    Friend BaseClassLinks As EntryCollection = Nothing
+    Friend DerivedClassLinks As EntryCollection = Nothing
     Friend OverloadLinks As EntryCollection = Nothing
-    Friend OverrideLinks As EntryCollection = Nothing
+    Friend NamespaceLinks As EntryCollection = Nothing
+    Friend ExtensionMethodLinks As EntryCollection = Nothing
 
     ''' <summary>
     ''' Project profile associated with the object. Because there
@@ -1056,11 +1056,11 @@ Friend MustInherit Class CodeMember2
         Return str
     End Function
 
-    Friend Function GetReturnLinks(Optional ByVal reader As IProjectDocumentation = Nothing) As EntryCollection
+    Friend Function GetTypeParamLinks(Optional ByVal reader As IProjectDocumentation = Nothing) As EntryCollection
         Dim links As EntryCollection
         Try
-            If Not Me.ReturnLinks Is Nothing Then
-                links = Me.ReturnLinks
+            If Not Me.TypeParamLinks Is Nothing Then
+                links = Me.TypeParamLinks
             Else
                 links = New EntryCollection
                 If reader Is Nothing Then
@@ -1072,7 +1072,7 @@ Friend MustInherit Class CodeMember2
                 If links Is Nothing Then
                     links = New EntryCollection
                 End If
-                Me.ReturnLinks = links
+                Me.TypeParamLinks = links
             End If
         Catch exception As Exception
             links = New EntryCollection
@@ -2591,10 +2591,10 @@ Friend MustInherit Class CodeMember2
             Else
                 key = (key.Substring(0, num).ToLower & key.Substring(num))
             End If
-            ' ModuleLinks is only filled when it has already been created. InterestingLinks
+            ' OverloadLinks is only filled when it has already been created. InterestingLinks
             ' always receives the link.
-            If (Not Me.ModuleLinks Is Nothing) Then
-                Me.ModuleLinks.AddWithKey(reference, key)
+            If (Not Me.OverloadLinks Is Nothing) Then
+                Me.OverloadLinks.AddWithKey(reference, key)
             End If
             Me.InterestingLinks.AddWithKey(reference, key)
         Catch
@@ -2657,12 +2657,12 @@ Friend MustInherit Class CodeMember2
         template.SetObjectValue("STRUCTURES-LINK-LIST", area.GetStructureMembers(Me))
         template.SetObjectValue("ENUMS-LINK-LIST", area.GetEnumerationMembers(Me))
         template.SetObjectValue("DELEGATES-LINK-LIST", area.GetDelegateMembers(Me))
-        template.SetObjectValue("CONSTRUCTORS-LINK-LIST", area.GetOwnerNames(Me))
-        template.SetObjectValue("PROPS-LINK-LIST", area.GetInheritedMembers(Me))
-        template.SetObjectValue("ATTACHED-PROPS-LINK-LIST", area.GetNestedTypes(Me))
-        template.SetObjectValue("METHODS-LINK-LIST", area.GetCallableMembers(Me))
-        template.SetObjectValue("EXTENSION-METHODS-LINK-LIST", area.GetDefinedByMembers(Me))
-        template.SetObjectValue("EVENTS-LINK-LIST", area.GetFieldMembers(Me))
+        template.SetObjectValue("CONSTRUCTORS-LINK-LIST", area.GetConstructorMembers(Me))
+        template.SetObjectValue("PROPS-LINK-LIST", area.GetPropertyMembers(Me))
+        template.SetObjectValue("ATTACHED-PROPS-LINK-LIST", area.GetAttachedPropertyMembers(Me))
+        template.SetObjectValue("METHODS-LINK-LIST", area.GetMethodMembers(Me))
+        template.SetObjectValue("EXTENSION-METHODS-LINK-LIST", area.GetExtensionMethodMembers(Me))
+        template.SetObjectValue("EVENTS-LINK-LIST", area.GetEventMembers(Me))
         template.SetObjectValue("VARS-LINK-LIST", area.GetVariableMembers(Me))
         template.SetObjectValue("CONSTANTS-LINK-LIST", area.GetConstantMembers(Me))
         template.SetObjectValue("OVERLOAD-LINK-LIST", area.GetOverloadSet(Me))

@@ -70,11 +70,11 @@ Friend Class CommentRepository
     ''' <summary>
     ''' Extension methods found while scanning, filed under their cref ids.
     ''' </summary>
-    Friend _publicMethods As CodeMemberCollection
+    Friend _extensionMethods As CodeMemberCollection
     ''' <summary>
     ''' Generated property helpers created for variables with accessors.
     ''' </summary>
-    Friend _comProperties As CodeMemberCollection
+    Friend _attachedProperties As CodeMemberCollection
 
     ''' <summary>
     ''' List of all namespaces.
@@ -388,8 +388,8 @@ Friend Class CommentRepository
         _delegates = New CodeMemberCollection
         _reservedItems = New CodeMemberCollection
         _namespaces = New CodeMemberCollection
-        _publicMethods = New CodeMemberCollection
-        _comProperties = New CodeMemberCollection
+        _extensionMethods = New CodeMemberCollection
+        _attachedProperties = New CodeMemberCollection
         _excludedMembers = New CodeMemberCollection
         HelpSettings.IndexByName.Clear()
         HelpSettings.NameByIndex.Clear()
@@ -456,8 +456,8 @@ Friend Class CommentRepository
         _delegates = Nothing
         _reservedItems = Nothing
         _namespaces = Nothing
-        _publicMethods = Nothing
-        _comProperties = Nothing
+        _extensionMethods = Nothing
+        _attachedProperties = Nothing
         _excludedMembers = Nothing
         DocumentIncluder.ResetCache()
         _fileRegistry = New FileCodeModelCollection
@@ -493,8 +493,8 @@ Friend Class CommentRepository
             ._delegates = New CodeMemberCollection
             ._reservedItems = New CodeMemberCollection
             ._namespaces = New CodeMemberCollection
-            ._publicMethods = New CodeMemberCollection
-            ._comProperties = New CodeMemberCollection
+            ._extensionMethods = New CodeMemberCollection
+            ._attachedProperties = New CodeMemberCollection
             ._excludedMembers = New CodeMemberCollection
         End With
         DocumentIncluder.ResetCache()
@@ -506,8 +506,8 @@ Friend Class CommentRepository
     ''' <param name="member">The member to return the parent type for.</param>
     ''' <returns>Collection with the parent class, interface or structure, or an empty collection.</returns>
     Friend Function GetParentEntries(ByVal member As CodeMember2) As EntryCollection
-        If member.SeeAlsoLinks IsNot Nothing Then
-            Return member.SeeAlsoLinks
+        If member.ParentLinks IsNot Nothing Then
+            Return member.ParentLinks
         End If
         Dim result As New EntryCollection
         Dim parent As CodeMember2 = Nothing
@@ -519,7 +519,7 @@ Friend Class CommentRepository
             If TypeOf parent Is ClassElement OrElse TypeOf parent Is InterfaceElement OrElse TypeOf parent Is StructureDocElement Then
                 result.AddWithKey(New DocReference(parent, parent.Name, member), parent.UniqueCrefId)
             End If
-            member.SeeAlsoLinks = result
+            member.ParentLinks = result
         End If
         Return result
     End Function
@@ -562,9 +562,9 @@ Friend Class CommentRepository
         Return _typeFilter.MatchesMember(holderInfo, holderClass)
     End Function
 
-    Friend Function GetInheritedMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ExceptionLinks IsNot Nothing Then
-            Return member.ExceptionLinks
+    Friend Function GetPropertyMembers(ByVal member As CodeMember2) As EntryCollection
+        If member.PropertyLinks IsNot Nothing Then
+            Return member.PropertyLinks
         End If
 
         Dim existing As DocReference = Nothing
@@ -623,7 +623,7 @@ Friend Class CommentRepository
                                         Case TypeOf existing.Target Is PropertyDocumenter
                                             key &= DirectCast(existing.Target, PropertyDocumenter).GetParamList()
                                     End Select
-                                    existing.Target.ModuleLinks.AddWithKey(ownEntry, key)
+                                    existing.Target.OverloadLinks.AddWithKey(ownEntry, key)
                                 End If
                                 existing.Target.RegisterLink(entry)
                                 For Each overload As DocReference In entry.ExternalInfo.OverloadedList
@@ -631,8 +631,8 @@ Friend Class CommentRepository
                                 Next
                                 ' A set with only the seeded own entry is not an overload list, so
                                 ' it is reset to empty.
-                                If existing.Target.ModuleLinks.Count = 1 Then
-                                    existing.Target.ModuleLinks = New EntryCollection()
+                                If existing.Target.OverloadLinks.Count = 1 Then
+                                    existing.Target.OverloadLinks = New EntryCollection()
                                 End If
                             End If
                         End If
@@ -640,7 +640,7 @@ Friend Class CommentRepository
                 Else
                     For Each baseType As CodeMember2 In member.BaseTypeCodeMembers
                         ' If there are more levels of base types, the call is recursive.
-                        inherited = GetInheritedMembers(baseType).Clone()
+                        inherited = GetPropertyMembers(baseType).Clone()
                         For Each entry As DocReference In inherited
                             If Not result.ContainsKey(entry.Label) AndAlso ShouldAdd(entry, member) Then
                                 If entry.Target Is Nothing Then
@@ -654,24 +654,24 @@ Friend Class CommentRepository
                     Next
                 End If
             End If
-            member.ExceptionLinks = result
+            member.PropertyLinks = result
             Return result
         End If
-        member.ExceptionLinks = result
+        member.PropertyLinks = result
         Return result
     End Function
 
-    Friend Function GetNestedTypes(ByVal member As CodeMember2) As EntryCollection
-        If member.ImplementsLinks IsNot Nothing Then
-            Return member.ImplementsLinks
+    Friend Function GetAttachedPropertyMembers(ByVal member As CodeMember2) As EntryCollection
+        If member.AttachedPropertyLinks IsNot Nothing Then
+            Return member.AttachedPropertyLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.ImplementsLinks = result
+            member.AttachedPropertyLinks = result
             Return result
         End If
         Dim fullName As String = member.FullName
-        For Each child As CodeMember2 In _comProperties
+        For Each child As CodeMember2 In _attachedProperties
             If child.ParentFullName.Equals(fullName) Then
                 Dim name As String = child.Name
                 If Not result.ContainsKey(name) Then
@@ -679,13 +679,13 @@ Friend Class CommentRepository
                 End If
             End If
         Next
-        member.ImplementsLinks = result
+        member.AttachedPropertyLinks = result
         Return result
     End Function
 
-    Friend Function GetCallableMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ImplementedByLinks IsNot Nothing Then
-            Return member.ImplementedByLinks
+    Friend Function GetMethodMembers(ByVal member As CodeMember2) As EntryCollection
+        If member.MethodLinks IsNot Nothing Then
+            Return member.MethodLinks
         End If
 
         Dim existing As DocReference = Nothing
@@ -699,7 +699,7 @@ Friend Class CommentRepository
             Dim fullName As String = member.FullName
             Dim name As String
             For Each child As CodeMember2 In _methods
-                ' Constructors are left out here; GetOwnerNames lists them.
+                ' Constructors are left out here; GetConstructorMembers lists them.
                 If DirectCast(child, MethodMember).FunctionKind <> EnvDTE.vsCMFunction.vsCMFunctionConstructor AndAlso child.ParentFullName = fullName Then
                     name = child.Name
                     If Not result.ContainsKey(name) Then
@@ -733,7 +733,7 @@ Friend Class CommentRepository
                                     Next
                                 End If
                             ElseIf existing.Target IsNot Nothing Then
-                                ' Same overload merging as in GetInheritedMembers, applied to
+                                ' Same overload merging as in GetPropertyMembers, applied to
                                 ' methods.
                                 If GetOverloadSet(existing.Target).Count = 0 Then
                                     ownEntry = New DocReference(existing.Target, existing.Target.GetOneLineDeclaration(), member)
@@ -744,21 +744,21 @@ Friend Class CommentRepository
                                         Case TypeOf existing.Target Is PropertyDocumenter
                                             key &= DirectCast(existing.Target, PropertyDocumenter).GetParamList()
                                     End Select
-                                    existing.Target.ModuleLinks.AddWithKey(ownEntry, key)
+                                    existing.Target.OverloadLinks.AddWithKey(ownEntry, key)
                                 End If
                                 existing.Target.RegisterLink(entry)
                                 For Each overload As DocReference In entry.ExternalInfo.OverloadedList
                                     existing.Target.RegisterLink(overload)
                                 Next
-                                If existing.Target.ModuleLinks.Count = 1 Then
-                                    existing.Target.ModuleLinks = New EntryCollection()
+                                If existing.Target.OverloadLinks.Count = 1 Then
+                                    existing.Target.OverloadLinks = New EntryCollection()
                                 End If
                             End If
                         End If
                     Next
                 Else
                     For Each baseType As CodeMember2 In member.BaseTypeCodeMembers
-                        inherited = GetCallableMembers(baseType).Clone()
+                        inherited = GetMethodMembers(baseType).Clone()
                         For Each entry As DocReference In inherited
                             If Not result.ContainsKey(entry.Label) AndAlso ShouldAdd(entry, member) Then
                                 If entry.Target IsNot Nothing Then
@@ -775,20 +775,20 @@ Friend Class CommentRepository
                     Next
                 End If
             End If
-            member.ImplementedByLinks = result
+            member.MethodLinks = result
             Return result
         End If
-        member.ImplementedByLinks = result
+        member.MethodLinks = result
         Return result
     End Function
 
-    Friend Function GetOwnerNames(ByVal member As CodeMember2) As EntryCollection
-        If member.UsedObjectLinks IsNot Nothing Then
-            Return member.UsedObjectLinks
+    Friend Function GetConstructorMembers(ByVal member As CodeMember2) As EntryCollection
+        If member.ConstructorLinks IsNot Nothing Then
+            Return member.ConstructorLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.UsedObjectLinks = result
+            member.ConstructorLinks = result
             Return result
         End If
         Dim baseType As CodeMember2 = Nothing
@@ -821,7 +821,7 @@ Friend Class CommentRepository
                 baseType = member.BaseTypeCodeMembers(1)
             End If
             If baseType IsNot Nothing Then
-                inherited = GetOwnerNames(baseType).Clone()
+                inherited = GetConstructorMembers(baseType).Clone()
                 For Each entry As DocReference In inherited
                     If ShouldAdd(entry, member) AndAlso entry.Target IsNot Nothing AndAlso entry.Target.Accessibility <> EnvDTE.vsCMAccess.vsCMAccessPrivate Then
                         label = entry.Label
@@ -835,22 +835,22 @@ Friend Class CommentRepository
                 Next
             End If
         End If
-        member.UsedObjectLinks = result
+        member.ConstructorLinks = result
         Return result
     End Function
 
-    Friend Function GetDefinedByMembers(ByVal member As CodeMember2) As EntryCollection
+    Friend Function GetExtensionMethodMembers(ByVal member As CodeMember2) As EntryCollection
         Dim existing As DocReference = Nothing
-        If member.OverrideLinks IsNot Nothing Then
-            Return member.OverrideLinks
+        If member.ExtensionMethodLinks IsNot Nothing Then
+            Return member.ExtensionMethodLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.OverrideLinks = result
+            member.ExtensionMethodLinks = result
             Return result
         End If
         Dim entry As DocReference
-        For Each method As MethodMember In _publicMethods
+        For Each method As MethodMember In _extensionMethods
             If IsExtensionFor(method, member) Then
                 Dim name As String = method.Name
                 Dim methodEntry As New DocReference(method, name, member)
@@ -876,7 +876,7 @@ Friend Class CommentRepository
             Catch
             End Try
         Next
-        member.OverrideLinks = result
+        member.ExtensionMethodLinks = result
         Return result
     End Function
 
@@ -964,12 +964,12 @@ Friend Class CommentRepository
     Friend Function GetOverloadSet(ByVal member As CodeMember2) As EntryCollection
         Dim result As EntryCollection = Nothing
         Try
-            If member.ModuleLinks IsNot Nothing Then
-                Return member.ModuleLinks
+            If member.OverloadLinks IsNot Nothing Then
+                Return member.OverloadLinks
             End If
             result = New EntryCollection
             If Not TypeOf member Is MethodMember AndAlso Not TypeOf member Is MethodDocumentation AndAlso Not TypeOf member Is PropertyDocumenter Then
-                member.ModuleLinks = result
+                member.OverloadLinks = result
                 Return result
             End If
             Dim key As String
@@ -1050,19 +1050,19 @@ Friend Class CommentRepository
             If result.Count = 1 Then
                 result = New EntryCollection()
             End If
-            member.ModuleLinks = result
+            member.OverloadLinks = result
         Catch
         End Try
         Return result
     End Function
 
-    Friend Function GetFieldMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ParameterTypeLinks IsNot Nothing Then
-            Return member.ParameterTypeLinks
+    Friend Function GetEventMembers(ByVal member As CodeMember2) As EntryCollection
+        If member.EventLinks IsNot Nothing Then
+            Return member.EventLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.ParameterTypeLinks = result
+            member.EventLinks = result
             Return result
         End If
         Dim inherited As EntryCollection
@@ -1088,7 +1088,7 @@ Friend Class CommentRepository
                 Next
             Else
                 For Each baseType As CodeMember2 In member.BaseTypeCodeMembers
-                    inherited = GetFieldMembers(baseType).Clone()
+                    inherited = GetEventMembers(baseType).Clone()
                     For Each entry As DocReference In inherited
                         If Not result.ContainsKey(entry.Label) Then
                             If entry.Target IsNot Nothing Then
@@ -1107,13 +1107,13 @@ Friend Class CommentRepository
         End If
         ' Events inherited from repository base types are walked recursively; private ones are
         ' skipped.
-        member.ParameterTypeLinks = result
+        member.EventLinks = result
         Return result
     End Function
 
     Friend Function GetNamespaceChildren(ByVal member As CodeMember2) As EntryCollection
-        If member.OverloadLinks IsNot Nothing Then
-            Return member.OverloadLinks
+        If member.NamespaceLinks IsNot Nothing Then
+            Return member.NamespaceLinks
         End If
         Dim result As New EntryCollection
         Dim fullName As String = member.FullName
@@ -1123,17 +1123,17 @@ Friend Class CommentRepository
                 result.TryAdd(New DocReference(child, member), child.Name)
             End If
         Next
-        member.OverloadLinks = result
+        member.NamespaceLinks = result
         Return result
     End Function
 
     Friend Function GetModuleMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.FieldLinks IsNot Nothing Then
-            Return member.FieldLinks
+        If member.ClassLinks IsNot Nothing Then
+            Return member.ClassLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.FieldLinks = result
+            member.ClassLinks = result
             Return result
         End If
         Dim fullName As String = member.FullName
@@ -1154,14 +1154,14 @@ Friend Class CommentRepository
                 End If
             End If
         Next
-        member.FieldLinks = result
+        member.ClassLinks = result
         Return result
     End Function
 
     Friend Function GetBaseClassMembers(ByVal member As CodeMember2) As EntryCollection
         Dim foundType As Type = Nothing
-        If member.EnumLinks IsNot Nothing Then
-            Return member.EnumLinks
+        If member.BaseClassLinks IsNot Nothing Then
+            Return member.BaseClassLinks
         End If
         Dim classElement As ClassElement
         Dim baseClass As ClassElement
@@ -1184,13 +1184,13 @@ Friend Class CommentRepository
             Catch
             End Try
         End If
-        member.EnumLinks = result
+        member.BaseClassLinks = result
         Return result
     End Function
 
     Friend Function GetDerivedClasses(ByVal member As CodeMember2) As EntryCollection
-        If member.NamespaceLinks IsNot Nothing Then
-            Return member.NamespaceLinks
+        If member.DerivedClassLinks IsNot Nothing Then
+            Return member.DerivedClassLinks
         End If
         Dim fullName As String
         Dim baseName As String
@@ -1215,19 +1215,19 @@ Friend Class CommentRepository
                 End Try
             End If
         Next
-        member.NamespaceLinks = result
+        member.DerivedClassLinks = result
         Return result
     End Function
 
     Friend Function GetFormMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.PropertyLinks IsNot Nothing Then
-            Return member.PropertyLinks
+        If member.FormLinks IsNot Nothing Then
+            Return member.FormLinks
         End If
         Dim fullName As String
         Dim result As New EntryCollection
         If ProjectProfile.showFormsSeparate Then
             If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-                member.PropertyLinks = result
+                member.FormLinks = result
                 Return result
             End If
             fullName = member.FullName
@@ -1236,7 +1236,7 @@ Friend Class CommentRepository
                     result.TryAdd(New DocReference(child, member), child.Name)
                 End If
             Next
-            member.PropertyLinks = result
+            member.FormLinks = result
             Return result
         End If
         ' When forms are not shown separately, the empty result is not cached.
@@ -1244,12 +1244,12 @@ Friend Class CommentRepository
     End Function
 
     Friend Function GetNamespaceModules(ByVal member As CodeMember2) As EntryCollection
-        If member.MethodLinks IsNot Nothing Then
-            Return member.MethodLinks
+        If member.ModuleLinks IsNot Nothing Then
+            Return member.ModuleLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is NamespaceDocElement Then
-            member.MethodLinks = result
+            member.ModuleLinks = result
             Return result
         End If
         Dim fullName As String = member.FullName
@@ -1263,17 +1263,17 @@ Friend Class CommentRepository
                 result.TryAdd(New DocReference(child, member), child.Name)
             End If
         Next
-        member.MethodLinks = result
+        member.ModuleLinks = result
         Return result
     End Function
 
     Friend Function GetInterfaceMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ConstructorLinks IsNot Nothing Then
-            Return member.ConstructorLinks
+        If member.InterfaceLinks IsNot Nothing Then
+            Return member.InterfaceLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.ConstructorLinks = result
+            member.InterfaceLinks = result
             Return result
         End If
         Dim fullName As String = member.FullName
@@ -1282,17 +1282,17 @@ Friend Class CommentRepository
                 result.TryAdd(New DocReference(child, member), child.Name)
             End If
         Next
-        member.ConstructorLinks = result
+        member.InterfaceLinks = result
         Return result
     End Function
 
     Friend Function GetStructureMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ReturnTypeLinks IsNot Nothing Then
-            Return member.ReturnTypeLinks
+        If member.StructureLinks IsNot Nothing Then
+            Return member.StructureLinks
         End If
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.ReturnTypeLinks = result
+            member.StructureLinks = result
             Return result
         End If
         Dim fullName As String = member.FullName
@@ -1301,18 +1301,18 @@ Friend Class CommentRepository
                 result.TryAdd(New DocReference(child, member), child.Name)
             End If
         Next
-        member.ReturnTypeLinks = result
+        member.StructureLinks = result
         Return result
     End Function
 
     Friend Function GetEnumerationMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.EventLinks IsNot Nothing Then
-            Return member.EventLinks
+        If member.EnumLinks IsNot Nothing Then
+            Return member.EnumLinks
         End If
         Dim fullName As String
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.EventLinks = result
+            member.EnumLinks = result
             Return result
         End If
         fullName = member.FullName
@@ -1321,7 +1321,7 @@ Friend Class CommentRepository
                 result.TryAdd(New DocReference(child, member), child.Name)
             End If
         Next
-        member.EventLinks = result
+        member.EnumLinks = result
         Return result
     End Function
 
@@ -1346,13 +1346,13 @@ Friend Class CommentRepository
     End Function
 
     Friend Function GetVariableMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.ClassLinks IsNot Nothing Then
-            Return member.ClassLinks
+        If member.VariableLinks IsNot Nothing Then
+            Return member.VariableLinks
         End If
         Dim baseType As CodeMember2 = Nothing
         Dim result As New EntryCollection
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.ClassLinks = result
+            member.VariableLinks = result
             Return result
         End If
         Dim inherited As EntryCollection
@@ -1378,18 +1378,18 @@ Friend Class CommentRepository
                 Next
             End If
         End If
-        member.ClassLinks = result
+        member.VariableLinks = result
         Return result
     End Function
 
     Friend Function GetConstantMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.InterfaceLinks IsNot Nothing Then
-            Return member.InterfaceLinks
+        If member.ConstantLinks IsNot Nothing Then
+            Return member.ConstantLinks
         End If
         Dim result As New EntryCollection
         ' Enums are accepted because enum items are stored in _constants.
         If Not TypeOf member Is ClassElement AndAlso Not TypeOf member Is InterfaceElement AndAlso Not TypeOf member Is NamespaceDocElement AndAlso Not TypeOf member Is EnumDocElement AndAlso Not TypeOf member Is StructureDocElement Then
-            member.InterfaceLinks = result
+            member.ConstantLinks = result
             Return result
         End If
         Dim baseType As CodeMember2 = Nothing
@@ -1419,20 +1419,20 @@ Friend Class CommentRepository
                 Next
             End If
         End If
-        member.InterfaceLinks = result
+        member.ConstantLinks = result
         Return result
     End Function
 
     Friend Function GetCombinedMembers(ByVal member As CodeMember2) As EntryCollection
-        If member.StructureLinks IsNot Nothing Then
-            Return member.StructureLinks
+        If member.VariableAndConstantLinks IsNot Nothing Then
+            Return member.VariableAndConstantLinks
         End If
         Dim result As EntryCollection = GetVariableMembers(member).Clone()
         For Each entry As DocReference In GetConstantMembers(member)
             ' Constants are keyed by cref name, not by the short name used for variables.
             result.TryAdd(entry, entry.CrefName)
         Next
-        member.StructureLinks = result
+        member.VariableAndConstantLinks = result
         Return result
     End Function
 
@@ -1493,8 +1493,8 @@ Friend Class CommentRepository
         InsertCodeElements(parentFullName, _variables)
         InsertCodeElements(parentFullName, _constants)
         InsertCodeElements(parentFullName, _declares)
-        InsertCodeElements(parentFullName, _publicMethods)
-        InsertCodeElements(parentFullName, _comProperties)
+        InsertCodeElements(parentFullName, _extensionMethods)
+        InsertCodeElements(parentFullName, _attachedProperties)
     End Sub
 
     Private Sub InsertCodeElements(ByVal parentFullName As String, ByVal members As CodeMemberCollection)
@@ -1949,10 +1949,10 @@ Friend Class CommentRepository
                         uniqueCrefId = obj.UniqueCrefId
                         collection.AddWithCrefId(obj, uniqueCrefId)
                         AllItems.AddWithCrefId(obj, uniqueCrefId)
-                        ' Extension methods are also listed in _publicMethods, which
-                        ' GetDefinedByMembers scans to attach them to the types they extend.
+                        ' Extension methods are also listed in _extensionMethods, which
+                        ' GetExtensionMethodMembers scans to attach them to the types they extend.
                         If collection Is _methods AndAlso DirectCast(obj, MethodMember).IsExtensionMethod Then
-                            _publicMethods.AddWithCrefId(obj, uniqueCrefId)
+                            _extensionMethods.AddWithCrefId(obj, uniqueCrefId)
                         End If
                     End If
                 End If
@@ -2011,7 +2011,7 @@ Friend Class CommentRepository
                     member.CommentLines = member.GenerateXmlComment()
                     member.CommentFormat = OutputFormat.Chm
                     member.HasComment = True
-                    collection = _comProperties
+                    collection = _attachedProperties
                     flag6 = True
                 End If
                 If flag6 Then

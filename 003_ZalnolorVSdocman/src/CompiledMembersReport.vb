@@ -30,11 +30,11 @@ Friend Class CompiledMembersReport
         ' Methods and declares are added together into a single line.
         pairs = New KeyValuePair(Of String, CodeMemberCollection())("Methods", New CodeMemberCollection() {repository._methods, repository._declares})
         list1.Add(pairs)
-        pairs = New KeyValuePair(Of String, CodeMemberCollection())("Extension methods", New CodeMemberCollection() {repository._publicMethods})
+        pairs = New KeyValuePair(Of String, CodeMemberCollection())("Extension methods", New CodeMemberCollection() {repository._extensionMethods})
         list1.Add(pairs)
         pairs = New KeyValuePair(Of String, CodeMemberCollection())("Properties", New CodeMemberCollection() {repository._properties})
         list1.Add(pairs)
-        pairs = New KeyValuePair(Of String, CodeMemberCollection())("Attached properties", New CodeMemberCollection() {repository._comProperties})
+        pairs = New KeyValuePair(Of String, CodeMemberCollection())("Attached properties", New CodeMemberCollection() {repository._attachedProperties})
         list1.Add(pairs)
         pairs = New KeyValuePair(Of String, CodeMemberCollection())("Variables (fields)", New CodeMemberCollection() {repository._variables})
         list1.Add(pairs)

@@ -490,7 +490,7 @@ Friend Class TopicNameResolver
     ' Regular properties take precedence over COM properties of the same name.
     Dim found As CodeMember2 = repository._properties.GetByParameterlessId(name)
     If (found Is Nothing) Then
-      found = repository._comProperties.GetByParameterlessId(name)
+      found = repository._attachedProperties.GetByParameterlessId(name)
     End If
     Return found
   End Function
