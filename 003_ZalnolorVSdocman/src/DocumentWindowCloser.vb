@@ -140,7 +140,7 @@ Friend Class DocumentWindowCloser
     ' The requested interface is the service's own GUID. The raw pointer is released once the
     ' runtime wrapper holds its own reference.
     Dim riid As Guid = guidService
-    Dim lookup As IComServiceLookup = CType(serviceProvider, IComServiceLookup)
+    Dim lookup As Microsoft.VisualStudio.OLE.Interop.IServiceProvider = CType(serviceProvider, Microsoft.VisualStudio.OLE.Interop.IServiceProvider)
     Dim servicePtr As IntPtr
     Dim hr As Integer = lookup.QueryService(guidService, riid, servicePtr)
     If hr <> 0 Then
@@ -153,14 +153,4 @@ Friend Class DocumentWindowCloser
     End If
     Return result
   End Function
-
-  <ComImport(), Guid("6D5140C1-7436-11CE-8034-00AA006009FA"), ComVisible(True), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> _
-  Friend Interface IComServiceLookup
-    ''' <summary>
-    ''' PreserveSig returns the HRESULT to the caller instead of turning it into an exception.
-    ''' </summary>
-    <MethodImpl(MethodImplOptions.PreserveSig)> _
-    Function QueryService(<[In]()> ByRef guidService As Guid, <[In]()> ByRef riid As Guid, <Out()> ByRef ppvObject As IntPtr) As Integer
-
-  End Interface
 End Class

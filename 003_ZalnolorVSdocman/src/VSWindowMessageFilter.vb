@@ -292,7 +292,7 @@ Friend Class VsWindowUtil
         ' The service is requested through its own interface, so the service GUID is also used
         ' as the interface ID.
         Dim siid As Guid = sid
-        Dim oleService As IComServiceProvider = CType(dte, IComServiceProvider)
+        Dim oleService As Microsoft.VisualStudio.OLE.Interop.IServiceProvider = CType(dte, Microsoft.VisualStudio.OLE.Interop.IServiceProvider)
         Dim pointer As IntPtr
         Dim hr As Integer = oleService.QueryService(sid, siid, pointer)
 
@@ -443,17 +443,6 @@ Friend Class VsWindowUtil
 #End Region
 
     End Class
-
-    ' The COM service provider of the environment
-    <ComImport(), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), ComVisible(True), Guid("6D5140C1-7436-11CE-8034-00AA006009FA")> _
-    Private Interface IComServiceProvider
-        ''' <summary>
-        ''' PreserveSig returns the HRESULT as an integer instead of throwing, so GetService can
-        ''' check it before using the pointer.
-        ''' </summary>
-        <PreserveSig()> _
-        Function QueryService(<[In]()> ByRef guidService As Guid, <[In]()> ByRef riid As Guid, <Out()> ByRef pvObject As IntPtr) As Integer
-    End Interface
 
 #End Region
 
