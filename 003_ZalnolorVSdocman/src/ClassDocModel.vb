@@ -283,7 +283,7 @@ Friend Class GenericParameterInfo
                 code = Mid(code, p + 1).TrimStart()
             End While
 
-            ' 26-12-2006: Parse parameter list (UT 1407826)
+            ' 26-12-2006: Parse parameter list
             ' Dictionary<TKey, TValue> where TKey : struct, IConvertible where TValue : List<string>
             Dim pn As Integer = InStr(1, code, "<")
             ' pn becomes the first character after "<". Without "<" there are no type parameters,

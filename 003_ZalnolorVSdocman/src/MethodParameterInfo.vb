@@ -70,7 +70,7 @@ Friend Class MethodParameterInfo
     Protected Overrides Sub Parse(ByVal param As EnvDTE.CodeParameter, _
         ByVal cm As CodeMember2)
 
-        ' Get declaration string directly from source (UT 1367670)
+        ' Get declaration string directly from source
         Dim paramDecl As String = String.Empty
         paramDecl = GetParamDeclarationString(param)
         ' 11-02-2010: Get also attributes
@@ -93,7 +93,7 @@ Friend Class MethodParameterInfo
             _isOptional = True
         End If
 
-        ' 20-12-2006: Read also "params" keyword (UT 1396434)
+        ' 20-12-2006: Read also "params" keyword
         If StringHelper.IndexOfOutsideQuotes(paramDecl, "params ", 1) Then
             _isParamArray = True
         Else
@@ -292,7 +292,7 @@ Friend Class MethodParameterInfo
             _isOptional = True
         End If
 
-        ' 20-12-2006: Read also "params" keyword (UT 1396434)
+        ' 20-12-2006: Read also "params" keyword
         If StringHelper.IndexOfOutsideQuotes(line, "params ", 1) Then
             _isParamArray = True
         Else
