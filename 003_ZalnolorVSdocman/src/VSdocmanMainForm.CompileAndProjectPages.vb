@@ -148,7 +148,7 @@ Partial Friend Class VSdocmanMainForm
       Me._selectedProfile.templateFolder = TemplatesFolderBox.Text
       ' TextChanged only marks the folder as edited. The list is rebuilt on Leave, so typing a
       ' path doesn't rescan the disk on each key.
-      _suppressEvents = True
+      _templatesFolderEdited = True
     Catch
     End Try
   End Sub
@@ -157,10 +157,10 @@ Partial Friend Class VSdocmanMainForm
       e As EventArgs) Handles TemplatesFolderBox.Leave
     Try
       ' Refresh only when the text changed since the last Leave, then clear the mark.
-      If _suppressEvents Then
+      If _templatesFolderEdited Then
         RefreshTemplateList()
       End If
-      _suppressEvents = False
+      _templatesFolderEdited = False
     Catch
     End Try
   End Sub
@@ -442,7 +442,7 @@ Partial Friend Class VSdocmanMainForm
   Private Sub PopulateFilesTree()
 
     ' clear the tree, fill project files here, change check status and sort tree
-    _isRefreshing = False
+    _statisticsEnabled = False
     FilesTree.Nodes.Clear()
     Dim mainProjectPath As String = Nothing
 
@@ -492,7 +492,7 @@ Partial Friend Class VSdocmanMainForm
     FilesTree.EndUpdate()
     ' Statistics stay off until every node exists. Checking nodes above raises AfterCheck, and
     ' folder texts must stay bare while FindOrAddChildNode matches them by name.
-    _isRefreshing = True
+    _statisticsEnabled = True
     UpdateFileStatistics()
 
     ' sort tree
@@ -508,7 +508,7 @@ Partial Friend Class VSdocmanMainForm
   Private Sub UpdateFileStatistics()
 
     ' Skipped while the tree is being filled (see PopulateFilesTree).
-    If Not _isRefreshing Then Exit Sub
+    If Not _statisticsEnabled Then Exit Sub
 
     With FilesTree
       .BeginUpdate()
@@ -519,14 +519,14 @@ Partial Friend Class VSdocmanMainForm
 
       ' update labels showing selected/total files
       FilesStatisticsLabel.Text = "Selected/total files: "
-      ' Count5 is checked files, Count4 is all files and Count6 is all folders, each taken over
+      ' TotalCheckedFileCount is checked files, TotalFileCount is all files and TotalFolderCount is all folders, each taken over
       ' the whole tree.
       FilesStatisticsLabel.Text &=
-          statistics.Count5 & "/"
+          statistics.TotalCheckedFileCount & "/"
       FilesStatisticsLabel.Text &=
-          statistics.Count4 & "   Total Folders: "
+          statistics.TotalFileCount & "   Total Folders: "
       FilesStatisticsLabel.Text &=
-          statistics.Count6
+          statistics.TotalFolderCount
     End With
   End Sub
 
@@ -548,9 +548,9 @@ Partial Friend Class VSdocmanMainForm
         nodeName = nodeName.Substring(0, pos).TrimEnd
       End If
       nodeName &= " ("
-      nodeName &= statistics.Count5
+      nodeName &= statistics.TotalCheckedFileCount
       nodeName &= "/"
-      nodeName &= statistics.Count4
+      nodeName &= statistics.TotalFileCount
       nodeName &= ")"
       node.Text = nodeName
 
@@ -558,8 +558,8 @@ Partial Friend Class VSdocmanMainForm
       node.NodeFont = GetNodeFont(True)
 
       ' Gray when no file below is checked, DimGray when some are, Black when all are.
-      If statistics.Count5 <> 0 Then
-        If statistics.Count5 < statistics.Count4 Then
+      If statistics.TotalCheckedFileCount <> 0 Then
+        If statistics.TotalCheckedFileCount < statistics.TotalFileCount Then
           node.ForeColor = Color.DimGray
         Else
           node.ForeColor = Color.Black
@@ -574,16 +574,16 @@ Partial Friend Class VSdocmanMainForm
 
   Private Function GetNodeFont(isBold As Boolean) As Font
 
-    If _baseFont Is Nothing Then
+    If _boldFont Is Nothing Then
       ' Fonts are made once. The tree's own font becomes bold and serves folders, while file
       ' nodes get a regular copy of it.
       FilesTree.Font = New Font(FilesTree.Font, FontStyle.Bold)
-      _baseFont = FilesTree.Font
-      _emphasisFont = New Font(_baseFont, FontStyle.Regular)
+      _boldFont = FilesTree.Font
+      _regularFont = New Font(_boldFont, FontStyle.Regular)
     End If
 
-    If Not isBold Then Return _emphasisFont
-    Return _baseFont
+    If Not isBold Then Return _regularFont
+    Return _boldFont
 
   End Function
 
@@ -769,23 +769,22 @@ Partial Friend Class VSdocmanMainForm
   Private Function CountNodes(
       nodes As System.Windows.Forms.TreeNodeCollection,
       visitor As NodeVisitor) As SubNodesInfo
-    ' A childless node counts as a file, a node with children as a folder. Count4/Count5
-    ' (all/checked files) and Count6/Count7 (all/checked folders) add up through every level,
-    ' while Count0 to Count3 count only this level. Example: one checked root file plus folder A
-    ' holding three files, two of them checked, gives Count4 = 4, Count5 = 3, Count6 = 1, Count0
-    ' = 1, Count2 = 1.
+    ' A childless node counts as a file, a node with children as a folder. The Total counts add
+    ' up through every level, the others count only this level. Example: one checked root file
+    ' plus folder A holding three files, two of them checked, gives TotalFileCount = 4,
+    ' TotalCheckedFileCount = 3, TotalFolderCount = 1, FileCount = 1, FolderCount = 1.
     Dim result As New SubNodesInfo()
     For Each node As TreeNode In nodes
       Dim subResult As SubNodesInfo
 
       ' Check if node is a file node (without children)
       If node.Nodes.Count <= 0 Then
-        result.Count0 += 1
-        result.Count4 += 1
+        result.FileCount += 1
+        result.TotalFileCount += 1
 
         If node.Checked Then
-          result.Count1 += 1
-          result.Count5 += 1
+          result.CheckedFileCount += 1
+          result.TotalCheckedFileCount += 1
         End If
       Else ' folder node with children node
 
@@ -798,15 +797,15 @@ Partial Friend Class VSdocmanMainForm
         End If
 
         ' update folders and files counters for the current node:
-        result.Count2 += 1
-        result.Count6 += subResult.Count6 + 1
-        result.Count4 += subResult.Count4
-        result.Count5 += subResult.Count5
-        result.Count7 += subResult.Count7
+        result.FolderCount += 1
+        result.TotalFolderCount += subResult.TotalFolderCount + 1
+        result.TotalFileCount += subResult.TotalFileCount
+        result.TotalCheckedFileCount += subResult.TotalCheckedFileCount
+        result.TotalCheckedFolderCount += subResult.TotalCheckedFolderCount
 
         If node.Checked Then
-          result.Count3 += 1
-          result.Count7 += 1
+          result.CheckedFolderCount += 1
+          result.TotalCheckedFolderCount += 1
         End If
       End If
     Next

@@ -258,6 +258,6 @@ Partial Class VSdocmanMainForm
     Friend Dte As EnvDTE.DTE
     Friend Dispatcher As VSdocmanDispatcher
     Private _settingsState As Zalnolor.VSdocman.Settings.SettingsManager
-    Private _baseFont As System.Drawing.Font
-    Private _emphasisFont As System.Drawing.Font
+    Private _boldFont As System.Drawing.Font
+    Private _regularFont As System.Drawing.Font
 End Class

@@ -54,14 +54,14 @@ Partial Friend Class VSdocmanMainForm
 
     Private Class SubNodesInfo
         ' Fields
-        Friend Count0 As Integer = 0
-        Friend Count1 As Integer = 0
-        Friend Count2 As Integer = 0
-        Friend Count3 As Integer = 0
-        Friend Count4 As Integer = 0
-        Friend Count5 As Integer = 0
-        Friend Count6 As Integer = 0
-        Friend Count7 As Integer = 0
+        Friend FileCount As Integer = 0
+        Friend CheckedFileCount As Integer = 0
+        Friend FolderCount As Integer = 0
+        Friend CheckedFolderCount As Integer = 0
+        Friend TotalFileCount As Integer = 0
+        Friend TotalCheckedFileCount As Integer = 0
+        Friend TotalFolderCount As Integer = 0
+        Friend TotalCheckedFolderCount As Integer = 0
     End Class
 
     Private Delegate Sub NodeVisitor(ByVal node As TreeNode, ByVal subNodesInfo As SubNodesInfo)

@@ -15,7 +15,7 @@ Partial Friend Class VSdocmanMainForm
 
         Try
             'save progam settings
-            LoadSettingsFromIde()
+            SaveWindowLayout()
             ' cmdOK_Click has already saved everything and set OK before closing, so this block
             ' runs only for Cancel or a close without OK. Current edits are written out before the
             ' user is asked about the remaining pending changes.
@@ -49,11 +49,11 @@ Partial Friend Class VSdocmanMainForm
         End Try
     End Sub
 
-    Private Sub LoadSettingsFromIde()
+    Private Sub SaveWindowLayout()
         ProfileSettings.SaveMainWindowLayout(Dte, Me)
     End Sub
 
-    Private Sub SaveSettingsToIde()
+    Private Sub LoadWindowLayout()
         ProfileSettings.LoadMainWindowLayout(Dte, Me)
     End Sub
 
@@ -468,7 +468,7 @@ Partial Friend Class VSdocmanMainForm
 
         ' Projects of this kind cannot be compiled. The header is painted green instead of the
         ' system colors used in the other branch.
-        If Me.CurrentProject.Kind = "{CF158E87-00FA-471F-BD63-4D25775E94A7}" Then
+        If Me.CurrentProject.Kind = SolutionWideProject.SolutionKindGuid Then
             SetCompilePaneEnabled(False)
 
             If TypeOf Me.PanelProjectOptions.Renderer Is ActiproSoftware.UIStudio.NavigationBar.Office2003NavigationBarRenderer Then
@@ -629,7 +629,7 @@ Partial Friend Class VSdocmanMainForm
         ' While the combo is rebuilt, this flag makes ProfilesComboBox_SelectedIndexChanged return
         ' early. Otherwise clearing the list and setting SelectedItem would save and reload
         ' profiles.
-        _isLoaded = True
+        _populatingProjectProfiles = True
 
         Try
             Dim alProfileNames As LineList
@@ -664,21 +664,21 @@ Partial Friend Class VSdocmanMainForm
                     Exit For
                 End If
             Next
-            ' The profile the solution assigns to this project is shown as _firstText & "(name)".
+            ' The profile the solution assigns to this project is shown as _activeProfilePrefix & "(name)".
             ' ProfilesComboBox_SelectedIndexChanged strips exactly this wrapper, so both places
             ' must change together.
-            ProfilesComboBox.Items.Item(index) = Me._firstText & "(" & actuallySelectedProfileForCurrentPrj & ")"
+            ProfilesComboBox.Items.Item(index) = Me._activeProfilePrefix & "(" & actuallySelectedProfileForCurrentPrj & ")"
         Catch
         End Try
 
-        _isLoaded = False
+        _populatingProjectProfiles = False
     End Sub
 
 
     Private Sub PopulateSolutionProfileList()
         ' Suppresses SolutionProfilesComboBox_SelectedIndexChanged while the list is rebuilt, the
-        ' same way _isLoaded does for the project combo.
-        _isDirty = True
+        ' same way _populatingProjectProfiles does for the project combo.
+        _populatingSolutionProfiles = True
 
         Try
             Dim alProfileNames As LineList
@@ -697,7 +697,7 @@ Partial Friend Class VSdocmanMainForm
                 SolutionProfilesComboBox.Items.Add(sortedArray(i))
             Next
             ' This last entry is not a profile. Choosing it opens the profile manager.
-            SolutionProfilesComboBox.Items.Add(Me._secondText)
+            SolutionProfilesComboBox.Items.Add(Me._profileManagerItemText)
 
             Dim name As String = Preferences.SolutionStore.GetActiveProfileName()
             If Not SolutionProfilesComboBox.Items.Contains(name) Then
@@ -708,7 +708,7 @@ Partial Friend Class VSdocmanMainForm
         Catch
         End Try
 
-        _isDirty = False
+        _populatingSolutionProfiles = False
     End Sub
 
     Private Sub SetCompilePaneEnabled(ByVal isEnabled As Boolean)
@@ -771,7 +771,7 @@ Partial Friend Class VSdocmanMainForm
 
 
     Private Sub ProfilesComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfilesComboBox.SelectedIndexChanged
-        If _isLoaded Then
+        If _populatingProjectProfiles Then
             Exit Sub
         End If
 
@@ -783,9 +783,9 @@ Partial Friend Class VSdocmanMainForm
             Dim selectedProfile As String
             selectedProfile = CType(Me.ProfilesComboBox.SelectedItem, String)
 
-            If selectedProfile.StartsWith(_firstText & "(") Then
+            If selectedProfile.StartsWith(_activeProfilePrefix & "(") Then
                 'remove markers for actualy selected profile
-                selectedProfile = selectedProfile.Substring(_firstText.Length + 1)
+                selectedProfile = selectedProfile.Substring(_activeProfilePrefix.Length + 1)
                 selectedProfile = selectedProfile.Substring(0, selectedProfile.Length - 1)
             End If
 
@@ -800,7 +800,7 @@ Partial Friend Class VSdocmanMainForm
 
     Private Sub SolutionProfilesComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SolutionProfilesComboBox.SelectedIndexChanged
 
-        If _isDirty Then
+        If _populatingSolutionProfiles Then
             Exit Sub
         End If
 
@@ -812,7 +812,7 @@ Partial Friend Class VSdocmanMainForm
             selectedProfile = CType(Me.SolutionProfilesComboBox.SelectedItem, String)
 
 
-            If selectedProfile = _secondText Then
+            If selectedProfile = _profileManagerItemText Then
                 Dim frm As New Zalnolor.VSdocman.Settings.Gui.ProfileManager(Me.Preferences)
                 frm.ShowDialog()
                 ' Rebuilding the list reselects the current profile, or "default" if that is gone.

@@ -380,7 +380,7 @@ Partial Friend Class VSdocmanMainForm
 
                 ' This sits in the inner Try, so it is skipped if centering throws. A failure here
                 ' still lets the rest of Load run.
-                SaveSettingsToIde()
+                LoadWindowLayout()
                 ' register for the help (F1 events)
                 ContextHelp.HelpNamespace = HelpSettings.HelpFileName
             Catch

@@ -5,16 +5,16 @@ Partial Class VSdocmanMainForm : Inherits System.Windows.Forms.Form
     ''' another profile is assigned does not fail on a null reference.
     ''' </summary>
     Private _selectedProfile As Settings.ProjectProfile = New Settings.ProjectProfile()
-    Private _firstText As String = "Active "
-    Private _secondText As String = "Profile Manager..."
-    Private _isLoaded As Boolean = False
-    Private _isDirty As Boolean = False
-    Private _suppressEvents As Boolean = False
+    Private _activeProfilePrefix As String = "Active "
+    Private _profileManagerItemText As String = "Profile Manager..."
+    Private _populatingProjectProfiles As Boolean = False
+    Private _populatingSolutionProfiles As Boolean = False
+    Private _templatesFolderEdited As Boolean = False
     ''' <summary>
     ''' Starts True while the other state flags start False, so any code reading it from
-    ''' construction onward sees the refreshing state until something clears it.
+    ''' construction onward finds the statistics enabled until something clears it.
     ''' </summary>
-    Private _isRefreshing As Boolean = True
+    Private _statisticsEnabled As Boolean = True
 
 #Region " Windows Form Designer generated code "
 

@@ -277,7 +277,7 @@ Namespace Settings
 
             ' Projects of this kind are not in ProjectSettingsData; they share the common project
             ' settings stored with the solution.
-            If project.Kind = "{CF158E87-00FA-471F-BD63-4D25775E94A7}" Then
+            If project.Kind = SolutionWideProject.SolutionKindGuid Then
                 Return SolutionFolderSettings
             Else
                 Dim settings As ProjectSettings2 = Nothing

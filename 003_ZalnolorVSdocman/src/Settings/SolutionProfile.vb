@@ -239,7 +239,7 @@ Namespace Settings
             Dim projectName As String = DteProjectHelper.GetFolderName(project.Name)
 
             'check for the doc. project 'External documentation'
-            If project.Kind = "{CF158E87-00FA-471F-BD63-4D25775E94A7}" Then
+            If project.Kind = SolutionWideProject.SolutionKindGuid Then
                 'return the solution profile name (project is not included)
                 projInfo = New ProjectInfo(projectName, Me.ProfileName, False)
                 ' This ProjectInfo is built on each call and never stored in the list.
