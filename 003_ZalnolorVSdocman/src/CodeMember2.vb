@@ -88,7 +88,7 @@ Friend MustInherit Class CodeMember2
     Private _parentFullName As String = Nothing
     Private _parentCrefId As String = Nothing
     Private _parentName As String = Nothing
-    Private _isSelected As Boolean
+    Private _hasAmbiguousName As Boolean
     Private _memberElement As CodeElement
     Private _pendingComment As String = Nothing
     Private _commentLines As LineList = New LineList
@@ -851,12 +851,12 @@ Friend MustInherit Class CodeMember2
         End Get
     End Property
 
-    Friend Property IsSelected() As Boolean
+    Friend Property HasAmbiguousName() As Boolean
         Get
-            Return Me._isSelected
+            Return Me._hasAmbiguousName
         End Get
         Set(ByVal Value As Boolean)
-            Me._isSelected = Value
+            Me._hasAmbiguousName = Value
         End Set
     End Property
 
@@ -2433,7 +2433,7 @@ Friend MustInherit Class CodeMember2
         Return strParamList
     End Function
 
-    Friend Shared Function IsInputParameter(ByVal parameter As CodeParameter2) As Boolean
+    Friend Shared Function IsByRefParameter(ByVal parameter As CodeParameter2) As Boolean
         ' True only for ByRef/ref and out parameters.
         Select Case parameter.ParameterKind
             Case vsCMParameterKind.vsCMParameterKindRef, vsCMParameterKind.vsCMParameterKindOut
@@ -2850,7 +2850,7 @@ Friend MustInherit Class CodeMember2
             ' empty string and leaves the cache as Nothing, so the next call builds it again.
             If Me._vbDeclaration Is Nothing Then
                 writer = New VbDeclarationWriter(Me)
-                Me._vbDeclaration = writer.GetName
+                Me._vbDeclaration = writer.GetDeclaration
             End If
             Return Me._vbDeclaration
         Catch
@@ -2896,7 +2896,7 @@ Friend MustInherit Class CodeMember2
         Try
             If Me._csharpDeclaration Is Nothing Then
                 writer = New DeclarationWriter(Me)
-                Me._csharpDeclaration = writer.GetName
+                Me._csharpDeclaration = writer.GetDeclaration
             End If
             Return Me._csharpDeclaration
         Catch
@@ -2938,7 +2938,7 @@ Friend MustInherit Class CodeMember2
         Try
             If Me._cppDeclaration Is Nothing Then
                 writer = New CppDeclarationWriter(Me)
-                Me._cppDeclaration = writer.GetName
+                Me._cppDeclaration = writer.GetDeclaration
             End If
             Return Me._cppDeclaration
         Catch
@@ -2972,7 +2972,7 @@ Friend MustInherit Class CodeMember2
         Try
             If Me._cpp2Declaration Is Nothing Then
                 writer = New CppDeclarationBuilder(Me)
-                Me._cpp2Declaration = writer.GetName
+                Me._cpp2Declaration = writer.GetDeclaration
             End If
             Return Me._cpp2Declaration
         Catch
@@ -3006,7 +3006,7 @@ Friend MustInherit Class CodeMember2
         Try
             If Me._jscriptDeclaration Is Nothing Then
                 writer = New JScriptDeclarationWriter(Me)
-                Me._jscriptDeclaration = writer.GetName
+                Me._jscriptDeclaration = writer.GetDeclaration
             End If
             Return Me._jscriptDeclaration
         Catch

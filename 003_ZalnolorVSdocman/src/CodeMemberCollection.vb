@@ -31,12 +31,12 @@ Friend Class CodeMemberCollection
 
     ' check if a different CodeMember2 with the same name and kind has a different parent
     Public Sub FlagAmbiguousMembers()
-        'set all instances to NOT IsSelected
+        'set all instances to NOT HasAmbiguousName
         Dim duplicate As New Dictionary(Of String, CodeMember2)
-        ' IsSelected is reset on each member when the loop reaches it. The earlier member a match
+        ' HasAmbiguousName is reset on each member when the loop reaches it. The earlier member a match
         ' is found against has already been reset, so setting it to True below is not undone.
         For Each codeMember As CodeMember2 In Me
-            codeMember.IsSelected = False
+            codeMember.HasAmbiguousName = False
             ' Every later member is compared only with the first one seen under this key. For
             ' example, with A.Foo, B.Foo and a second A.Foo of the same kind, A.Foo and B.Foo are
             ' flagged, and the second A.Foo is not.
@@ -47,8 +47,8 @@ Friend Class CodeMemberCollection
                 Continue For
             End If
             If Not cm.ParentFullName.Equals(codeMember.ParentFullName) Then
-                codeMember.IsSelected = True
-                cm.IsSelected = True
+                codeMember.HasAmbiguousName = True
+                cm.HasAmbiguousName = True
             End If
         Next
     End Sub

@@ -349,8 +349,8 @@ Friend Class CommentRepository
         ' These steps run once after all projects, so they use the settings and type filter of the
         ' last profile processed. Forms are removed before property helpers are generated, so no
         ' helpers are built for variables of removed forms.
-        AddFilteredInherited()
-        AddDefaultInterfaces()
+        RemoveForms()
+        AddPropertyHelpers()
         FixCodeElementsEditPoints()
     End Sub
 
@@ -1436,7 +1436,7 @@ Friend Class CommentRepository
         Return result
     End Function
 
-    Private Sub AddDefaultInterfaces()
+    Private Sub AddPropertyHelpers()
         Dim variable As VariableElement
         Dim PropertySemanticHelper As IAttachedPropertyElement
         For Each variable In _variables
@@ -1457,7 +1457,7 @@ Friend Class CommentRepository
     ''' <summary>
     ''' Removes forms and their members when forms are not documented.
     ''' </summary>
-    Private Sub AddFilteredInherited()
+    Private Sub RemoveForms()
         Dim forms As CodeMemberCollection
         If Not ProjectProfile.comForm Then
             forms = New CodeMemberCollection
@@ -1468,17 +1468,17 @@ Friend Class CommentRepository
                 End If
             Next
             For Each form As CodeMember2 In forms
-                AddFilteredInheritedByItem(form)
+                RemoveForm(form)
             Next
         End If
     End Sub
 
-    Private Sub AddFilteredInheritedByItem(ByVal forml As CodeMember2)
+    Private Sub RemoveForm(ByVal forml As CodeMember2)
         Dim formlUnique As String = forml.UniqueCrefId
         If formlUnique IsNot Nothing Then
             _modules.RemoveByCrefId(formlUnique)
             AllItems.RemoveByCrefId(formlUnique)
-            WriteCodeElements(forml.FullName)
+            RemoveFormMembers(forml.FullName)
         End If
     End Sub
 
@@ -1486,18 +1486,18 @@ Friend Class CommentRepository
     ''' Removes only the listed member kinds of the form. Nested types, enums and delegates declared
     ''' in it stay.
     ''' </summary>
-    Private Sub WriteCodeElements(ByVal parentFullName As String)
-        InsertCodeElements(parentFullName, _methods)
-        InsertCodeElements(parentFullName, _properties)
-        InsertCodeElements(parentFullName, _events)
-        InsertCodeElements(parentFullName, _variables)
-        InsertCodeElements(parentFullName, _constants)
-        InsertCodeElements(parentFullName, _declares)
-        InsertCodeElements(parentFullName, _extensionMethods)
-        InsertCodeElements(parentFullName, _attachedProperties)
+    Private Sub RemoveFormMembers(ByVal parentFullName As String)
+        RemoveChildrenOf(parentFullName, _methods)
+        RemoveChildrenOf(parentFullName, _properties)
+        RemoveChildrenOf(parentFullName, _events)
+        RemoveChildrenOf(parentFullName, _variables)
+        RemoveChildrenOf(parentFullName, _constants)
+        RemoveChildrenOf(parentFullName, _declares)
+        RemoveChildrenOf(parentFullName, _extensionMethods)
+        RemoveChildrenOf(parentFullName, _attachedProperties)
     End Sub
 
-    Private Sub InsertCodeElements(ByVal parentFullName As String, ByVal members As CodeMemberCollection)
+    Private Sub RemoveChildrenOf(ByVal parentFullName As String, ByVal members As CodeMemberCollection)
         Dim children As New CodeMemberCollection()
         Dim child As CodeMember2
         For Each child In members

@@ -33,7 +33,7 @@ Friend Class CppDeclarationBuilder
 
 #Region "Interface methods"
 
-    Friend Function GetName() As String Implements ITextSource.GetName
+    Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
         Dim str As String = String.Empty
         ' The global AutoRefresh setting is switched off while the text is built and set back to
         ' its saved value before returning.

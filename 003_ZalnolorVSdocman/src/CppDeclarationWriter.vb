@@ -209,7 +209,7 @@ Friend Class CppDeclarationWriter
 
 #Region " ITextSource Members "
 
-    Friend Function GetName() As String Implements ITextSource.GetName
+    Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
         Dim result As String = String.Empty
         ' The global AutoRefresh setting is turned off while the text is built and set back to its
         ' saved value afterwards.

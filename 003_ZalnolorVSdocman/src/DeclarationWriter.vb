@@ -316,7 +316,7 @@ Friend Class DeclarationWriter
 #End Region
 
 #Region "Public member functions"
-    Friend Function GetName() As String Implements ITextSource.GetName
+    Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
         Dim codeSyntax As String = String.Empty
 
         ' Link auto-refresh is switched off while the declaration is built and restored

@@ -183,9 +183,9 @@ Friend Class DelegateMember
 
                 paramText = GetTypeRefFullName(parameter.Type, Me)
                 paramText += GetParamTypeText(parameter, "[", "]")
-                ' Example: Int32 followed by a String parameter that passes IsInputParameter gives
+                ' Example: Int32 followed by a String parameter that passes IsByRefParameter gives
                 ' "(System.Int32,System.String@)".
-                If IsInputParameter(parameter) Then paramText = paramText & "@"
+                If IsByRefParameter(parameter) Then paramText = paramText & "@"
                 result = (result + paramText)
                 needComma = True
             Next element

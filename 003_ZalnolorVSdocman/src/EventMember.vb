@@ -477,7 +477,7 @@ Friend Class EventMember
                     End If
                     stringBuilder1.Append(Me.GetTypeRefFullName(codeParameter.Type, Me))
                     stringBuilder1.Append(CodeMember2.GetParamTypeText(codeParameter, "[", "]"))
-                    If CodeMember2.IsInputParameter(codeParameter) Then
+                    If CodeMember2.IsByRefParameter(codeParameter) Then
                         ' "@" is the doc-ID suffix for a parameter passed by reference.
                         stringBuilder1.Append("@")
                     End If

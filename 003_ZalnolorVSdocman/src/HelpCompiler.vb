@@ -2051,7 +2051,7 @@ Friend Class HelpCompiler
 
                 ' Selected members also show their parent's full name in braces, for example
                 ' "Label {N.Shapes}".
-                If indexerObject.IsSelected = True Then
+                If indexerObject.HasAmbiguousName = True Then
                     Try
                         classLink.Label = classLink.Label & " " & "{" & indexerObject.ParentFullName & "}"
                     Catch

@@ -252,7 +252,7 @@ Friend Interface ITextSource
 
 #Region "Methods"
 
-    Function GetName() As String
+    Function GetDeclaration() As String
     Function GetTitleText() As String
 
 #End Region 'Methods

@@ -22,7 +22,7 @@ Friend Class JScriptDeclarationWriter
 #Region "Private Exception"
 
     ''' <summary>
-    ''' Thrown by GetTypeLink when a referenced type is generic. GetName catches it and returns
+    ''' Thrown by GetTypeLink when a referenced type is generic. GetDeclaration catches it and returns
     ''' the generic marker in place of the partly built text.
     ''' </summary>
     Private Class GenericNotSupportedException
@@ -30,7 +30,7 @@ Friend Class JScriptDeclarationWriter
 
         Public Overrides ReadOnly Property Message() As String
             Get
-                ' Same marker GetName returns directly for generic members, so both paths give
+                ' Same marker GetDeclaration returns directly for generic members, so both paths give
                 ' identical output.
                 Return "$TEXT-JSCRIPT-DOESNT-SUPPORT-GENERIC$"
             End Get
@@ -263,7 +263,7 @@ Friend Class JScriptDeclarationWriter
     ''' Generic members are rejected before any builder runs. Builders that reach a generic type
     ''' link throw GenericNotSupportedException, which becomes the same marker.
     ''' </summary>
-    Friend Function GetName() As String Implements ITextSource.GetName
+    Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
         If member.IsGeneric Then
             Return "$TEXT-JSCRIPT-DOESNT-SUPPORT-GENERIC$"
         End If

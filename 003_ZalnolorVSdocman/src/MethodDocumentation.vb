@@ -358,8 +358,8 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
             If comma Then result += ","
             result += GetTypeRefFullName(arg.Type, Me)
             result += GetParamTypeText(arg, "[", "]")
-            ' "@" is appended after the type text whenever IsInputParameter reports True.
-            If IsInputParameter(arg) Then result += "@"
+            ' "@" is appended after the type text whenever IsByRefParameter reports True.
+            If IsByRefParameter(arg) Then result += "@"
 
             comma = True
         Next

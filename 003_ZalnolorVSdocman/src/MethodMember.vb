@@ -923,7 +923,7 @@ Friend Class MethodMember
     ''' <summary>
     ''' Parameter list in documentation id form: full type names separated by "," with no
     ''' spaces. Array brackets come from GetParamTypeText, and "@" is appended to any parameter
-    ''' for which IsInputParameter returns True. Returns an empty string, not "()", when there
+    ''' for which IsByRefParameter returns True. Returns an empty string, not "()", when there
     ''' are no parameters. Unlike the display lists, this is recomputed on every call.
     ''' </summary>
     Protected Friend Overrides Function GetCrefParamList() As String
@@ -938,7 +938,7 @@ Friend Class MethodMember
                 End If
                 ret &= GetTypeRefFullName(param.Type, Me)
                 ret &= CodeMember2.GetParamTypeText(param, "[", "]")
-                If CodeMember2.IsInputParameter(param) Then
+                If CodeMember2.IsByRefParameter(param) Then
                     ret &= "@"
                 End If
                 needComma = True

@@ -234,7 +234,7 @@ Friend Class VbDeclarationWriter
 
 #Region "ITextSource members"
 
-    Friend Function GetName() As String Implements ITextSource.GetName
+    Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
         Dim fullNameString As String = String.Empty
 
         ' The global flag is saved, switched off while the declaration is built, and put back
@@ -303,7 +303,7 @@ Friend Class VbDeclarationWriter
 
     Friend Function GetTitleText() As String Implements ITextSource.GetTitleText
         Dim nameString As String = String.Empty
-        ' Saved, switched off and restored around the builders, as in GetName.
+        ' Saved, switched off and restored around the builders, as in GetDeclaration.
         Dim bLastUseFullName As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
         Select Case True
