@@ -32,11 +32,11 @@ Friend Class CodeImportResolver
     ''' <param name="type">Class name.</param>
     ''' <param name="vsco">Source object.</param>
     ''' <param name="remainder">Class name remainder after substitution using particular import.</param>
-    Friend Function ResolveOutputPath( _
+    Friend Function ResolveTypeName( _
         ByVal type As String, _
         ByVal vsco As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
-        Implements IPathResolver.ResolveOutputPath
+        Implements IPathResolver.ResolveTypeName
 
         remainder = type
         If vsco Is Nothing Then
@@ -108,11 +108,11 @@ Friend Class CodeImportResolver
     ''' <param name="vsco">Source object.</param>
     ''' <param name="remainder">Field type remainder after substitution using particular import.</param>
     ''' <returns>Full field type name.</returns>
-    Friend Function ResolveIncludePath( _
+    Friend Function ResolveFieldTypeName( _
         ByVal type As String, _
         ByVal vsco As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
-        Implements IPathResolver.ResolveIncludePath
+        Implements IPathResolver.ResolveFieldTypeName
 
         remainder = type
         Dim arrayType As String = String.Empty
@@ -142,7 +142,7 @@ Friend Class CodeImportResolver
         Dim parenthesisIndex As Integer = type.IndexOf("("c)
         If parenthesisIndex >= 0 Then type = type.Substring(0, parenthesisIndex)
 
-        ' Unlike ResolveOutputPath, only the known-type check is used here, not the repository
+        ' Unlike ResolveTypeName, only the known-type check is used here, not the repository
         ' items.
         If Not vsco Is Nothing Then
             Dim [global] As CommentRepository = vsco.Repository

@@ -649,7 +649,7 @@ Friend Class CodeTypeRefInfo
                 End If
                 Dim found As CodeMember2 = CodeMember2.FindMemberByName(link, cmem.Repository._cachedRepository)
                 If found Is Nothing Then
-                    fullName = _repository._fileRegistry(cmem.ContainingItem).ResolveIncludePath(link, cmem, resolvedLink)
+                    fullName = _repository._fileRegistry(cmem.ContainingItem).ResolveFieldTypeName(link, cmem, resolvedLink)
                     Try
                         ' A loaded value type reports False and any other loaded type Unknown;
                         ' if the lookup throws, or returns Nothing so that IsValueType throws,

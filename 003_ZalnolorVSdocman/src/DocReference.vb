@@ -274,7 +274,7 @@ Friend Class DocReference
                         ' the owner's containing item. Without an owner, the id is used unchanged.
                         Dim resolver As IPathResolver = Repository._fileRegistry(OwnerMember.ContainingItem)
                         Dim includePath As String = ""
-                        linkId = resolver.ResolveIncludePath(linkId, OwnerMember, includePath)
+                        linkId = resolver.ResolveFieldTypeName(linkId, OwnerMember, includePath)
                      End If
                      ResolvedLink = Repository.MemberResolverInstance.FormatDocId(linkId, TopicNameResolver.LinkStyle.Literal)
                      If ResolvedLink.Length = 0 Then

@@ -96,7 +96,7 @@ Friend Class EventMember
                 member1 = member1.Trim()
                 ' member3 comes back as "-" when the name could not be resolved. Otherwise it
                 ' replaces the label, while member2 becomes the cref target.
-                member2 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveOutputPath(member1, Me, member3)
+                member2 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(member1, Me, member3)
                 If member3 <> "-" Then
                     member1 = member3
                 Else
@@ -110,7 +110,7 @@ Friend Class EventMember
                         name1 = name1.Substring(0, lastPosA)
                         name2 = name2.Substring(lastPosA + 1)
                     End If
-                    name1 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveOutputPath(name1, Me, member3)
+                    name1 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(name1, Me, member3)
                     If member3 <> "-" Then
                         member2 = name1 + "." + name2
                     End If

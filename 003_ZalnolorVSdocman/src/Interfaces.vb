@@ -219,15 +219,15 @@ Friend Interface IProjectDocumentation
 End Interface
 
 ''' <summary>
-''' Both methods return the resolved path. Details is Optional ByRef, so callers may omit it or
+''' Both methods return the resolved type name. Remainder is Optional ByRef, so callers may omit it or
 ''' read extra text from it.
 ''' </summary>
 Friend Interface IPathResolver
 
 #Region "Methods"
 
-    Function ResolveOutputPath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
-    Function ResolveIncludePath(ByVal path As String, ByVal member As CodeMember2, Optional ByRef details As String = "") As String
+    Function ResolveTypeName(ByVal type As String, ByVal member As CodeMember2, Optional ByRef remainder As String = "") As String
+    Function ResolveFieldTypeName(ByVal type As String, ByVal member As CodeMember2, Optional ByRef remainder As String = "") As String
     ReadOnly Property ProjectItem() As EnvDTE.ProjectItem
     ReadOnly Property [Imports]() As ImportCollection
 

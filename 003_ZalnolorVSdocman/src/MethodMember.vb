@@ -374,7 +374,7 @@ Friend Class MethodMember
                 ' A resolvedName of "-" means the name could not be resolved as a whole. In
                 ' that case it is split at the last dot into type and member, and only the
                 ' type part is resolved.
-                Dim crefName As String = Repository._fileRegistry(ContainingItem).ResolveOutputPath(implName, Me, resolvedName)
+                Dim crefName As String = Repository._fileRegistry(ContainingItem).ResolveTypeName(implName, Me, resolvedName)
                 If resolvedName <> "-" Then
                     implName = resolvedName
                 Else
@@ -385,7 +385,7 @@ Friend Class MethodMember
                         typeName = typeName.Substring(0, pos)
                         memberName = memberName.Substring(pos + 1)
                     End If
-                    typeName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(typeName, Me, resolvedName)
+                    typeName = Repository._fileRegistry(ContainingItem).ResolveTypeName(typeName, Me, resolvedName)
                     If resolvedName <> "-" Then
                         crefName = typeName & "." & memberName
                         ' When the interface type resolves, the actual interface method is

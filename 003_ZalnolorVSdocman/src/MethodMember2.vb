@@ -316,7 +316,7 @@ Friend Class MethodMember2
         ' The function implements an interface and has "full" name (VB example: 'Function Module12.ITest2.Func' or 'Dim ITest2 : Function Func : Implements ITest2.Func : End Function').
         If pos >= 0 Then
             ' Try to resolve the implemented interface.
-            crefText = Repository._fileRegistry(ContainingItem).ResolveOutputPath(memberName, Me, resolvedName)
+            crefText = Repository._fileRegistry(ContainingItem).ResolveTypeName(memberName, Me, resolvedName)
             ' A cref that resolves back to this method itself is treated as unresolved ("-").
             If (crefText = FullName) Then
                 resolvedName = "-"
@@ -328,7 +328,7 @@ Friend Class MethodMember2
                 ' outside the project can be linked.
                 Dim locInterfaceName As String = memberName.Substring(0, pos)
                 Dim locDeclaredName As String = memberName.Substring(pos + 1)
-                locInterfaceName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(locInterfaceName, Me, resolvedName)
+                locInterfaceName = Repository._fileRegistry(ContainingItem).ResolveTypeName(locInterfaceName, Me, resolvedName)
                 If resolvedName <> "-" Then
                     crefText = locInterfaceName + "." + locDeclaredName
                     Dim externalRef As DocReference = ResolveCrefTarget(locInterfaceName, locDeclaredName, Nothing)
@@ -376,7 +376,7 @@ Friend Class MethodMember2
             Dim resolvedType As String
             ' Each interface is tried with this method's name. Resolved names become cref
             ' references, and unresolved ones go through ResolveCrefTarget.
-            crefText = Repository._fileRegistry(ContainingItem).ResolveOutputPath(interfaceName + "." + Name, Me, resolvedType)
+            crefText = Repository._fileRegistry(ContainingItem).ResolveTypeName(interfaceName + "." + Name, Me, resolvedType)
 
             If resolvedType <> "-" Then
                 Dim declaredRef As DocReference = New DocReference(Me.Repository)

@@ -36,11 +36,11 @@ Friend Class ProjectImportResolver
     ''' <param name="type">Class name.</param>
     ''' <param name="vsco">Source object.</param>
     ''' <param name="remainder">Class name remainder after substitution using particular import.</param>
-    Friend Function ResolveOutputPath( _
+    Friend Function ResolveTypeName( _
         ByVal type As String, _
         ByVal vsco As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
-        Implements IPathResolver.ResolveOutputPath
+        Implements IPathResolver.ResolveTypeName
 
         remainder = type
         If vsco Is Nothing Then
@@ -113,11 +113,11 @@ Friend Class ProjectImportResolver
     ''' <param name="vsco">Source object.</param>
     ''' <param name="remainder">Field type remainder after substitution using particular import.</param>
     ''' <returns>Full field type name.</returns>
-    Friend Function ResolveIncludePath( _
+    Friend Function ResolveFieldTypeName( _
         ByVal type As String, _
         ByVal vsco As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
-        Implements IPathResolver.ResolveIncludePath
+        Implements IPathResolver.ResolveFieldTypeName
 
         remainder = type
         Dim arrayType As String = String.Empty

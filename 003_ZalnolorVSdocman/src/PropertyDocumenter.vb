@@ -429,7 +429,7 @@ Friend Class PropertyDocumenter
                 For Each implementedName As String In TypeReference.SplitTypeList(declaration)
                     implementedName = implementedName.Trim
                     reference = Nothing
-                    crefName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(implementedName, Me, resolvedName)
+                    crefName = Repository._fileRegistry(ContainingItem).ResolveTypeName(implementedName, Me, resolvedName)
                     ' A resolvedName of "-" marks a failed lookup. The name is then split at its
                     ' last dot so the type alone can be resolved and the member looked up in it
                     ' and its bases.
@@ -443,7 +443,7 @@ Friend Class PropertyDocumenter
                             typeName = typeName.Substring(0, position)
                             memberName = memberName.Substring(position + 1)
                         End If
-                        typeName = Repository._fileRegistry(ContainingItem).ResolveOutputPath(typeName, Me, resolvedName)
+                        typeName = Repository._fileRegistry(ContainingItem).ResolveTypeName(typeName, Me, resolvedName)
                         If resolvedName <> "-" Then
                             crefName = typeName + "." + memberName
                             inheritedReference = ResolveInheritedCref(typeName, memberName, Nothing)

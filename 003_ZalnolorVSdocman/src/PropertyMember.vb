@@ -383,7 +383,7 @@ Friend Class PropertyMember
 
             For Each impl As CodeElement In implColl
                 strImplFullName = impl.FullName
-                cref = Me.Repository._fileRegistry(Me.ContainingItem).ResolveOutputPath(strImplFullName & "." & Me.Name, Me, resolvedImplName)
+                cref = Me.Repository._fileRegistry(Me.ContainingItem).ResolveTypeName(strImplFullName & "." & Me.Name, Me, resolvedImplName)
                 ' "-" is the resolver's marker for a name it could not resolve.
                 If resolvedImplName = "-" Then
                     ' if element can't be resolved, try resolving the Interface fullname
@@ -403,7 +403,7 @@ Friend Class PropertyMember
             Return _implements
         End If
 
-        cref = Me.Repository._fileRegistry(Me.ContainingItem).ResolveOutputPath(propName, Me, resolvedName)
+        cref = Me.Repository._fileRegistry(Me.ContainingItem).ResolveTypeName(propName, Me, resolvedName)
         ' A reference that resolves back to this property itself is treated as unresolved, so
         ' the entry never links to itself.
         If cref = Me.FullName Then
@@ -415,7 +415,7 @@ Friend Class PropertyMember
             ' "Bar".
             strImplFullName = propName.Substring(0, dotIdx)
             memberName = propName.Substring(dotIdx + 1)
-            strImplFullName = Me.Repository._fileRegistry(Me.ContainingItem).ResolveOutputPath(strImplFullName, Me, resolvedName)
+            strImplFullName = Me.Repository._fileRegistry(Me.ContainingItem).ResolveTypeName(strImplFullName, Me, resolvedName)
             If resolvedName <> "-" Then
                 cref = strImplFullName & "." & memberName
                 Dim inherited As DocReference = Me.ResolveInheritedCref(strImplFullName, memberName, Nothing)

@@ -883,7 +883,7 @@ Friend Class TypeReference
                 If member Is Nothing Then
                     ' Names not found among project members are resolved against the imports of
                     ' the containing file. Their kind then comes from the loaded types.
-                    resolvedName = _repository._fileRegistry(cmem.ContainingItem).ResolveIncludePath(link, cmem, matchInfo)
+                    resolvedName = _repository._fileRegistry(cmem.ContainingItem).ResolveFieldTypeName(link, cmem, matchInfo)
                     Try
                         resolvedType = _repository.MemberResolverInstance.AllTypes(resolvedName)
                         If Not resolvedType.IsValueType Then
