@@ -46,13 +46,13 @@ Friend Class NativeFolderBrowser
     'Display name buffer
     Friend _displayName As String
     'Dialog Title
-    Friend _selectedPath As String
+    Friend _title As String
     'Specifies browser configuration options
     Friend _flags As Integer
     'Dialog Callback
     Friend _callback As BrowseCallback
     'Pointer to the Dir path passed in
-    Friend _titlePointer As IntPtr
+    Friend _initialPathPointer As IntPtr
     'Image index 
     Friend _imageIndex As Integer
   End Structure
@@ -104,7 +104,7 @@ Friend Class NativeFolderBrowser
   Private _browseInfo As BrowseInfo
   Private _initializing As Boolean
   Private _useNewDialogStyle As Boolean = False
-  Private _showEditBox As Boolean = False
+  Private _showStatusText As Boolean = False
 
 #End Region
 
@@ -131,7 +131,7 @@ Friend Class NativeFolderBrowser
 
   End Function
 
-  Friend Function ShowDialogWithTitle(ByVal initialPath As String) As String
+  Friend Function ShowDialogAt(ByVal initialPath As String) As String
 
     _browseInfo._rootFolderId = 0
     Return BrowseForFolder(initialPath)
@@ -152,13 +152,12 @@ Friend Class NativeFolderBrowser
     ' options set, the result is 1 + 64 + 4 = 69.
     _browseInfo._flags = BIF_RETURNONLYFSDIRS
 
-    If _useNewDialogStyle Then _browseInfo._flags = _browseInfo._flags + &H40
-    ' &H4 equals BIF_STATUSTEXT.
-    If _showEditBox Then _browseInfo._flags = _browseInfo._flags + &H4
+    If _useNewDialogStyle Then _browseInfo._flags = _browseInfo._flags + BIF_NEWDIALOGSTYLE
+    If _showStatusText Then _browseInfo._flags = _browseInfo._flags + BIF_STATUSTEXT
 
 
     ' ANSI encoding matches the CharSet.Ansi declarations.
-    _browseInfo._titlePointer = Marshal.StringToHGlobalAnsi(initialPath)
+    _browseInfo._initialPathPointer = Marshal.StringToHGlobalAnsi(initialPath)
 
     ' Selection changes that arrive before BFFM_INITIALIZED do not update the status text.
     _initializing = True
@@ -173,15 +172,15 @@ Friend Class NativeFolderBrowser
 
   End Function
 
-  Friend Property SelectedPath() As String
+  Friend Property Title() As String
     Get
 
-      Return _browseInfo._selectedPath
+      Return _browseInfo._title
 
     End Get
     Set(ByVal value As String)
 
-      _browseInfo._selectedPath = value
+      _browseInfo._title = value
 
     End Set
   End Property
@@ -309,12 +308,12 @@ Friend Class NativeFolderBrowser
   ''' </summary>
   ''' <value></value>
   ''' <remarks>Default is false</remarks>
-  Friend Property ShowEditBox() As Boolean
+  Friend Property ShowStatusText() As Boolean
     Get
-      Return _showEditBox
+      Return _showStatusText
     End Get
     Set(ByVal value As Boolean)
-      _showEditBox = value
+      _showStatusText = value
     End Set
   End Property
 

@@ -123,12 +123,12 @@ Partial Friend Class VSdocmanMainForm
     Try
       Dim bffParams As New NativeFolderBrowser(Me.Handle)
       With bffParams
-        .SelectedPath = "Templates Folder"
+        .Title = "Templates Folder"
         .UseNewDialogStyle = True
-        .ShowEditBox = True
+        .ShowStatusText = True
       End With
 
-      Dim selectedFolder As String = bffParams.ShowDialogWithTitle(TemplatesFolderBox.Text)
+      Dim selectedFolder As String = bffParams.ShowDialogAt(TemplatesFolderBox.Text)
       ' An empty result means the dialog was cancelled, and the box keeps its value.
       If selectedFolder = "" Then
         Exit Sub
@@ -292,12 +292,12 @@ Partial Friend Class VSdocmanMainForm
     Try
       Dim bffParams As New NativeFolderBrowser(Me.Handle)
       With bffParams
-        .SelectedPath = "Output Folder"
+        .Title = "Output Folder"
         .UseNewDialogStyle = True
-        .ShowEditBox = True
+        .ShowStatusText = True
       End With
 
-      Dim selectedFolder As String = bffParams.ShowDialogWithTitle(OutputFolderBox.Text)
+      Dim selectedFolder As String = bffParams.ShowDialogAt(OutputFolderBox.Text)
       If selectedFolder = "" Then
         Exit Sub
       End If
@@ -320,12 +320,12 @@ Partial Friend Class VSdocmanMainForm
     Try
       Dim bffParams As New NativeFolderBrowser(Me.Handle)
       With bffParams
-        .SelectedPath = "External Files Folder"
+        .Title = "External Files Folder"
         .UseNewDialogStyle = True
-        .ShowEditBox = True
+        .ShowStatusText = True
       End With
 
-      Dim selectedFolder As String = bffParams.ShowDialogWithTitle(ExtFilesFoldertBox.Text)
+      Dim selectedFolder As String = bffParams.ShowDialogAt(ExtFilesFoldertBox.Text)
       If selectedFolder = "" Then
         Exit Sub
       End If
