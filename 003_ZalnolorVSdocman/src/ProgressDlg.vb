@@ -12,13 +12,13 @@ Friend Class ProgressDlg
         ' These offsets are measured from the designer layout. Resize keeps each control the
         ' same distance from the right or bottom edge. For example, with Width 458 and
         ' OKButton.Left 352, the offset is 106, so at Width 600 the button moves to 494.
-        m_prevWidth = Me.Width - OKButton.Left
-        m_prevWidth2 = Me.Width - CancelButtn.Left
-        m_prevPictureWidth = Me.Width - PictureBox1.Left
-        m_prevShowButtonWidth = Me.Width - ShowButton.Left
-        m_prevShowButtonHeight = Me.Height - ShowButton.Top
-        m_widthText = Me.Width - Text1.Width
-        m_heightText = Me.Height - Text1.Height
+        m_okRightOffset = Me.Width - OKButton.Left
+        m_cancelRightOffset = Me.Width - CancelButtn.Left
+        m_pictureRightOffset = Me.Width - PictureBox1.Left
+        m_showRightOffset = Me.Width - ShowButton.Left
+        m_showBottomOffset = Me.Height - ShowButton.Top
+        m_textWidthMargin = Me.Width - Text1.Width
+        m_textHeightMargin = Me.Height - Text1.Height
 
         ' This runs after the offsets are taken, so any resizing it causes goes through
         ' ProgressDlg_Resize with the offsets already set.
@@ -201,7 +201,7 @@ Friend Class ProgressDlg
         RefreshTimer.Stop()
     End Sub
 
-    Private Sub Timer_0_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
+    Private Sub RefreshTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
         Try
             ' This fires every 500 ms, and any failure is ignored so the timer keeps running.
             ActivateOnTick(Nothing)
@@ -212,15 +212,15 @@ Friend Class ProgressDlg
 
     Private Sub ActivateOnTick(ByVal state As Object)
         Try
-            Dim intGetForgroundHandle As IntPtr
-            Dim lngProcessID As Integer
+            Dim foregroundWindow As IntPtr
+            Dim processId As Integer
 
-            intGetForgroundHandle = GetForegroundWindow()
-            lngProcessID = GetWindowThreadProcessId(intGetForgroundHandle)
+            foregroundWindow = GetForegroundWindow()
+            processId = GetWindowThreadProcessId(foregroundWindow)
 
             ' The dialog only reactivates itself when a window of this same process is in
             ' front, so it never takes focus from another application.
-            If lngProcessID <> System.Diagnostics.Process.GetCurrentProcess.Id Then
+            If processId <> System.Diagnostics.Process.GetCurrentProcess.Id Then
                 Exit Sub
             End If
 
@@ -273,11 +273,11 @@ Friend Class ProgressDlg
                         Exit Sub
                     End If
                     Dim ret As Long, desktop As Int32
-                    Dim sName As String = "Open"
-                    Dim sAppPath As String = String.Empty
+                    Dim verb As String = "Open"
+                    Dim parameters As String = String.Empty
                     Dim sWorkDir As String = "C:\"
                     desktop = ShellHelper.GetDesktopWindow()
-                    ret = ShellHelper.ShellExecuteA(desktop, sName, path, sAppPath, sWorkDir, 1)
+                    ret = ShellHelper.ShellExecuteA(desktop, verb, path, parameters, sWorkDir, ShellHelper.ShowNormal)
                     ' ShellExecute returns a value of 32 or less on failure. The raised error
                     ' ends up in the message box below, as does a missing path, because
                     ' ToLower on Nothing throws.
@@ -347,13 +347,13 @@ Friend Class ProgressDlg
     ''' The value -1 keeps ProgressDlg_Resize from moving controls during InitializeComponent,
     ''' before the constructor has measured the offsets.
     ''' </summary>
-    Dim m_prevWidth As Integer = -1
-    Dim m_prevWidth2 As Integer
-    Dim m_prevPictureWidth As Integer
-    Dim m_prevShowButtonWidth As Integer
-    Dim m_prevShowButtonHeight As Integer
-    Dim m_widthText As Integer
-    Dim m_heightText As Integer
+    Dim m_okRightOffset As Integer = -1
+    Dim m_cancelRightOffset As Integer
+    Dim m_pictureRightOffset As Integer
+    Dim m_showRightOffset As Integer
+    Dim m_showBottomOffset As Integer
+    Dim m_textWidthMargin As Integer
+    Dim m_textHeightMargin As Integer
 
     Private Sub ProgressDlg_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
         Try
@@ -367,14 +367,14 @@ Friend Class ProgressDlg
 
     Private Sub ProgressDlg_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         Try
-            If m_prevWidth > 0 Then
-                Me.OKButton.Left = Me.Width - m_prevWidth
-                Me.CancelButtn.Left = Me.Width - m_prevWidth2
-                Me.PictureBox1.Left = Me.Width - m_prevPictureWidth
-                Me.ShowButton.Left = Me.Width - m_prevShowButtonWidth
-                Me.ShowButton.Top = Me.Height - m_prevShowButtonHeight
-                Me.Text1.Width = Me.Width - m_widthText
-                Me.Text1.Height = Me.Height - m_heightText
+            If m_okRightOffset > 0 Then
+                Me.OKButton.Left = Me.Width - m_okRightOffset
+                Me.CancelButtn.Left = Me.Width - m_cancelRightOffset
+                Me.PictureBox1.Left = Me.Width - m_pictureRightOffset
+                Me.ShowButton.Left = Me.Width - m_showRightOffset
+                Me.ShowButton.Top = Me.Height - m_showBottomOffset
+                Me.Text1.Width = Me.Width - m_textWidthMargin
+                Me.Text1.Height = Me.Height - m_textHeightMargin
             End If
             UpdateWindowBounds(_windowBounds)
         Catch ex As Exception
