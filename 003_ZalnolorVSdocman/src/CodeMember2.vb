@@ -308,7 +308,7 @@ Friend MustInherit Class CodeMember2
                 ' The element counts as Visual Basic only when its Language equals this GUID.
                 ' While the field still holds TriState.True, every read queries the code
                 ' element again.
-                Me._isVisualBasic = CType(Me.MemberElement.Language.Equals("{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"), TriState)
+                Me._isVisualBasic = CType(Me.MemberElement.Language.Equals(EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB), TriState)
             End If
             Return CBool(Me._isVisualBasic)
         End Get
@@ -2338,10 +2338,10 @@ Friend MustInherit Class CodeMember2
                 Dim memberLanguage As String = fileCodeModel.Language
                 ' This GUID selects the C# comment prefix and the VB GUID selects the VB
                 ' prefix. Any other language returns Nothing.
-                If memberLanguage = "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}" Then
+                If memberLanguage = EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp Then
                     prefix = prefs.xmlCommentLinePrefixCsharp
                 Else
-                    If memberLanguage <> "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}" Then
+                    If memberLanguage <> EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB Then
                         Return Nothing
                     End If
                     prefix = prefs.xmlCommentLinePrefixVb
@@ -3312,7 +3312,7 @@ Friend MustInherit Class CodeMember2
         Dim codeModel As FileCodeModel
         Try
             codeModel = DteProjectHelper.GetFileCodeModel(point.Parent.Parent.ProjectItem)
-            Return codeModel.Language.Equals("{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}")
+            Return codeModel.Language.Equals(EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB)
         Catch
             ' Any failure to read the language counts as VB, so the VB paths are the default.
             Return True
@@ -3321,7 +3321,7 @@ Friend MustInherit Class CodeMember2
 
     Private Shared Function IsVbElement(ByVal element As CodeElement) As Boolean
         Try
-            Return element.Language.Equals("{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}")
+            Return element.Language.Equals(EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB)
         Catch
             Return True
         End Try

@@ -491,9 +491,9 @@ Friend Class CommentEditorHost
                     Dim commentPrefix As String
                     'Comment prefix string depends on the current language.
                     Select Case language
-                        Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}"
+                        Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp
                             commentPrefix = UserPreferences.xmlCommentLinePrefixCsharp
-                        Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"
+                        Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB
                             commentPrefix = UserPreferences.xmlCommentLinePrefixVb
                         Case Else
                             Return

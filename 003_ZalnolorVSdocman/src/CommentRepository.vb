@@ -1696,9 +1696,9 @@ Friend Class CommentRepository
                     ' The language identifier passed depends on whether the last element is Visual
                     ' Basic.
                     If lastElement.IsVisualBasic Then
-                        DirectCast(currentNamespace, StubCodeNamespace).SetLanguage("{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}")
+                        DirectCast(currentNamespace, StubCodeNamespace).SetLanguage(EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB)
                     Else
-                        DirectCast(currentNamespace, StubCodeNamespace).SetLanguage("{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}")
+                        DirectCast(currentNamespace, StubCodeNamespace).SetLanguage(EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp)
                     End If
                 Catch
                     currentNamespace = Nothing

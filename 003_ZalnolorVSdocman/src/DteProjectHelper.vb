@@ -85,9 +85,9 @@ Public Class DteProjectHelper
                 ' searched recursively.
                 If IsValidProject(project) Then
                     projects.Add(project)
-                ElseIf project.Kind = "{66A26720-8FB5-11D2-AA7E-00C04F688DDE}" Then
+                ElseIf project.Kind = EnvDTE80.ProjectKinds.vsProjectKindSolutionFolder Then
                     ' Solution folder: add the projects it contains
-                    AddVdtProjectFiles(project, projects)
+                    AddSolutionFolderProjects(project, projects)
                 End If
 
 
@@ -103,7 +103,7 @@ Public Class DteProjectHelper
     ''' <summary>
     ''' Adds the valid projects contained in the given solution folder and its nested folders
     ''' </summary>
-    Private Shared Sub AddVdtProjectFiles(ByVal project As EnvDTE.Project, ByVal projects As ProjectCollection)
+    Private Shared Sub AddSolutionFolderProjects(ByVal project As EnvDTE.Project, ByVal projects As ProjectCollection)
 
         Try
             Dim f As Integer
@@ -117,9 +117,9 @@ Public Class DteProjectHelper
                 If Not sub_project Is Nothing Then
                     If IsValidProject(sub_project) Then
                         projects.Add(sub_project)
-                    ElseIf sub_project.Kind = "{66A26720-8FB5-11D2-AA7E-00C04F688DDE}" Then
+                    ElseIf sub_project.Kind = EnvDTE80.ProjectKinds.vsProjectKindSolutionFolder Then
                         ' Nested solution folder
-                        AddVdtProjectFiles(sub_project, projects)
+                        AddSolutionFolderProjects(sub_project, projects)
                     End If
                 End If
             Next
@@ -547,10 +547,9 @@ Public Class DteProjectHelper
 
         If Not vsSolution Is Nothing Then
             Try
-                Dim isSolutionOpen2 As Object = Nothing
-                ' -8031 = VSPROPID_IsSolutionFullyLoaded
-                If vsSolution.GetProperty(-8031, isSolutionOpen2) = 0 Then
-                    isSolutionFullyLoaded = CBool(isSolutionOpen2)
+                Dim fullyLoadedValue As Object = Nothing
+                If vsSolution.GetProperty(VsIntegration.VsShellIds.__VSPROPID4.VSPROPID_IsSolutionFullyLoaded, fullyLoadedValue) = 0 Then
+                    isSolutionFullyLoaded = CBool(fullyLoadedValue)
                 End If
             Catch
             End Try

@@ -51,7 +51,7 @@ Friend Class FileCodeModelCollection
         End If
         Dim projectPath As String = DteProjectHelper.GetContainingProjectPath(projItem)
         Select Case projItem.FileCodeModel.Language
-            Case "{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}" 'CSharp
+            Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB
                 Dim codeModel As IPathResolver
                 Try
                     codeModel = New ProjectImportResolver(projItem)
@@ -60,7 +60,7 @@ Friend Class FileCodeModelCollection
                     Me.Add(codeModel, DteProjectHelper.GetProjectItemRelativePath(projItem, projectPath))
                 Catch
                 End Try
-            Case "{B5E9BD34-6D3E-4B5D-925E-8A43B79820B4}" 'VB
+            Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp
                 Dim codeModel As IPathResolver
                 Try
                     codeModel = New CodeImportResolver(projItem)

@@ -444,7 +444,7 @@ Friend Class TopicNameResolver
   Friend Shared Function GetElementCrefName(ByVal element As EnvDTE.CodeElement) As String
     ' The Visual Basic conversion is used only when Language exactly matches this string, case
     ' included.
-    Return NormalizeElementName(element.FullName, element.Language.Equals("{B5E9BD33-6D3E-4B5D-925E-8A43B79820B4}"))
+    Return NormalizeElementName(element.FullName, element.Language.Equals(EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB))
   End Function
 
   Friend Shared Function FindCrefByKey(ByVal key As String, ByVal repository As CommentRepository) As CodeMember2
