@@ -1587,10 +1587,10 @@ Friend Class CommentRepository
         End While
     End Sub
 
-    Private Sub LoopAllNestedCodeElements(ByVal codeElements_0 As EnvDTE.CodeElements, ByVal dictionary_0 As Dictionary(Of String, EnvDTE.CodeElement))
+    Private Sub LoopAllNestedCodeElements(ByVal codeElements As EnvDTE.CodeElements, ByVal elementsByKey As Dictionary(Of String, EnvDTE.CodeElement))
         Dim enumerator As System.Collections.IEnumerator
         Try
-            enumerator = codeElements_0.GetEnumerator()
+            enumerator = codeElements.GetEnumerator()
             While enumerator.MoveNext
                 Dim obj As EnvDTE.CodeElement
                 obj = DirectCast(enumerator.Current, EnvDTE.CodeElement)
@@ -1612,9 +1612,9 @@ Friend Class CommentRepository
                     Key = String.Empty
                 End Try
                 If Key.Length > 0 Then
-                    dictionary_0(Key) = obj
+                    elementsByKey(Key) = obj
                     If obj.IsCodeType Then
-                        LoopAllNestedCodeElements(DirectCast(obj, EnvDTE.CodeType).Members, dictionary_0)
+                        LoopAllNestedCodeElements(DirectCast(obj, EnvDTE.CodeType).Members, elementsByKey)
                     End If
                 End If
             End While
@@ -1780,7 +1780,7 @@ Friend Class CommentRepository
 
                 ' Set only when the element passed its kind-specific settings and comment check.
                 ' Only then is it computed, matched against the type filter and stored.
-                Dim flag6 As Boolean = False
+                Dim isAccepted As Boolean = False
                 Dim uniqueCrefId As String
                 Select Case True
                     Case TypeOf obj Is ClassElement
@@ -1789,7 +1789,7 @@ Friend Class CommentRepository
                                 obj.CommentLines = obj.ParseExistingComment()
                                 If ShouldAddCommentedCodeElement(obj) Then
                                     collection = _modules
-                                    flag6 = True
+                                    isAccepted = True
                                 End If
                             End If
                         ElseIf ProjectProfile.comObject Then
@@ -1810,7 +1810,7 @@ Friend Class CommentRepository
                                     End If
                                 End If
                                 collection = _modules
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is FieldDocElement
@@ -1821,7 +1821,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _constants
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is MethodDocumentation
@@ -1829,7 +1829,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _declares
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is DelegateMember
@@ -1837,7 +1837,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _delegates
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is EnumDocElement
@@ -1845,7 +1845,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _enumerations
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is EventMember
@@ -1853,7 +1853,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _events
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is InterfaceElement
@@ -1861,7 +1861,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _interfaces
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is MethodMember
@@ -1875,7 +1875,7 @@ Friend Class CommentRepository
                                 _excludedMembers.AddWithCrefId(obj, obj.FullName)
                             Else
                                 collection = _methods
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is PropertyDocumenter
@@ -1893,7 +1893,7 @@ Friend Class CommentRepository
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _properties
-                                flag6 = True
+                                isAccepted = True
                             Else
                                 ' Same as for methods: the FullName key lets the inherited-member
                                 ' lookups skip an external property that this excluded one hides.
@@ -1915,7 +1915,7 @@ Friend Class CommentRepository
                                     End If
                                 End If
                                 collection = _structures
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                     Case TypeOf obj Is NamespaceDocElement
@@ -1932,18 +1932,18 @@ Friend Class CommentRepository
                                 End If
                             End If
                             collection = _namespaces
-                            flag6 = True
+                            isAccepted = True
                         End If
                     Case TypeOf obj Is VariableElement
                         If ProjectProfile.comVariable Then
                             obj.CommentLines = obj.ParseExistingComment()
                             If ShouldAddCommentedCodeElement(obj) Then
                                 collection = _variables
-                                flag6 = True
+                                isAccepted = True
                             End If
                         End If
                 End Select
-                If flag6 Then
+                If isAccepted Then
                     obj.ComputeProperties()
                     If _typeFilter.Matches(obj) Then
                         uniqueCrefId = obj.UniqueCrefId
@@ -2005,16 +2005,16 @@ Friend Class CommentRepository
                         Return
                 End Select
 
-                Dim flag6 As Boolean = False
+                Dim isAccepted As Boolean = False
                 ' Generated helpers get a generated comment and always count as commented.
                 If TypeOf member Is PropertyDocumenter AndAlso ProjectProfile.comProperty Then
                     member.CommentLines = member.GenerateXmlComment()
                     member.CommentFormat = OutputFormat.Chm
                     member.HasComment = True
                     collection = _attachedProperties
-                    flag6 = True
+                    isAccepted = True
                 End If
-                If flag6 Then
+                If isAccepted Then
                     member.ComputeProperties()
                     If _typeFilter.Matches(member) Then
                         Dim uniqueCrefId As String = member.UniqueCrefId
@@ -2194,18 +2194,18 @@ Friend Class CommentRepository
 
     Private Function GetCommentStasherCodeElements(ByVal codeElement As EnvDTE.CodeElement, ByVal parentElement As EnvDTE.CodeElement) As CodeMemberCollection
         Dim codeElements As New CodeMemberCollection
-        Dim codeElement_obj As CodeMember2 = Nothing
+        Dim member As CodeMember2 = Nothing
 
         ' Only classes, interfaces and structures are collected, but all children are searched, so
         ' nested types are found too.
         If codeElement.Kind = EnvDTE.vsCMElement.vsCMElementClass OrElse codeElement.Kind = EnvDTE.vsCMElement.vsCMElementInterface OrElse codeElement.Kind = EnvDTE.vsCMElement.vsCMElementStruct Then
-            codeElement_obj = CodeMember2.CreateFor(parentElement, codeElement, Me, ProjectProfile, True)
+            member = CodeMember2.CreateFor(parentElement, codeElement, Me, ProjectProfile, True)
         End If
 
-        If codeElement_obj IsNot Nothing Then
-            Dim uniqueCrefId As String = codeElement_obj.UniqueCrefId
+        If member IsNot Nothing Then
+            Dim uniqueCrefId As String = member.UniqueCrefId
             ' TryAdd keeps the first element per cref id.
-            codeElements.TryAdd(codeElement_obj, uniqueCrefId)
+            codeElements.TryAdd(member, uniqueCrefId)
         End If
 
         'process subelements

@@ -6,12 +6,12 @@ Friend Class EntryCollection
     Implements IEnumerable(Of DocReference)
 
     'static data container
-    Private Shared dictionary_0 As New Dictionary(Of String, DocReference)
-    Private Shared list_0 As New List(Of DocReference)
+    Private Shared _emptyDictionary As New Dictionary(Of String, DocReference)
+    Private Shared _emptyList As New List(Of DocReference)
 
     'default data container referenced to static one
-    Private dictionary_1 As Dictionary(Of String, DocReference) = EntryCollection.dictionary_0
-    Private list_1 As List(Of DocReference) = EntryCollection.list_0
+    Private _dictionary As Dictionary(Of String, DocReference) = EntryCollection._emptyDictionary
+    Private _list As List(Of DocReference) = EntryCollection._emptyList
 
     Friend Function Clone() As EntryCollection
         Try
@@ -46,30 +46,30 @@ Friend Class EntryCollection
     Public Sub Add(ByVal item As DocReference)
         ' An empty list, shared or own, is replaced before adding, so nothing is ever added to the
         ' shared list.
-        If list_1.Count = 0 Then
-            list_1 = New List(Of DocReference)
+        If _list.Count = 0 Then
+            _list = New List(Of DocReference)
         End If
-        list_1.Add(item)
+        _list.Add(item)
     End Sub
 
     Public Sub AddWithKey(ByVal item As DocReference, ByVal key As String)
         ' This compares references, not counts, so the shared dictionary is swapped out on the
         ' first keyed add.
-        If dictionary_1 Is dictionary_0 Then
-            dictionary_1 = New Dictionary(Of String, DocReference)
+        If _dictionary Is _emptyDictionary Then
+            _dictionary = New Dictionary(Of String, DocReference)
         End If
         ' The dictionary add comes first, so a duplicate or null key throws before the list
         ' changes.
-        dictionary_1.Add(key, item)
-        If list_1.Count = 0 Then
-            list_1 = New List(Of DocReference)
+        _dictionary.Add(key, item)
+        If _list.Count = 0 Then
+            _list = New List(Of DocReference)
         End If
-        list_1.Add(item)
+        _list.Add(item)
     End Sub
 
     Public ReadOnly Property Count() As Integer
         Get
-            Return list_1.Count
+            Return _list.Count
         End Get
     End Property
 
@@ -78,24 +78,24 @@ Friend Class EntryCollection
     End Function
 
     Public Function GetEnumerator() As IEnumerator(Of DocReference) Implements IEnumerable(Of DocReference).GetEnumerator
-        Return list_1.GetEnumerator
+        Return _list.GetEnumerator
     End Function
 
     Default Public ReadOnly Property Item(ByVal index As Integer) As DocReference
         Get
             ' The index is 1-based: Item(1) returns the first entry.
-            Return list_1.Item(index - 1)
+            Return _list.Item(index - 1)
         End Get
     End Property
 
     Default Public ReadOnly Property Item(ByVal key As String) As DocReference
         Get
-            Return dictionary_1.Item(key)
+            Return _dictionary.Item(key)
         End Get
     End Property
 
     Public Function TryGetValue(ByVal key As String, ByRef item As DocReference) As Boolean
-        Return dictionary_1.TryGetValue(key, item)
+        Return _dictionary.TryGetValue(key, item)
     End Function
 
     Public Function TryAdd(ByVal item As DocReference, ByVal key As String) As Boolean
@@ -107,17 +107,17 @@ Friend Class EntryCollection
     End Function
 
     Public Function ContainsKey(ByVal key As String) As Boolean
-        Return dictionary_1.ContainsKey(key)
+        Return _dictionary.ContainsKey(key)
     End Function
 
     Public Function Remove(ByVal key As String) As Boolean
         Dim value As DocReference = Nothing
-        If dictionary_1.TryGetValue(key, value) Then
-            dictionary_1.Remove(key)
-            For i As Integer = 0 To list_1.Count - 1
+        If _dictionary.TryGetValue(key, value) Then
+            _dictionary.Remove(key)
+            For i As Integer = 0 To _list.Count - 1
                 ' Only the first entry that is the same object is removed.
-                If list_1.Item(i) Is value Then
-                    list_1.RemoveAt(i)
+                If _list.Item(i) Is value Then
+                    _list.RemoveAt(i)
                     Exit For
                 End If
             Next
@@ -127,7 +127,7 @@ Friend Class EntryCollection
     End Function
 
     Public Overrides Function ToString() As String
-        ToString = list_1.ToString
+        ToString = _list.ToString
     End Function
 
 End Class

@@ -36,11 +36,11 @@ Friend Class CaretTracker
 #Region "Private Fields"
 
     ''' <summary>
-    ''' EventKey1 belongs to CaretChanged and EventKey2 to BeforeKeyPress. Each key is both the
-    ''' lookup key in eventHandlerList and the lock for that event's add, remove and read.
+    ''' Each key is both the lookup key in eventHandlerList and the lock for its event's add,
+    ''' remove and read.
     ''' </summary>
-    Private Shared ReadOnly EventKey1 As New Object()
-    Private Shared ReadOnly EventKey2 As New Object()
+    Private Shared ReadOnly CaretChangedEventKey As New Object()
+    Private Shared ReadOnly BeforeKeyPressEventKey As New Object()
 
 
     Private dte2 As EnvDTE80.DTE2
@@ -102,15 +102,15 @@ Friend Class CaretTracker
         AddHandler(ByVal value As CaretChangedEventHandler)
             ' Adding a handler recounts the subscribers of both events, so the first handler
             ' of either event starts monitoring.
-            SyncLock EventKey1
-                EventHandlers.AddHandler(EventKey1, value)
+            SyncLock CaretChangedEventKey
+                EventHandlers.AddHandler(CaretChangedEventKey, value)
                 OnHandlerAdded(value)
             End SyncLock
         End AddHandler
 
         RemoveHandler(ByVal value As CaretChangedEventHandler)
-            SyncLock EventKey1
-                EventHandlers.RemoveHandler(EventKey1, value)
+            SyncLock CaretChangedEventKey
+                EventHandlers.RemoveHandler(CaretChangedEventKey, value)
                 OnHandlerRemoved(value)
             End SyncLock
         End RemoveHandler
@@ -120,8 +120,8 @@ Friend Class CaretTracker
             ' therefore add or remove handlers without deadlocking.
             Dim d As CaretChangedEventHandler = Nothing
 
-            SyncLock EventKey1
-                d = DirectCast(EventHandlers(EventKey1), CaretChangedEventHandler)
+            SyncLock CaretChangedEventKey
+                d = DirectCast(EventHandlers(CaretChangedEventKey), CaretChangedEventHandler)
             End SyncLock
 
             If d Is Nothing Then
@@ -149,15 +149,15 @@ Friend Class CaretTracker
     Public Custom Event BeforeKeyPress As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler
 
         AddHandler(ByVal value As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
-            SyncLock EventKey2
-                EventHandlers.AddHandler(EventKey2, value)
+            SyncLock BeforeKeyPressEventKey
+                EventHandlers.AddHandler(BeforeKeyPressEventKey, value)
                 OnHandlerAdded(value)
             End SyncLock
         End AddHandler
 
         RemoveHandler(ByVal value As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
-            SyncLock EventKey2
-                EventHandlers.RemoveHandler(EventKey2, value)
+            SyncLock BeforeKeyPressEventKey
+                EventHandlers.RemoveHandler(BeforeKeyPressEventKey, value)
                 OnHandlerRemoved(value)
             End SyncLock
         End RemoveHandler
@@ -166,8 +166,8 @@ Friend Class CaretTracker
             ' Snapshot under the lock, then invoke outside it, as in CaretChanged.
             Dim d As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler = Nothing
 
-            SyncLock EventKey2
-                d = DirectCast(EventHandlers(EventKey2), EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
+            SyncLock BeforeKeyPressEventKey
+                d = DirectCast(EventHandlers(BeforeKeyPressEventKey), EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
             End SyncLock
 
             If d Is Nothing Then
@@ -218,8 +218,8 @@ Friend Class CaretTracker
 
         ' Regardless what events we have subscribed for (at least one),
         ' we always monitor messages in the code windows.
-        handlersCount += NumberOfHandlersAttachedToEventKey(EventKey1)
-        handlersCount += NumberOfHandlersAttachedToEventKey(EventKey2)
+        handlersCount += NumberOfHandlersAttachedToEventKey(CaretChangedEventKey)
+        handlersCount += NumberOfHandlersAttachedToEventKey(BeforeKeyPressEventKey)
 
         ' Start and Stop both return early when already in the requested state, so repeated
         ' calls are harmless.

@@ -17,10 +17,10 @@ Public Class StringDictionary
 
 
 	' Collection class - a shared instance of an empty dictionary
-	Shared dictionary_0 As New Dictionary(Of String, String)
+	Shared _emptyDictionary As New Dictionary(Of String, String)
 
 	' Instance variable
-	Dim dictionary_1 As Dictionary(Of String, String)
+	Dim _dictionary As Dictionary(Of String, String)
 
 
 	''' <summary>
@@ -29,7 +29,7 @@ Public Class StringDictionary
 	Public Sub New()
 
 		' Point back to the shared instance
-		dictionary_1 = dictionary_0
+		_dictionary = _emptyDictionary
 
 	End Sub
 	''' <summary>
@@ -39,13 +39,13 @@ Public Class StringDictionary
 	Public Sub Add(ByVal item As String, ByVal key As String)
 
 		' Ensure that there is a unique dictionary for this instance
-		If (dictionary_1 Is dictionary_0) Then
+		If (_dictionary Is _emptyDictionary) Then
 			' Every new instance shares one empty static dictionary until its first Add.
 			' Writing into the shared one would change every empty instance.
-			dictionary_1 = New Dictionary(Of String, String)
+			_dictionary = New Dictionary(Of String, String)
 		End If
 
-		dictionary_1.Add(key, item)
+		_dictionary.Add(key, item)
 
 	End Sub
 
@@ -55,7 +55,7 @@ Public Class StringDictionary
 	Public Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of String) Implements System.Collections.Generic.IEnumerable(Of String).GetEnumerator
 
 		' Enumerates values only, in the dictionary's order; keys are not exposed.
-		Return CType(dictionary_1.Values.GetEnumerator(), IEnumerator(Of String))
+		Return CType(_dictionary.Values.GetEnumerator(), IEnumerator(Of String))
 
 	End Function
 
@@ -64,7 +64,7 @@ Public Class StringDictionary
 	''' </summary>
 	Public ReadOnly Property Count() As Integer
 		Get
-			Return dictionary_1.Count()
+			Return _dictionary.Count()
 		End Get
 	End Property
 
@@ -75,7 +75,7 @@ Public Class StringDictionary
 	Default ReadOnly Property Item(ByVal key As String) As String
 		Get
 			' A missing key throws KeyNotFoundException; use TryGetValue to avoid that.
-			Return dictionary_1(key)
+			Return _dictionary(key)
 		End Get
 	End Property
 
@@ -85,7 +85,7 @@ Public Class StringDictionary
 	''' <returns>True if the key exists.</returns>
 	Public Function TryGetValue(ByVal key As String, ByRef value As String) As Boolean
 
-		Return dictionary_1.TryGetValue(key, value)
+		Return _dictionary.TryGetValue(key, value)
 
 	End Function
 
@@ -96,7 +96,7 @@ Public Class StringDictionary
 	Public Function ContainsKey(ByVal key As String) As Boolean
 
 		' Check to see if an item with the key exists
-		Return dictionary_1.ContainsKey(key)
+		Return _dictionary.ContainsKey(key)
 
 	End Function
 
@@ -107,7 +107,7 @@ Public Class StringDictionary
 
 		' On an instance that has never been added to, this targets the shared empty
 		' dictionary and changes nothing.
-		dictionary_1.Remove(key)
+		_dictionary.Remove(key)
 		' Always False, whether or not the key existed.
 		Return False
 
@@ -127,12 +127,12 @@ Public Class StringDictionary
 	Public Overloads Function ToString(ByVal startIndex As Integer, ByVal length As Integer) As String
 
 		Dim builder As New StringBuilder("StringDictionary (")
-		builder.Append(dictionary_1.Count)
+		builder.Append(_dictionary.Count)
 		builder.Append(" items)")
 
 		Dim index As Integer = 1
 
-		For Each item As String In dictionary_1.Values
+		For Each item As String In _dictionary.Values
 			' Positions count from 1. For example, startIndex 3 with length 2 lists items 3
 			' and 4. The header always shows the full count.
 			If (index >= startIndex And index < startIndex + length) Then
@@ -161,7 +161,7 @@ Public Class StringDictionary
 	Public Function Clone() As StringDictionary
 
 		Dim stringDictionary As New StringDictionary
-		For Each keyValuePair As KeyValuePair(Of String, String) In dictionary_1
+		For Each keyValuePair As KeyValuePair(Of String, String) In _dictionary
 			' Add takes the value first. Cloning an empty instance leaves the copy on the
 			' shared empty dictionary.
 			stringDictionary.Add(keyValuePair.Value, keyValuePair.Key)
