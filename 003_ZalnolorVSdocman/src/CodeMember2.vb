@@ -752,8 +752,7 @@ Friend MustInherit Class CodeMember2
 
     Protected Friend Overridable ReadOnly Property CrefPrefix() As String
         Get
-            Dim str As String = "T:"
-            Return str
+            Return "T:"
         End Get
     End Property
 
@@ -862,9 +861,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Property MemberElement() As CodeElement
         Get
-            Dim element As CodeElement
-            element = Me._memberElement
-            Return element
+            Return Me._memberElement
         End Get
         Set(ByVal Value As CodeElement)
             Me._memberElement = Value
@@ -882,9 +879,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Property CommentLines() As LineList
         Get
-            Dim lines As LineList
-            lines = Me._commentLines
-            Return lines
+            Return Me._commentLines
         End Get
         Set(ByVal Value As LineList)
             Me._commentLines = Value
@@ -902,9 +897,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Property ParentElement() As CodeElement
         Get
-            Dim element As CodeElement
-            element = Me._parentElement
-            Return element
+            Return Me._parentElement
         End Get
         Set(ByVal Value As CodeElement)
             ' Setting the parent reads ParentKind, ParentName and ParentFullName right away so
@@ -934,9 +927,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Property SortOrder() As String
         Get
-            Dim str As String
-            str = Me._sortOrder
-            Return str
+            Return Me._sortOrder
         End Get
         Set(ByVal Value As String)
             Me._sortOrder = Value
@@ -945,9 +936,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Property CommentFormat() As OutputFormat
         Get
-            Dim format As OutputFormat
-            format = Me._commentFormat
-            Return format
+            Return Me._commentFormat
         End Get
         Set(ByVal Value As OutputFormat)
             Me._commentFormat = Value
@@ -956,8 +945,7 @@ Friend MustInherit Class CodeMember2
 
     Protected Friend Overridable ReadOnly Property Namespac() As CodeNamespace
         Get
-            Dim space As CodeNamespace = Nothing
-            Return space
+            Return Nothing
         End Get
     End Property
 
@@ -988,8 +976,7 @@ Friend MustInherit Class CodeMember2
 
     Protected Friend Overridable ReadOnly Property Accessibility() As vsCMAccess
         Get
-            Dim access As vsCMAccess = Me.GetDefaultAccessibility
-            Return access
+            Return Me.GetDefaultAccessibility
         End Get
     End Property
 #End Region
@@ -1128,9 +1115,7 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function GetInheritedComment() As CommentInfo
-        Dim generated As CommentInfo
-        generated = New CommentInfo
-        Return generated
+        Return New CommentInfo
     End Function
 
     Friend Shared Sub InsertDescription(ByVal dteApplication As DTE)
@@ -1863,15 +1848,11 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function GetImplements() As EntryCollection
-        Dim links As EntryCollection
-        links = New EntryCollection
-        Return links
+        Return New EntryCollection
     End Function
 
     Protected Friend Overridable Function GetWhoImplements() As EntryCollection
-        Dim links As EntryCollection
-        links = New EntryCollection
-        Return links
+        Return New EntryCollection
     End Function
 
     Private Function JoinContinuedLines(ByVal text As String, ByVal delimiter As String, ByVal version As String) As String()
@@ -2058,10 +2039,7 @@ Friend MustInherit Class CodeMember2
     ''' Returns objects of referenced return parameter and all arguments.
     ''' </summary>
     Protected Friend Overridable Function GetTypesOfReturnAndArgs() As EntryCollection
-        Dim tmpMemberList As EntryCollection
-        tmpMemberList = New EntryCollection
-
-        Return tmpMemberList
+        Return New EntryCollection
     End Function
 
     '''<summary>
@@ -2420,8 +2398,7 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function GetParamCollection() As MemberEntryCollection
-        Dim params As New MemberEntryCollection
-        Return params
+        Return New MemberEntryCollection
     End Function
 
     '''<summary>
@@ -2429,8 +2406,7 @@ Friend MustInherit Class CodeMember2
     '''</summary>
     ''' <remarks>An empty string will be returned when the item has no params.</remarks>
     Protected Friend Overridable Function GetParamList() As String
-        Dim strParamList As String = String.Empty
-        Return strParamList
+        Return String.Empty
     End Function
 
     Friend Shared Function IsByRefParameter(ByVal parameter As CodeParameter2) As Boolean
@@ -2553,13 +2529,11 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function GetParamListShort() As String
-        Dim strParamList As String = String.Empty
-        Return strParamList
+        Return String.Empty
     End Function
 
     Protected Friend Overridable Function GetOverridenMember() As CodeMember2
-        Dim memInfList As CodeMember2 = Nothing
-        Return memInfList
+        Return Nothing
     End Function
 
     Protected Friend Overridable Function ExistsOverloaded() As Boolean

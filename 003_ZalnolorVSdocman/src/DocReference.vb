@@ -125,8 +125,7 @@ Friend Class DocReference
 
    Friend Property Qualifier() As String
       Get
-         Dim result As String = _qualifier
-         Return result
+         Return _qualifier
       End Get
       Set(ByVal value As String)
          _qualifier = value
@@ -183,8 +182,7 @@ Friend Class DocReference
 
    Friend Property ParameterName() As String
       Get
-         Dim result As String = _parameterName
-         Return result
+         Return _parameterName
       End Get
       Set(ByVal value As String)
          _parameterName = value
@@ -193,8 +191,7 @@ Friend Class DocReference
 
    Friend Property ConstantName() As String
       Get
-         Dim result As String = _constantName
-         Return result
+         Return _constantName
       End Get
       Set(ByVal value As String)
          _constantName = value
@@ -207,8 +204,7 @@ Friend Class DocReference
          If Not Topic Is Nothing Then
             Return Topic.EncodedLink
          End If
-         Dim result As String = _constantValue
-         Return result
+         Return _constantValue
       End Get
       Set(ByVal value As String)
          _constantValue = value

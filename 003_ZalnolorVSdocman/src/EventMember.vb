@@ -165,8 +165,7 @@ Friend Class EventMember
     Protected Friend Overrides ReadOnly Property CrefPrefix() As String
         Get
             ' "E:" is the documentation-ID prefix for events.
-            Dim s As String = "E:"
-            Return s
+            Return "E:"
         End Get
     End Property
 
@@ -216,8 +215,7 @@ Friend Class EventMember
     Protected Overridable ReadOnly Property RealMemberParameters() As CodeElements
         Get
             Try
-                Dim codeElements As CodeElements = Nothing
-                Return codeElements
+                Return Nothing
             Catch
                 Return Nothing
             End Try
@@ -459,8 +457,7 @@ Friend Class EventMember
                         Next
                         stringBuilder1.Append(")")
                     Else
-                        Dim temp As String = String.Empty
-                        Return temp
+                        Return String.Empty
                     End If
                 Catch
                 End Try
@@ -485,8 +482,7 @@ Friend Class EventMember
                 Next codeElement1
                 stringBuilder1.Append(")")
             Else
-                Dim temp As String = String.Empty
-                Return temp
+                Return String.Empty
             End If
         Catch
         End Try

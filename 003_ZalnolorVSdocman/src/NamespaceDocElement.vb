@@ -115,8 +115,7 @@ Friend Class NamespaceDocElement
 
     Protected Friend Overrides Function GetNamespaceList() As EntryCollection
         ' A new empty collection is returned on every call.
-        Dim list As New EntryCollection()
-        Return list
+        Return New EntryCollection()
     End Function
 
     ''' <summary>

@@ -49,16 +49,14 @@ Friend Class ParamInfo
   Protected _name As String = String.Empty
   Protected Friend Overridable ReadOnly Property Name() As String
     Get
-      Dim res As String = _name
-      Return res
+      Return _name
     End Get
   End Property
 
   Protected _defaultValue As String = String.Empty
   Friend ReadOnly Property DefaultValue() As String
     Get
-      Dim res As String = _defaultValue
-      Return res
+      Return _defaultValue
     End Get
   End Property
 
@@ -168,8 +166,7 @@ Friend Class ParamInfo
   ''' </summary>
   Protected Shared Function GetParamListEnd(ByVal declaration As String) As Integer
     Dim num As Integer = InStr(1, declaration, "(")
-    Dim section As Integer = FindMatchingClose(declaration, num + 1, "("c, ")"c)
-    Return section
+    Return FindMatchingClose(declaration, num + 1, "("c, ")"c)
   End Function
 
   ''' <summary>

@@ -342,8 +342,7 @@ Friend Class PropertyCodeElement
                 ' is also the prototype, because Prototype returns FullName.
                 _fullName = DependencyProperty.FullName.Substring(0, DependencyProperty.FullName.Length - "Property".Length)
             End If
-            Dim result As String = _fullName
-            Return result
+            Return _fullName
         End Get
     End Property
 

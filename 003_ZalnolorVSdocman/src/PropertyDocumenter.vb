@@ -525,8 +525,7 @@ Friend Class PropertyDocumenter
     ''' </summary>
     Protected Friend Overrides ReadOnly Property CrefPrefix() As String
         Get
-            Dim prefix As String = "P:"
-            Return prefix
+            Return "P:"
         End Get
     End Property
 

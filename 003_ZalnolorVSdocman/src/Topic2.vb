@@ -214,8 +214,7 @@ Partial Friend Class Topic2
 
     Friend Property Comment() As LineList
         Get
-            Dim c As LineList = m_comment
-            Return c
+            Return m_comment
         End Get
         Set(ByVal value As LineList)
             m_comment = value

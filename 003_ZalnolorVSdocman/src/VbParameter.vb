@@ -15,8 +15,7 @@ Friend Class VbParameter
 	' ***************************************************************************
 	Protected Friend Overrides ReadOnly Property Name() As String Implements ITypeParameter.Name
 		Get
-			Dim result As String = _name
-			Return result
+			Return _name
 		End Get
 	End Property
 
@@ -34,8 +33,7 @@ Friend Class VbParameter
 	' ***************************************************************************
 	Friend ReadOnly Property Constraints() As MemberEntryCollection Implements ITypeParameter.Constraints
 		Get
-			Dim constraints1 As MemberEntryCollection = _constraints
-			Return constraints1
+			Return _constraints
 		End Get
 	End Property
 

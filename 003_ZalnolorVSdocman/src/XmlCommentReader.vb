@@ -417,9 +417,7 @@ Friend Class XmlCommentReader
 
                     ' Take a top-level element, or a nested one when nested elements are allowed.
                     If reader.Depth = 1 OrElse (reader.Depth <> 1 And Not topLevelOnly) Then
-                        Dim s As String
-                        s = reader.ReadInnerXml
-                        Return s
+                        Return reader.ReadInnerXml
                     End If
                 End If
             End While

@@ -515,13 +515,11 @@ Namespace Settings
 
                 ' The Date constructor throws for combinations such as day 31 with month 2, and
                 ' the Catch then returns the fallback.
-                Dim date0 As Date = New Date(y, m, d)
-                Return date0
+                Return New Date(y, m, d)
             Catch
                 ' Any failure, including a missing file or an invalid stored date, returns this
                 ' fixed date.
-                Dim date0 As Date = New Date(1990, 1, 1)
-                Return date0
+                Return New Date(1990, 1, 1)
             End Try
         End Function
 

@@ -47,8 +47,7 @@ Namespace Settings.Gui
 
         Public ReadOnly Property ScrollPosition() As Integer
             Get
-                Dim GWL_HSCROLL_POSITION As Integer = GetScrollPos(Me.Handle, SB_HORZ)
-                Return GWL_HSCROLL_POSITION
+                Return GetScrollPos(Me.Handle, SB_HORZ)
             End Get
         End Property
 
