@@ -1384,13 +1384,13 @@ Friend MustInherit Class CodeMember2
                 End If
                 strComment &= lines.Join(vbCrLf)
                 ' Keep only the first cursor marker.
-                Dim cursorPos As Integer = strComment.IndexOf("@CURSSSOR@")
+                Dim cursorPos As Integer = strComment.IndexOf(CommentSettings2.CursorPlaceholder)
                 ' Example: "a@CURSSSOR@b@CURSSSOR@c" becomes "a@CURSSSOR@bc". The text up to
                 ' and including the first marker is kept as is, and every later marker is
                 ' removed.
                 If cursorPos >= 0 Then
-                    strComment = strComment.Substring(0, cursorPos + "@CURSSSOR@".Length) & _
-                      strComment.Substring(cursorPos + "@CURSSSOR@".Length).Replace("@CURSSSOR@", String.Empty)
+                    strComment = strComment.Substring(0, cursorPos + CommentSettings2.CursorPlaceholder.Length) & _
+                      strComment.Substring(cursorPos + CommentSettings2.CursorPlaceholder.Length).Replace(CommentSettings2.CursorPlaceholder, String.Empty)
                 End If
                 Me.InsertDteDocComment(strComment, placeCursor)
             Else
@@ -1404,10 +1404,10 @@ Friend MustInherit Class CodeMember2
                     lineCount += 1
                 Next
                 ' Keep only the first cursor marker.
-                Dim cursorPos As Integer = strXmlComment.IndexOf("@CURSSSOR@")
+                Dim cursorPos As Integer = strXmlComment.IndexOf(CommentSettings2.CursorPlaceholder)
                 If cursorPos >= 0 Then
-                    strXmlComment = strXmlComment.Substring(0, cursorPos + "@CURSSSOR@".Length) & _
-                      strXmlComment.Substring(cursorPos + "@CURSSSOR@".Length).Replace("@CURSSSOR@", String.Empty)
+                    strXmlComment = strXmlComment.Substring(0, cursorPos + CommentSettings2.CursorPlaceholder.Length) & _
+                      strXmlComment.Substring(cursorPos + CommentSettings2.CursorPlaceholder.Length).Replace(CommentSettings2.CursorPlaceholder, String.Empty)
                 End If
                 ' Insert into the start point of the member
                 Dim startPoint1 As EditPoint = Me.StartPoint.CreateEditPoint
@@ -1453,9 +1453,9 @@ Friend MustInherit Class CodeMember2
             Dim markerEnd As EditPoint = Nothing
             ' Only the first marker found after the point is deleted. Without a marker, the
             ' caret is placed at the point itself.
-            If insertedText.Contains("@CURSSSOR@") Then
+            If insertedText.Contains(CommentSettings2.CursorPlaceholder) Then
                 Dim tags As TextRanges = Nothing
-                If startPoint1.FindPattern("@CURSSSOR@", vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags) Then
+                If startPoint1.FindPattern(CommentSettings2.CursorPlaceholder, vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags) Then
                     startPoint1.Delete(markerEnd)
                 End If
             End If
@@ -1483,10 +1483,10 @@ Friend MustInherit Class CodeMember2
             ' Triple-slash comments can be replaced only as a block.
             Dim strNewComment As String = lines.Join(vbCrLf)
             ' Keep only the first cursor marker.
-            Dim cursorPos As Integer = strNewComment.IndexOf("@CURSSSOR@")
+            Dim cursorPos As Integer = strNewComment.IndexOf(CommentSettings2.CursorPlaceholder)
             If cursorPos >= 0 Then
-                strNewComment = strNewComment.Substring(0, cursorPos + "@CURSSSOR@".Length) & _
-                  strNewComment.Substring(cursorPos + "@CURSSSOR@".Length).Replace("@CURSSSOR@", String.Empty)
+                strNewComment = strNewComment.Substring(0, cursorPos + CommentSettings2.CursorPlaceholder.Length) & _
+                  strNewComment.Substring(cursorPos + CommentSettings2.CursorPlaceholder.Length).Replace(CommentSettings2.CursorPlaceholder, String.Empty)
             End If
             Me.InsertDteDocComment(strNewComment, placeCursor)
         Else
@@ -1576,7 +1576,7 @@ Friend MustInherit Class CodeMember2
             Else
                 Dim num2 As Integer
                 For num2 = 1 To lines1.Count
-                    lines2.Add(lines1(num2).Replace("@CURSSSOR@", String.Empty))
+                    lines2.Add(lines1(num2).Replace(CommentSettings2.CursorPlaceholder, String.Empty))
                 Next
             End If
         End If

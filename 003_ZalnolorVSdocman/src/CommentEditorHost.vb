@@ -187,7 +187,7 @@ Friend Class CommentEditorHost
         ' The editor control is read back from param after GetToolWindow. When param stays
         ' Nothing, no editor is set up.
         Dim param As Object = Nothing
-        Dim winVerGuid As New Guid("77E72513-3DEA-4691-AEF5-925B4326EE78")
+        Dim winVerGuid As New Guid(Constants.GUID_EDITOR_TOOL_WINDOW_PERSISTANCE_STRING)
         Dim commentsFound As CodeMember2
 
         'Show the existing non-modal window and load another comments
@@ -262,7 +262,7 @@ Friend Class CommentEditorHost
             repository = comment.Repository
         End If
         editorSettings = New Zalnolor.CommentEditor.SettingsInfo(comment.XmlCommentLinePrefix, UserPreferences.UserTags.GetNames(), HelpSettings.HelpFileName, EditorBusyState.IsRegistered(), projectProfile.helpTitle, projectProfile.pageFooterText, projectProfile.ResolvedExternalFilesFolder, DteProjectHelper.GetContainingProjectPath(comment.ContainingItem), Me._dte, UserPreferences.HighlightRegionBorderColor, UserPreferences.HighlightRegionNoneditableBgColor)
-        editorCtl.Init(New InterestLinks(comment), New ReferenceSelectDlg(Me._dte, comment, projectProfile, repository), CType(reader, Zalnolor.CommentEditor.MemberInfoReader), CType(New SourceCodeMemberWriter(comment, projectProfile, UserPreferences), Zalnolor.CommentEditor.MemberInfoWriter), editorSettings)
+        editorCtl.Init(New InterestLinks(comment), New ReferenceSelectDlg(Me._dte, comment, projectProfile, repository), reader, New SourceCodeMemberWriter(comment, projectProfile, UserPreferences), editorSettings)
         editorCtl.EditorTitle = "Comment Editor"
         Return comment
     End Function

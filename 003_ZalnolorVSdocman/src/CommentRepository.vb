@@ -2163,7 +2163,7 @@ Friend Class CommentRepository
                 Dim hasCodeModelBeenLoaded As Boolean = False
 
                 ' Load the code model of a closed web site file.
-                If webProjectItem IsNot Nothing AndAlso Not projectItem.IsOpen("{FFFFFFFF-FFFF-FFFF-FFFF-FFFFFFFFFFFF}") Then
+                If webProjectItem IsNot Nothing AndAlso Not projectItem.IsOpen(EnvDTE.Constants.vsViewKindAny) Then
                     Try
                         webProjectItem.Load()
                         webProjectItem.WaitUntilReady()

@@ -222,7 +222,7 @@ Friend Class CommentRule
     Protected Overridable Sub OnSetMacros(ByVal tpl As TemplateExpander, ByVal parametersCommentSettings As CommentSettings2)
 
         ' the cursor position is marked with this placeholder
-        tpl.SetValue("CURSOR", "@CURSSSOR@")
+        tpl.SetValue("CURSOR", CommentSettings2.CursorPlaceholder)
 
         ' DATE and TIME both come from this one reading of the clock.
         Dim nowdt As Date = Date.Now

@@ -365,7 +365,7 @@ Friend Class CommentSettings2
             Return LineList.FromText(result)
         End If
         Dim commentToWordWrap As Zalnolor.CommentEditor.StringCollection = ListMemberConverter.ToStringCollection(LineList.FromText(result))
-        commentToWordWrap = wrapper.MakeWordWrapping(commentToWordWrap, userPreferences.wordWrapLength, CType(2, Zalnolor.CommentEditor.CommentStyle))
+        commentToWordWrap = wrapper.MakeWordWrapping(commentToWordWrap, userPreferences.wordWrapLength, Zalnolor.CommentEditor.CommentStyle.Xml)
         Return ListMemberConverter.ToStringList(commentToWordWrap)
     End Function
 

@@ -616,7 +616,7 @@ Friend Class CppDeclarationBuilder
         Dim propertyElement As PropertyElement = CType(Me._member, PropertyElement)
         builder.Append("$TEXT-SEE$ ")
         If propertyElement.HasGetter Then
-            Dim getterLink As New DocReference(CType(propertyElement.DependencyProperty.GetAccessor, CodeMember2), Me._member)
+            Dim getterLink As New DocReference(propertyElement.DependencyProperty.GetAccessor, Me._member)
             getterLink.Label = propertyElement.DependencyProperty.GetAccessor.PureName
             builder.Append(Me._converter.ConvertItem(getterLink))
         End If
@@ -624,7 +624,7 @@ Friend Class CppDeclarationBuilder
             If propertyElement.HasGetter Then
                 builder.Append(", ")
             End If
-            Dim setterLink As New DocReference(CType(propertyElement.DependencyProperty.SetAccessor, CodeMember2), Me._member)
+            Dim setterLink As New DocReference(propertyElement.DependencyProperty.SetAccessor, Me._member)
             setterLink.Label = propertyElement.DependencyProperty.SetAccessor.PureName
             builder.Append(Me._converter.ConvertItem(setterLink))
         End If

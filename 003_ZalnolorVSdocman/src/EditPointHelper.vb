@@ -190,7 +190,7 @@ Friend Class EditPointHelper
 		searchPoint.MoveToAbsoluteOffset(editPoint.AbsoluteCharOffset)
 		' Searches backward from the point. On success searchPoint is moved to the match;
 		' otherwise it is moved to the document start.
-		If Not searchPoint.FindPattern("/" & "*", CType((EnvDTE.vsFindOptions.vsFindOptionsMatchInHiddenText Or EnvDTE.vsFindOptions.vsFindOptionsBackwards), EnvDTE.vsFindOptions)) Then
+		If Not searchPoint.FindPattern("/" & "*", EnvDTE.vsFindOptions.vsFindOptionsMatchInHiddenText Or EnvDTE.vsFindOptions.vsFindOptionsBackwards) Then
 			searchPoint.StartOfDocument()
 		End If
 		Return searchPoint

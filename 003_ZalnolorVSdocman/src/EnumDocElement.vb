@@ -33,7 +33,7 @@ Friend Class EnumDocElement
                 fieldNameList = New ArrayList
                 For Each codeElement As CodeElement In Me.CodeEnum.Members
                     If (codeElement.Kind <> EnvDTE.vsCMElement.vsCMElementVariable) Then Continue For
-                    Me.fieldNameList.Add(CStr(codeElement.FullName))
+                    Me.fieldNameList.Add(codeElement.FullName)
                 Next
             End If
             Return Me.fieldNameList

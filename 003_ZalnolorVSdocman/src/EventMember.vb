@@ -155,7 +155,7 @@ Friend Class EventMember
                     Me._isShared = CType(CInt(b), TriState)
                 End If
                 ' Any value other than TriState.False counts as shared.
-                Return Me._isShared <> CType(0, TriState)
+                Return Me._isShared <> TriState.False
             Catch
                 Return False
             End Try

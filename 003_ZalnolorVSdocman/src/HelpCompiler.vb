@@ -1167,7 +1167,7 @@ Friend Class HelpCompiler
             result = 2
             ' Example: "A" & marker & " part2.htm" & vbCr & "B" writes "A" to fileName and "B" to
             ' "part2.htm". Further markers inside "B" repeat the split.
-            Dim ipi As Int32 = content.IndexOf("~!@#$%^&*()|+_\?><;vbdocman':")
+            Dim ipi As Int32 = content.IndexOf(TemplateExpander.SpecialCharacters)
 
             'IF THE FILE IS NOT COMPOUND
             If ipi < 0 Then
@@ -1175,7 +1175,7 @@ Friend Class HelpCompiler
                 result = FileSaver.WriteFile(fileName, content, False)
             Else 'IF IT IS COMPOUND...
                 Dim str As String = content.Substring(0, ipi)
-                Dim strNext As String = content.Substring(ipi + "~!@#$%^&*()|+_\?><;vbdocman':".Length)
+                Dim strNext As String = content.Substring(ipi + TemplateExpander.SpecialCharacters.Length)
 
                 Dim contextString As String
                 ' Only vbCr ends the file name line, so with vbCrLf the vbLf stays at the start of
@@ -1207,13 +1207,13 @@ Friend Class HelpCompiler
         Dim result As Integer
         Try
             result = 2
-            Dim ipi As Integer = content.IndexOf("~!@#$%^&*()|+_\?><;vbdocman':")
+            Dim ipi As Integer = content.IndexOf(TemplateExpander.SpecialCharacters)
 
             If ipi < 0 Then 'IF THE FILE IS NOT COMPOUND
                 result = FileSaver.AppendToFile(fileName, content, False) 'generate file
             Else 'IF IT IS COMPOUND...
                 Dim str As String = content.Substring(0, ipi)
-                Dim strNext As String = content.Substring(ipi + "~!@#$%^&*()|+_\?><;vbdocman':".Length)
+                Dim strNext As String = content.Substring(ipi + TemplateExpander.SpecialCharacters.Length)
 
                 Dim contextString As String
                 ipi = strNext.IndexOf(vbCr)

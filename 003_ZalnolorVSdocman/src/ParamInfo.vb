@@ -145,7 +145,7 @@ Friend Class ParamInfo
       Dim helperEditPoint2 As EditPoint = param.EndPoint.CreateEditPoint()
 
       res = helperEditPoint.GetText(helperEditPoint2)
-      res = Zalnolor.VSdocman.CodeMember2.JoinLines(res, vbCrLf, CType(helperEditPoint.DTE, DTE).Version)
+      res = Zalnolor.VSdocman.CodeMember2.JoinLines(res, vbCrLf, helperEditPoint.DTE.Version)
     Catch
     End Try
     Return res

@@ -84,7 +84,7 @@ Friend Class ParameterCommentTemplate
         ' This override does not call MyBase.OnSetMacros, so every macro the template uses is
         ' set here.
         If CurrentParameter Is Nothing Then Exit Sub
-        tpl.SetValue("CURSOR", "@CURSSSOR@")
+        tpl.SetValue("CURSOR", CommentSettings2.CursorPlaceholder)
         Dim now As DateTime = DateTime.Now
         tpl.SetValue("DATE", now.ToShortDateString())
         tpl.SetValue("TIME", now.ToShortTimeString())
@@ -93,7 +93,7 @@ Friend Class ParameterCommentTemplate
         Dim environmentVariables As IDictionary = System.Environment.GetEnvironmentVariables()
         Dim dictionaryEntry2 As Object
         ' Each environment variable becomes a macro named %NAME%, with the key upper-cased.
-        For Each dictionaryEntry2 In CType(environmentVariables, IEnumerable)
+        For Each dictionaryEntry2 In environmentVariables
             Dim item As DictionaryEntry = CType(dictionaryEntry2, DictionaryEntry)
             tpl.SetValue("%" & item.Key.ToString().ToUpper() & "%", item.Value.ToString())
         Next

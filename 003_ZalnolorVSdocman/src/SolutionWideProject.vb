@@ -84,7 +84,7 @@ Friend Class SolutionWideProject
   Public ReadOnly Property FullName As String Implements EnvDTE.Project.FullName
     Get
       ' in case of solution name, we will return the solution file name
-      Return CType(DTE.Solution, EnvDTE._Solution).FullName
+      Return DTE.Solution.FullName
     End Get
   End Property
 

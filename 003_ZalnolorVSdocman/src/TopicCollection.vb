@@ -202,7 +202,7 @@ Friend Class TopicCollection
     End Property
 
     Public Function GetEnumerator() As IEnumerator(Of Topic2) Implements IEnumerable(Of Topic2).GetEnumerator
-        Return DirectCast(New TopicCollection.TopicEnumerator(Me), IEnumerator(Of Topic2))
+        Return New TopicCollection.TopicEnumerator(Me)
 
     End Function
 

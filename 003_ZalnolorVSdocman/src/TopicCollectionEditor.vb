@@ -779,7 +779,7 @@ Friend Class TopicCollectionEditor
                                                      New ReferenceSelectDlg(Dte, Nothing, _projectProfile, repository), _
                                                      memberInfoReader, New TopicCommentWriter(topic, _projectProfile, _preferences), settingsInfo)
             commentEditorDlg.CommentEditorCtl.EditorTitle = "Comment Editor"
-            commentEditorDlg.CommentEditorCtl.DteParentWindow = DirectCast(Me.Dte, _DTE).MainWindow
+            commentEditorDlg.CommentEditorCtl.DteParentWindow = Me.Dte.MainWindow
             ' The saved layout is applied before the dialog is shown.
             Settings.ProfileSettings.LoadCommentEditorDlgLayout(Dte, commentEditorDlg)
 

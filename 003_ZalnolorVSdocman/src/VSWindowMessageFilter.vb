@@ -118,7 +118,7 @@ Friend Class VsWindowUtil
         End If
 
         If window.HWnd = 0 Then
-            Dim mainHandle As IntPtr = DirectCast(window.DTE, EnvDTE.DTE).MainWindow.HWnd
+            Dim mainHandle As IntPtr = window.DTE.MainWindow.HWnd
 
             ' A window without its own handle is searched by caption, first among GenericPane
             ' windows and then among windows of any class. The first match in depth-first

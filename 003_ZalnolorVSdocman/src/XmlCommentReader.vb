@@ -262,7 +262,7 @@ Friend Class XmlCommentReader
 
     Private Function ExpandDiagram(ByVal diagramText As String) As String
 
-        Dim externalAssembliesPaths As String = diagramText.Substring(CStr("$DIAGRAM$").Length, diagramText.Length - CStr("$DIAGRAM$").Length - CStr("$DIAGRAM-END$").Length)
+        Dim externalAssembliesPaths As String = diagramText.Substring("$DIAGRAM$".Length, diagramText.Length - "$DIAGRAM$".Length - "$DIAGRAM-END$".Length)
         externalAssembliesPaths = externalAssembliesPaths.Replace(vbCrLf, " ")
         externalAssembliesPaths = externalAssembliesPaths.Replace(ChrW(13), " ")
         externalAssembliesPaths = externalAssembliesPaths.Replace(ChrW(10), " ")

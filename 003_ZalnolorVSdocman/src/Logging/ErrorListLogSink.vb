@@ -136,7 +136,7 @@ Namespace Logging
                 ' that is currently selected in the Error List
                 ' without this, the error will be thrown one line up
                 errorTask.Line += 1
-                _errorListProvider.Navigate(errorTask, New Guid("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}"))
+                _errorListProvider.Navigate(errorTask, New Guid(EnvDTE.Constants.vsViewKindCode))
                 ' Restores the stored value so the entry still shows the same line after
                 ' navigation.
                 errorTask.Line -= 1

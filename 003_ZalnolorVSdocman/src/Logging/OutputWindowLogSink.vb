@@ -41,7 +41,7 @@ Namespace Logging
             If (Not _dte Is Nothing) Then
                 ' The pane is looked up once and cached for all later writes by this instance.
                 If (_outputPane Is Nothing) Then
-                    Dim window As Window = _dte.Windows.Item("{34E76E81-EE4A-11D0-AE2E-00A0C90FFFC3}")
+                    Dim window As Window = _dte.Windows.Item(EnvDTE.Constants.vsWindowKindOutput)
                     Dim outputWindow As OutputWindow = CType(window.Object, OutputWindow)
                     ' Looking up a missing pane fails; the failure is swallowed and the pane is
                     ' added below, so an existing pane with this name is reused rather than

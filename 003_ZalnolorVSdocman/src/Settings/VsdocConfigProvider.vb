@@ -148,7 +148,7 @@ Namespace Settings
         Public Sub New(ByVal solution As EnvDTE.Solution, ByVal configFile As String, ByVal enabledWarning As Boolean)
 
             Try
-                Me.m_dte = DirectCast(solution, EnvDTE._Solution).DTE
+                Me.m_dte = solution.DTE
                 Me.m_enabledWarning = enabledWarning
                 Me.ConfigFilePath = configFile
 
@@ -217,7 +217,7 @@ Namespace Settings
             Try
                 ' Or evaluates both sides, so GetSolutionPath runs even for a closed solution. An
                 ' exception from either side returns Nothing.
-                If (Not DirectCast(solution, EnvDTE._Solution).IsOpen Or String.IsNullOrEmpty(DteProjectHelper.GetSolutionPath(solution))) Then
+                If (Not solution.IsOpen Or String.IsNullOrEmpty(DteProjectHelper.GetSolutionPath(solution))) Then
                     Return Nothing
                 End If
 

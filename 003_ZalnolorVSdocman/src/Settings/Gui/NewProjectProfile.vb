@@ -104,7 +104,7 @@ Friend Class NewProjectProfile
                     ' replaced. A new one starts from the solution's current project list.
                     If Not Me.Settings.SolutionStore.ProfileExists(Me.EnteredProfileName) Then
                         'if solution profile named as the project profile doesn't exist, then create it
-                        solProfile.ResetProjects(CType(m_proj.DTE, EnvDTE.DTE).Solution)
+                        solProfile.ResetProjects(m_proj.DTE.Solution)
                     Else
                         Me.Settings.SolutionStore.LoadProfile(Me.EnteredProfileName, solProfile)
                     End If
