@@ -1,7 +1,6 @@
 ''' <summary>
 ''' Tells of a newer release: its version and date, what is new, and a link to its download
-''' page. UpdateChecker keeps the release's download-url in Description and its what's-new
-''' text in Title.
+''' page.
 ''' </summary>
 Friend Class CheckUpdates
 
@@ -27,7 +26,7 @@ Friend Class CheckUpdates
             End If
             LabelVersions.Text = "Installed version: " & value.CurrentVersion.ToString() & ControlChars.NewLine & _
                 "Latest version: " & value.LatestVersion.ToString() & " (" & value.ReleaseDate.ToShortDateString() & ")"
-            WhatsNewBox.Text = value.Title
+            WhatsNewBox.Text = value.WhatsNew
             DownloadLink.Visible = value.IsUpdateAvailable()
         End Set
     End Property
@@ -36,7 +35,7 @@ Friend Class CheckUpdates
         Try
             DownloadLink.LinkVisited = True
             'Navigate to the download page.
-            Process.Start(_updateInfo.Description)
+            Process.Start(_updateInfo.DownloadUrl)
         Catch
         End Try
     End Sub

@@ -6,12 +6,12 @@ Friend Class ReleaseInfo
 
     Private _currentVersion As System.Version
     Private _latestVersion As System.Version
-    Private _title As String
-    Private _description As String
+    Private _whatsNew As String
     Private _downloadUrl As String
-    Private _changeLogUrl As String
-    Private _fileName As String
-    Private _checksum As String
+    Private _homeUrl As String
+    Private _buyUrl As String
+    Private _releaseNotesUrl As String
+    Private _updateInfoXmlUrl As String
     Private _releaseDate As System.DateTime
 
     Friend Property CurrentVersion() As System.Version
@@ -30,20 +30,12 @@ Friend Class ReleaseInfo
             _latestVersion = value
         End Set
     End Property
-    Friend Property Title() As String
+    Friend Property WhatsNew() As String
         Get
-            Return _title
+            Return _whatsNew
         End Get
         Set(ByVal value As String)
-            _title = value
-        End Set
-    End Property
-    Friend Property Description() As String
-        Get
-            Return _description
-        End Get
-        Set(ByVal value As String)
-            _description = value
+            _whatsNew = value
         End Set
     End Property
     Friend Property DownloadUrl() As String
@@ -54,28 +46,36 @@ Friend Class ReleaseInfo
             _downloadUrl = value
         End Set
     End Property
-    Friend Property ChangeLogUrl() As String
+    Friend Property HomeUrl() As String
         Get
-            Return _changeLogUrl
+            Return _homeUrl
         End Get
         Set(ByVal value As String)
-            _changeLogUrl = value
+            _homeUrl = value
         End Set
     End Property
-    Friend Property FileName() As String
+    Friend Property BuyUrl() As String
         Get
-            Return _fileName
+            Return _buyUrl
         End Get
         Set(ByVal value As String)
-            _fileName = value
+            _buyUrl = value
         End Set
     End Property
-    Friend Property Checksum() As String
+    Friend Property ReleaseNotesUrl() As String
         Get
-            Return _checksum
+            Return _releaseNotesUrl
         End Get
         Set(ByVal value As String)
-            _checksum = value
+            _releaseNotesUrl = value
+        End Set
+    End Property
+    Friend Property UpdateInfoXmlUrl() As String
+        Get
+            Return _updateInfoXmlUrl
+        End Get
+        Set(ByVal value As String)
+            _updateInfoXmlUrl = value
         End Set
     End Property
     Friend Property ReleaseDate() As System.DateTime

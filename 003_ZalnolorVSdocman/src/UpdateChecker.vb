@@ -99,7 +99,7 @@ Friend Class UpdateChecker
 
     ReadLatestRelease(xmlDocument, info)
 
-    info.Checksum = xmlDocument.SelectSingleNode("/vsdocman-update/update-info-xml-url").InnerText.Trim
+    info.UpdateInfoXmlUrl = xmlDocument.SelectSingleNode("/vsdocman-update/update-info-xml-url").InnerText.Trim
 
     Return info
 
@@ -111,24 +111,24 @@ Friend Class UpdateChecker
     ' If no release is marked latest="yes", the next line throws, and each caller's Catch
     ' handles it.
     Dim releaseNode As Xml.XmlNode = xmlDocument.SelectSingleNode("/vsdocman-update/release[@latest=""yes""]")
-    info.Description = releaseNode.SelectSingleNode("download-url").InnerText.Trim
-    info.DownloadUrl = releaseNode.SelectSingleNode("home-url").InnerText.Trim
-    info.ChangeLogUrl = releaseNode.SelectSingleNode("buy-url").InnerText.Trim
-    info.FileName = releaseNode.SelectSingleNode("release-notes-url").InnerText.Trim
-    info.Title = releaseNode.SelectSingleNode("whats-new").InnerText
+    info.DownloadUrl = releaseNode.SelectSingleNode("download-url").InnerText.Trim
+    info.HomeUrl = releaseNode.SelectSingleNode("home-url").InnerText.Trim
+    info.BuyUrl = releaseNode.SelectSingleNode("buy-url").InnerText.Trim
+    info.ReleaseNotesUrl = releaseNode.SelectSingleNode("release-notes-url").InnerText.Trim
+    info.WhatsNew = releaseNode.SelectSingleNode("whats-new").InnerText
     ' when XmlDocument.Load loads the XML with whats new item, the new line characters are replaced
     ' for just "\r" instances - it is probably a bug in XmlDocument.Load, becaase when reading 
     ' the same XML using reader, the new line characters are OK. So as a workaround we use the
     ' following replace sequence.
-    info.Title = info.Title.Replace(vbTab, " ")
+    info.WhatsNew = info.WhatsNew.Replace(vbTab, " ")
     ' Every line break ends up as exactly one CRLF. For example, "a" CR "b" CRLF "c" becomes "a"
     ' CRLF "b" CRLF "c".
-    info.Title = info.Title.Replace(vbCrLf, vbLf)
-    info.Title = info.Title.Replace(vbCr, vbLf)
-    info.Title = info.Title.Replace(vbLf, vbCrLf)
+    info.WhatsNew = info.WhatsNew.Replace(vbCrLf, vbLf)
+    info.WhatsNew = info.WhatsNew.Replace(vbCr, vbLf)
+    info.WhatsNew = info.WhatsNew.Replace(vbLf, vbCrLf)
     ' Only one leading line break is removed.
-    If info.Title.StartsWith(vbCrLf) Then
-      info.Title = info.Title.Substring(vbCrLf.Length)
+    If info.WhatsNew.StartsWith(vbCrLf) Then
+      info.WhatsNew = info.WhatsNew.Substring(vbCrLf.Length)
     End If
 
     ' version
