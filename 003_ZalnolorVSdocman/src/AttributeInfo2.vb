@@ -72,7 +72,7 @@ Friend Class AttributeInfo2
 
 	End Function
 
-	Public Shared Function StripTrailingAttributes(ByVal declaration As String) As String
+	Public Shared Function GetLeadingAttributes(ByVal declaration As String) As String
 
 		Try
 

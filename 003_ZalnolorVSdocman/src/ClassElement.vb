@@ -442,7 +442,7 @@ Friend Class ClassElement
         If Not IsGeneric Then
           myTypeParams = New TypeParamCollection
         Else
-          myTypeParams = VbParameter.ParseParameters2(GetOneLineDeclaration(), Me)
+          myTypeParams = VbParameter.ParseTypeParameters(GetOneLineDeclaration(), Me)
         End If
       End If
       Return myTypeParams

@@ -321,7 +321,7 @@ Friend Class CommentRepository
         For Each topic In _customTopics
             Try
                 ' A topic that fails to flatten is skipped and the rest are still merged.
-                _mergedTopics.AddRange(topic.CloneTopics(True))
+                _mergedTopics.AddRange(topic.FlattenTopics(True))
             Catch ex As Exception
             End Try
         Next

@@ -152,7 +152,7 @@ Friend Class DelegateMember
                 If Not IsGeneric Then
                     _typeParams = New TypeParamCollection
                 Else
-                    _typeParams = VbParameter.ParseParameters2(GetOneLineDeclaration(), Me)
+                    _typeParams = VbParameter.ParseTypeParameters(GetOneLineDeclaration(), Me)
                 End If
             End If
             Return _typeParams

@@ -284,7 +284,7 @@ Friend Class InterfaceElement
         If Me.IsGeneric = False Then
           Me._typeParams = New TypeParamCollection
         Else
-          Me._typeParams = VbParameter.ParseParameters2(GetOneLineDeclaration, Me)
+          Me._typeParams = VbParameter.ParseTypeParameters(GetOneLineDeclaration, Me)
         End If
       End If
       Return Me._typeParams

@@ -568,7 +568,7 @@ Friend Class MethodMember
                 If Not IsGeneric Then
                     m_typeParams = New TypeParamCollection
                 Else
-                    m_typeParams = VbParameter.ParseParameters2(GetOneLineDeclaration(), Me)
+                    m_typeParams = VbParameter.ParseTypeParameters(GetOneLineDeclaration(), Me)
                 End If
             End If
             Return m_typeParams

@@ -382,7 +382,7 @@ Friend Class ParamInfo
   ''' when this is the last parameter.
   ''' </summary>
   Protected Shared Function FindParamEnd(ByVal text As String, ByVal startPos As Integer) As Integer
-    startPos += Zalnolor.VSdocman.AttributeInfo2.StripTrailingAttributes(text).Length
+    startPos += Zalnolor.VSdocman.AttributeInfo2.GetLeadingAttributes(text).Length
     Dim num As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, ", ", startPos)
     Dim typeArgEndIdx As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, "(Of ", startPos)
 

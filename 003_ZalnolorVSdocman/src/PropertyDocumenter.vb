@@ -649,7 +649,7 @@ Friend Class PropertyDocumenter
         Try
             If _typeParams Is Nothing Then
                 If IsGeneric Then
-                    _typeParams = VbParameter.ParseParameters2(GetOneLineDeclaration(), Me)
+                    _typeParams = VbParameter.ParseTypeParameters(GetOneLineDeclaration(), Me)
                 Else
                     _typeParams = New TypeParamCollection
                 End If

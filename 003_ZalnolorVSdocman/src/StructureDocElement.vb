@@ -171,7 +171,7 @@ Friend Class StructureDocElement
             ' Non-generic ones and failures get an empty collection, which is cached either way.
             If Me.typeParams Is Nothing Then
                 If Me.IsGeneric Then
-                    Me.typeParams = VbParameter.ParseParameters2(Me.GetOneLineDeclaration, Me)
+                    Me.typeParams = VbParameter.ParseTypeParameters(Me.GetOneLineDeclaration, Me)
                 Else
                     Me.typeParams = New TypeParamCollection
                 End If

@@ -383,14 +383,14 @@ Partial Friend Class Topic2
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function CloneTopics(ByVal onlyFirst As Boolean) As TopicCollection
-        ' Despite the name, this collects the same instances, not copies, in pre-order: the
+    Friend Function FlattenTopics(ByVal processedOnly As Boolean) As TopicCollection
+        ' This collects the same instances, not copies, in pre-order: the
         ' topic first, then each subtree. Ids must be unique within the subtree, or AddTopic
         ' throws on the duplicate.
         Dim newTopics As New TopicCollection
 
         ' Unprocessed topics are left out, but their children are still visited.
-        If onlyFirst Then
+        If processedOnly Then
             If Me.IsProcessed Then
                 newTopics.AddTopic(Me)
             End If
@@ -398,7 +398,7 @@ Partial Friend Class Topic2
             newTopics.AddTopic(Me)
         End If
         For Each oldTopic As Topic2 In Me.Topics
-            newTopics.AddRange(oldTopic.CloneTopics(onlyFirst))
+            newTopics.AddRange(oldTopic.FlattenTopics(processedOnly))
         Next
 
         Return newTopics
@@ -479,7 +479,7 @@ Partial Friend Class Topic2
         ' Searches each root's subtree in pre-order and returns the first match, or Nothing if
         ' there is none. Unprocessed topics are skipped even when marked default.
         For Each t As Topic2 In topics
-            For Each subTopic As Topic2 In t.CloneTopics(True)
+            For Each subTopic As Topic2 In t.FlattenTopics(True)
                 If subTopic.IsDefault Then
                     Return subTopic
                 End If

@@ -320,7 +320,7 @@ Friend Class TopicCollection
     Public Function Flatten() As TopicCollection
         Dim result As New TopicCollection
         For Each t As Topic2 In Me
-            For Each subTopic As Topic2 In t.CloneTopics(False)
+            For Each subTopic As Topic2 In t.FlattenTopics(False)
                 If Not result.ContainsKey(subTopic.Id) Then result.AddTopic(subTopic)
             Next
         Next

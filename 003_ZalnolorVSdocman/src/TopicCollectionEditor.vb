@@ -530,7 +530,7 @@ Friend Class TopicCollectionEditor
                 Dim placeholderCount As Integer
                 allTopics = New TopicCollection
                 For Each topic In Me.BuildTopics(Me.TreeView1.Nodes)
-                    allTopics.AddRange(topic.CloneTopics(False))
+                    allTopics.AddRange(topic.FlattenTopics(False))
                 Next topic
                 placeholderCount = 0
                 For Each topic In allTopics
@@ -592,7 +592,7 @@ Friend Class TopicCollectionEditor
         Dim topic As Topic2
         Dim allTopics As New TopicCollection
         For Each topic In BuildTopics(TreeView1.Nodes)
-            allTopics.AddRange(topic.CloneTopics(False))
+            allTopics.AddRange(topic.FlattenTopics(False))
         Next
         baseId = Topic2.StripTopicName(baseId)
         Dim candidate As String = baseId

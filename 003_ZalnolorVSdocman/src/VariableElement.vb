@@ -351,7 +351,7 @@ Friend Class VariableElement
                 ' Type parameters are parsed from the declaration text only for generic
                 ' fields.
                 If Me.IsGeneric Then
-                    Me.typeParam = VbParameter.ParseParameters2(Me.GetOneLineDeclaration(), Me)
+                    Me.typeParam = VbParameter.ParseTypeParameters(Me.GetOneLineDeclaration(), Me)
                 Else
                     Me.typeParam = New TypeParamCollection
                 End If

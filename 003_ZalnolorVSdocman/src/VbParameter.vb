@@ -22,7 +22,7 @@ Friend Class VbParameter
 	''' <summary>
 	''' The constraint text after " As ", with any wrapping quotes removed.
 	''' </summary>
-	Friend ReadOnly Property DefaultValue2() As String
+	Friend ReadOnly Property ConstraintText() As String
 		Get
 			Return _constraintText
 		End Get
@@ -41,9 +41,9 @@ Friend Class VbParameter
 	End Sub
 
 	' ***************************************************************************
-	' Function	: VbParameter.ParseParameters2
+	' Function	: VbParameter.ParseTypeParameters
 	' ***************************************************************************
-	Friend Shared Function ParseParameters2(ByVal declaration As String, ByVal member As CodeMember2) As TypeParamCollection
+	Friend Shared Function ParseTypeParameters(ByVal declaration As String, ByVal member As CodeMember2) As TypeParamCollection
 		Dim typeParams As TypeParamCollection
 		Try
 			typeParams = New TypeParamCollection()
@@ -103,7 +103,7 @@ Friend Class VbParameter
 			_constraintText = ""
 		End If
 		' Constraints are parsed from the text just extracted, before the name is set.
-		_constraints = Me.ParseConstraints(Me.DefaultValue2, member)
+		_constraints = Me.ParseConstraints(Me.ConstraintText, member)
 		num = 1
 		declaration = Mid(declaration, 1)
 		declaration = LTrim(declaration)

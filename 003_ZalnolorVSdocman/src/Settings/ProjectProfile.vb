@@ -1248,9 +1248,9 @@ Friend Class ProjectProfile
                 ' files to leave out and every other project file is compiled. Without the marker,
                 ' the entries are the only files to compile. For example, {"++++", "Form1.vb"}
                 ' compiles everything except Form1.vb, while {"Form1.vb"} compiles Form1.vb alone.
-                Dim IsWholeClassSelected As Boolean = False 'all other files are selected if the marker item is present
+                Dim isExclusionList As Boolean = False 'all other files are selected if the marker item is present
                 If FilesHash.ContainsKey(OtherFilesMarker) Then
-                    IsWholeClassSelected = True
+                    isExclusionList = True
                     ' The marker is removed so that it is never looked up as a file path in the
                     ' loops below.
                     FilesHash.Remove(OtherFilesMarker)
@@ -1258,7 +1258,7 @@ Friend Class ProjectProfile
 
                 Dim newSelectedCodeFiles As New ProjectItemCollection()
 
-                If IsWholeClassSelected Then
+                If isExclusionList Then
                     Dim basePath As String = Nothing
                     'add all project items, except those from the list
                     For Each item As EnvDTE.ProjectItem In Me.SelectedCodeFiles

@@ -82,7 +82,7 @@ Namespace Settings.Gui
             ComboPanel.Controls.Add(ProfilesComboBox)
 
             InplaceEditControlAdd()
-            HideCombo()
+            PlaceCombo()
 
         End Sub
 
@@ -127,16 +127,16 @@ Namespace Settings.Gui
 
                         Case HDN_BEGINTRACKA, HDN_BEGINTRACKW
                         Case HDN_ENDTRACKA, HDN_ENDTRACKW
-                            HideCombo()
+                            PlaceCombo()
                         Case HDN_TRACKA, HDN_TRACKW
-                            HideCombo()
+                            PlaceCombo()
                         Case HDN_ITEMCHANGEDA, HDN_ITEMCHANGEDW
-                            HideCombo()
+                            PlaceCombo()
                     End Select
 
                 ' Scrolling moves the cell under the combo.
                 Case WM_VSCROLL, WM_HSCROLL
-                    HideCombo()
+                    PlaceCombo()
 
             End Select
             ' Every message still reaches the base list view.
@@ -199,7 +199,7 @@ Namespace Settings.Gui
         ''' coordinates. Nothing happens for Nothing. Any exception is swallowed, and EndUpdate
         ''' still runs.
         ''' </summary>
-        Private Sub HideCombo(ByVal listViewItem As ListViewItem)
+        Private Sub PlaceCombo(ByVal listViewItem As ListViewItem)
 
             ' Begin updating the listview contents.
             BeginUpdate()
@@ -265,12 +265,12 @@ Namespace Settings.Gui
             EndUpdate()
         End Sub
 
-        Private Sub HideCombo()
+        Private Sub PlaceCombo()
 
             Try
                 ' With no selected row, SelectedItems(0) throws. The exception is swallowed and
                 ' the combo stays where it was.
-                HideCombo(Me.SelectedItems(0))
+                PlaceCombo(Me.SelectedItems(0))
             Catch
             End Try
 
@@ -310,11 +310,11 @@ Namespace Settings.Gui
                 Select Case e.KeyCode
 
                     Case Keys.Right
-                        HideCombo()
+                        PlaceCombo()
                         ProfilesComboBox.Focus()
 
                     Case Keys.Left, Keys.Up, Keys.Down
-                        HideCombo()
+                        PlaceCombo()
 
                 End Select
             Catch
@@ -327,7 +327,7 @@ Namespace Settings.Gui
             Try
                 Select Case e.KeyCode
                     Case Keys.Left, Keys.Up, Keys.Right, Keys.Down
-                        HideCombo()
+                        PlaceCombo()
                 End Select
             Catch
             End Try
@@ -336,7 +336,7 @@ Namespace Settings.Gui
         Protected Overloads Overrides Sub OnSelectedIndexChanged(ByVal e As System.EventArgs)
             Try
                 ' The combo is repositioned before handlers of the base event run.
-                HideCombo()
+                PlaceCombo()
             Catch
             End Try
             MyBase.OnSelectedIndexChanged(e)
