@@ -120,9 +120,9 @@ Friend Class CommentSettings2
             ' events use property processing.
             If codeMember.ParentElement.IsCodeType Then
                 If Not TypeOf codeMember Is MethodMember Then
-                    Me.UniqueMembers(codeMember.ParentElement, codeMember.Repository)
+                    Me.LoadBaseProperties(codeMember.ParentElement, codeMember.Repository)
                 Else
-                    Me.UniqueTopLevel(codeMember.ParentElement, codeMember.Repository)
+                    Me.LoadBaseMethods(codeMember.ParentElement, codeMember.Repository)
                 End If
             End If
             'Toto je metoda zdedit komentar
@@ -140,7 +140,7 @@ Friend Class CommentSettings2
         Return result
     End Function
 
-    Private Sub UniqueTopLevel(ByVal element As CodeElement, ByVal repository As CommentRepository)
+    Private Sub LoadBaseMethods(ByVal element As CodeElement, ByVal repository As CommentRepository)
         ' External elements have no project item in the solution, so the walk stops there.
         If element.InfoLocation = vsCMInfoLocation.vsCMInfoLocationExternal Then
             Exit Sub
@@ -155,7 +155,7 @@ Friend Class CommentSettings2
         ' path.
         For Each baseNav In (CType(element, CodeType)).Bases
             baseNav = GetImportedElement(baseNav)
-            UniqueTopLevel(baseNav, repository)
+            LoadBaseMethods(baseNav, repository)
         Next
 
         Dim cdImplementedInterfaces As EnvDTE.CodeElements
@@ -172,12 +172,12 @@ Friend Class CommentSettings2
         Dim implInterfacesNav As CodeElement
         For Each implInterfacesNav In cdImplementedInterfaces
             implInterfacesNav = GetImportedElement(implInterfacesNav)
-            UniqueTopLevel(implInterfacesNav, repository)
+            LoadBaseMethods(implInterfacesNav, repository)
         Next
 
     End Sub
 
-    Private Sub UniqueMembers(ByVal element As CodeElement, ByVal repository As CommentRepository)
+    Private Sub LoadBaseProperties(ByVal element As CodeElement, ByVal repository As CommentRepository)
         If element.InfoLocation = vsCMInfoLocation.vsCMInfoLocationExternal Then
             Exit Sub
         End If
@@ -189,7 +189,7 @@ Friend Class CommentSettings2
         Dim baseNav As CodeElement
         For Each baseNav In (CType(element, CodeType)).Bases
             baseNav = GetImportedElement(baseNav)
-            UniqueMembers(baseNav, repository)
+            LoadBaseProperties(baseNav, repository)
         Next
 
         Dim cdImplementedInterfaces As EnvDTE.CodeElements
@@ -205,7 +205,7 @@ Friend Class CommentSettings2
         Dim implInterfacesNav As CodeElement
         For Each implInterfacesNav In cdImplementedInterfaces
             implInterfacesNav = GetImportedElement(implInterfacesNav)
-            UniqueMembers(implInterfacesNav, repository)
+            LoadBaseProperties(implInterfacesNav, repository)
         Next
     End Sub
 

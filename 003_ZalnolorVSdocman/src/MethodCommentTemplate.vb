@@ -17,7 +17,7 @@ Friend Class MethodCommentTemplate : Inherits CommentRule
             ' gives the type condition an empty string.
             If Not Me.CodeMember Is Nothing Then
                 NameCondition.Input = Value.FullName
-                Dim info As TypeReference = typeInfo(Me.CodeMember)
+                Dim info As TypeReference = GetReturnTypeRef(Me.CodeMember)
                 If info IsNot Nothing Then
                     TypeCondition.Input = info.FullNameWithSuffix
                 Else
@@ -53,7 +53,7 @@ Friend Class MethodCommentTemplate : Inherits CommentRule
         If Me.CodeMember IsNot Nothing Then
 
             ' type info
-            Dim typeInfo As TypeReference = Me.typeInfo(Me.CodeMember)
+            Dim typeInfo As TypeReference = Me.GetReturnTypeRef(Me.CodeMember)
             tpl.SetValue("TYPE-NAME", typeInfo.ShortName)
             tpl.SetValue("TYPE-FULLNAME", typeInfo.FullNameWithSuffix)
             ' The cref uses the full name without suffix and a "T:" prefix, while TYPE-FULLNAME
@@ -90,7 +90,7 @@ Friend Class MethodCommentTemplate : Inherits CommentRule
     ''' Only method, method documentation and delegate members yield a return type here. Any other
     ''' member gives Nothing.
     ''' </summary>
-    Private Function typeInfo(ByVal member As CodeMember2) As TypeReference
+    Private Function GetReturnTypeRef(ByVal member As CodeMember2) As TypeReference
 
         Const IsMethod As Boolean = True
 

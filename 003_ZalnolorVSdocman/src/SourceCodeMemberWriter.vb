@@ -14,7 +14,7 @@ Class SourceCodeMemberWriter
     Private _preferences As Settings.Preferences
 
     Public Sub New(ByVal cm As CodeMember2, ByVal projectProfile As Settings.ProjectProfile, ByVal preferences As Settings.Preferences)
-        Me.CommentEditor = cm
+        Me.Member = cm
         _projectProfile = projectProfile
         _preferences = preferences
     End Sub
@@ -23,7 +23,7 @@ Class SourceCodeMemberWriter
 
     Public Sub New(ByVal memInfo As Zalnolor.CommentEditor.MemberInfo, ByVal cm As CodeMember2)
         Me.MemberInfo = memInfo
-        Me.CommentEditor = cm
+        Me.Member = cm
     End Sub
 
 #Region " WriteSourceCode "
@@ -34,7 +34,7 @@ Class SourceCodeMemberWriter
         End Get
     End Property
 
-    Friend Property CommentEditor() As CodeMember2
+    Friend Property Member() As CodeMember2
 
 
     ''' <summary>
@@ -47,7 +47,7 @@ Class SourceCodeMemberWriter
         '---------------------------------------------------------------
 
         ' replace the comment in the code with the updated comment XML
-        Me.CommentEditor.ReplaceComment(ListMemberConverter.ToStringList(Me.UpdateCommentXML()), moveCursor)
+        Me.Member.ReplaceComment(ListMemberConverter.ToStringList(Me.UpdateCommentXML()), moveCursor)
 
 
         '-------------------------------------------------------------------------

@@ -1,17 +1,17 @@
 Namespace Settings
 Friend Class RemoveSolutionProfile
 
-    Friend ReadOnly Property SettingsManager() As SolutionProfileStore
+    Friend ReadOnly Property ProfileStore() As SolutionProfileStore
         Get
-            Return _settingsManager
+            Return _profileStore
         End Get
     End Property
-    Private _settingsManager As SolutionProfileStore
+    Private _profileStore As SolutionProfileStore
 
-    Public Sub New(ByVal solSettingsMgr As SolutionProfileStore)
+    Public Sub New(ByVal profileStore As SolutionProfileStore)
         MyBase.New()
         InitializeComponent()
-        _settingsManager = solSettingsMgr
+        _profileStore = profileStore
         FormFontAndScaleFixer.FixFont(Me)
         FormFontAndScaleFixer.FixDpiScale(Me)
     End Sub
@@ -26,7 +26,7 @@ Friend Class RemoveSolutionProfile
     Private Sub RefreshProfileList()
         ' Update the list of profiles
         Dim ArrList As New ArrayList
-        For Each Solution_profile As String In SettingsManager.GetProfileNames()
+        For Each Solution_profile As String In ProfileStore.GetProfileNames()
             ' "default" is never listed, so it cannot be removed from this dialog.
             If Solution_profile = "default" Then
                 Continue For
@@ -56,13 +56,13 @@ Friend Class RemoveSolutionProfile
             Dim result As DialogResult = MessageBox.Show("Are you sure you want to delete " & solution_profile & "?", Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             If result = DialogResult.Yes Then
                 ' The active name is read before deleting so it can be set again afterwards.
-                Dim str_current_profile As String = SettingsManager.GetActiveProfileName()
+                Dim str_current_profile As String = ProfileStore.GetActiveProfileName()
                 ' remove profile
-                SettingsManager.DeleteProfile(solution_profile)
+                ProfileStore.DeleteProfile(solution_profile)
                 ' The previously active profile is set again only if it still exists, which means
                 ' it was not the one deleted.
-                If SettingsManager.ProfileExists(str_current_profile) Then
-                    SettingsManager.SetActiveProfileName(str_current_profile)
+                If ProfileStore.ProfileExists(str_current_profile) Then
+                    ProfileStore.SetActiveProfileName(str_current_profile)
                 End If
                 ' update list of profiles
                 RefreshProfileList()
