@@ -2295,8 +2295,8 @@ Friend MustInherit Class CodeMember2
             Dim profiles As New List(Of ProjectProfile)
             profiles.Add(projProfile)
             Dim converter As ITextConverter = New FileHost
-            Dim selProject As New CommentRepository(point.DTE, profiles, New TopicCollection, prefs, converter)
-            selProject.IsEnabled = False
+            Dim tempRepository As New CommentRepository(point.DTE, profiles, New TopicCollection, prefs, converter)
+            tempRepository.IsEnabled = False
             Try
                 Dim projItem As ProjectItem = activeDoc.ProjectItem
                 Dim fileCodeModel As FileCodeModel = DteProjectHelper.GetFileCodeModel(projItem)
@@ -2337,12 +2337,12 @@ Friend MustInherit Class CodeMember2
                     End If
                     ' initialize is False, so CreateFor skips the early extern check for
                     ' functions.
-                    memberFromPoint = CreateFor(memberParent, memberCodeElement, selProject, projProfile, False)
+                    memberFromPoint = CreateFor(memberParent, memberCodeElement, tempRepository, projProfile, False)
                 End If
             Catch
             End Try
-            selProject.IsEnabled = True
-            selProject.Release()
+            tempRepository.IsEnabled = True
+            tempRepository.Release()
         Catch exception_1 As Exception
         End Try
         Return memberFromPoint

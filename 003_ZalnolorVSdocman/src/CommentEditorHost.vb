@@ -40,7 +40,7 @@ Friend Class CommentEditorHost
     ''' Signature of the member last loaded by caret auto-update. A reload happens only when the
     ''' signature at the caret differs. It starts empty, so the first member found always loads.
     ''' </summary>
-    Private oldInsertPosXmlTag As String = ""
+    Private lastLoadedMemberSignature As String = ""
     ''' <summary>
     ''' Mirrors whether AutoupdateChangePosNonModal is attached to caretWatcher, so AddHandler
     ''' and RemoveHandler each run only when the preference actually changes.
@@ -187,7 +187,7 @@ Friend Class CommentEditorHost
         ' The editor control is read back from param after GetToolWindow. When param stays
         ' Nothing, no editor is set up.
         Dim param As Object = Nothing
-        Dim winVerGuid As New Guid(Constants.GUID_EDITOR_TOOL_WINDOW_PERSISTANCE_STRING)
+        Dim toolWindowGuid As New Guid(Constants.GUID_EDITOR_TOOL_WINDOW_PERSISTANCE_STRING)
         Dim commentsFound As CodeMember2
 
         'Show the existing non-modal window and load another comments
@@ -200,7 +200,7 @@ Friend Class CommentEditorHost
             End If
             'Create a new non-modal window and initialize it with a comment data.
         Else
-            comEditorWnd = itoolWindowProvider.GetToolWindow(winVerGuid, param)
+            comEditorWnd = itoolWindowProvider.GetToolWindow(toolWindowGuid, param)
             If param IsNot Nothing Then
                 editor = CType(param, Zalnolor.CommentEditor.CommentEditorCtl)
                 editor.DteParentWindow = comEditorWnd
@@ -507,8 +507,8 @@ Friend Class CommentEditorHost
                         elemName = CodeElementHelper.GetCodeElementSignature(elem)
                         ' Moving the caret within the same member gives the same signature, so
                         ' no reload happens.
-                        If elemName <> oldInsertPosXmlTag Then
-                            oldInsertPosXmlTag = elemName
+                        If elemName <> lastLoadedMemberSignature Then
+                            lastLoadedMemberSignature = elemName
                             NonModalEditorReload() 'Load the comment of the new element
                         End If
                     End If

@@ -10,15 +10,15 @@ Friend Class CommentRuleEditor
     Inherits System.Windows.Forms.Form
 
     Private workingRule As CommentRule
-    Private ruleTemp As CommentRule
+    Private originalRule As CommentRule
     Private isCancelled As Boolean = False
 
     Public Property Rule() As CommentRule
         Get
-            Return ruleTemp
+            Return originalRule
         End Get
         Set(ByVal Value As CommentRule)
-            ruleTemp = Value
+            originalRule = Value
             ' Edits go to this clone; the object passed in is only written back by OK, so Cancel
             ' leaves it untouched.
             workingRule = Value.Clone()

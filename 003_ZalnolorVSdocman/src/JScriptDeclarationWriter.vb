@@ -401,17 +401,17 @@ Friend Class JScriptDeclarationWriter
             If prop.GetterAccess = prop.Accessibility Then
                 ' nothing to do here
             Else
-                Dim countOnly As Boolean = False
+                Dim isInterfaceMember As Boolean = False
                 Try
                     If member.ParentKind = EnvDTE.vsCMElement.vsCMElementInterface Then
-                        countOnly = True
+                        isInterfaceMember = True
                     End If
                 Catch ex As Exception
                 End Try
                 ' In an interface the accessor is always kept, and GetAccessModifier(access)
                 ' still returns no modifier there. Elsewhere an accessor whose level is not
                 ' documented is left out entirely.
-                If Not countOnly AndAlso Not IsAccessDocumented(prop.GetterAccess) Then
+                If Not isInterfaceMember AndAlso Not IsAccessDocumented(prop.GetterAccess) Then
                     Return String.Empty
                 Else
                     text = GetAccessModifier(prop.GetterAccess)
@@ -459,14 +459,14 @@ Friend Class JScriptDeclarationWriter
             If prop.SetterAccess = prop.Accessibility Then
                 ' nothing to do here
             Else
-                Dim countOnly As Boolean = False
+                Dim isInterfaceMember As Boolean = False
                 Try
                     If member.ParentKind = EnvDTE.vsCMElement.vsCMElementInterface Then
-                        countOnly = True
+                        isInterfaceMember = True
                     End If
                 Catch ex As Exception
                 End Try
-                If Not countOnly AndAlso Not IsAccessDocumented(prop.SetterAccess) Then
+                If Not isInterfaceMember AndAlso Not IsAccessDocumented(prop.SetterAccess) Then
                     Return String.Empty
                 Else
                     text = GetAccessModifier(prop.SetterAccess)

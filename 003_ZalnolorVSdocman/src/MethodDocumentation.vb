@@ -515,30 +515,30 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
     End Function
 
     Protected Friend Overrides Function Compile(ByVal template As TemplateExpander) As String
-        Dim pdc As String
+        Dim memberName As String
 
         ' fill in basic macros in template
         CompileBasicMacros(template)
 
-        pdc = ParentFullName
+        memberName = ParentFullName
 
         ' now get only class name - class nested in class
-        Dim pos As Integer = InStrRev(pdc, ".")
+        Dim pos As Integer = InStrRev(memberName, ".")
         ' When the name has no ".", InStrRev returns 0 and Mid from 1 keeps the whole name. For
         ' example, Ns.Outer.Inner gives Inner, and the method name then makes Inner.Foo.
-        pdc = Mid(pdc, pos + 1)
+        memberName = Mid(memberName, pos + 1)
 
         ' determine non overloaded 'short' method name
-        pdc += "." + Name
+        memberName += "." + Name
 
         ' if method has overloaded versions, we must add parameter list
         If ExistsOverloaded() Then
             ' The parameter list is added only for overloads, to tell them apart. For example,
             ' Inner.Foo becomes Inner.Foo (Integer, String).
-            pdc += " " + GetParamList()
+            memberName += " " + GetParamList()
         End If
 
-        template.SetValue("MEMBER-NAME", pdc)
+        template.SetValue("MEMBER-NAME", memberName)
 
         Return template.GetValue("vbdoc-method-body", False)
     End Function

@@ -34,21 +34,21 @@ Friend Class ProjectImportResolver
     ''' Resolve CodeClass type.
     ''' </summary>
     ''' <param name="type">Class name.</param>
-    ''' <param name="vsco">Source object.</param>
+    ''' <param name="member">Source object.</param>
     ''' <param name="remainder">Class name remainder after substitution using particular import.</param>
     Friend Function ResolveTypeName( _
         ByVal type As String, _
-        ByVal vsco As CodeMember2, _
+        ByVal member As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
         Implements IPathResolver.ResolveTypeName
 
         remainder = type
-        If vsco Is Nothing Then
+        If member Is Nothing Then
             remainder = "-"
             Return type
         End If
 
-        Dim [global] As CommentRepository = vsco.Repository
+        Dim [global] As CommentRepository = member.Repository
         'resolution using elements in the same namespace
         Dim fullName As String
         Try
@@ -57,7 +57,7 @@ Friend Class ProjectImportResolver
             type = TypeReference.ToMetadataName(type, True)
             If Not [global].AllItems.ContainsCrefId(type) Then
                 'resolve nested class
-                fullName = vsco.ParentFullName
+                fullName = member.ParentFullName
                 ' Walks outward from the parent. Parent A.B.C and type D tries A.B.C.D, then
                 ' A.B.D, then A.D. With no dot left, it leaves the Try.
                 Do
@@ -110,21 +110,21 @@ Friend Class ProjectImportResolver
     ''' Resolve Field type.
     ''' </summary>
     ''' <param name="type">Field type.</param>
-    ''' <param name="vsco">Source object.</param>
+    ''' <param name="member">Source object.</param>
     ''' <param name="remainder">Field type remainder after substitution using particular import.</param>
     ''' <returns>Full field type name.</returns>
     Friend Function ResolveFieldTypeName( _
         ByVal type As String, _
-        ByVal vsco As CodeMember2, _
+        ByVal member As CodeMember2, _
         Optional ByRef remainder As String = "") As String _
         Implements IPathResolver.ResolveFieldTypeName
 
         remainder = type
-        Dim arrayType As String = String.Empty
+        Dim kindPrefix As String = String.Empty
         ' A name whose second character is ':' has its two-character prefix split off and put back
         ' in front of each lookup result below.
         If type.Length > 1 AndAlso type.Chars(1) = ":"c Then
-            arrayType = type.Substring(0, 2)
+            kindPrefix = type.Substring(0, 2)
             type = type.Substring(2)
         End If
         ' Keyword matches return the System name alone, without the split prefix. They are tested
@@ -147,10 +147,10 @@ Friend Class ProjectImportResolver
         Dim parenthesisIndex As Integer = type.IndexOf("("c)
         If parenthesisIndex >= 0 Then type = type.Substring(0, parenthesisIndex)
 
-        If Not vsco Is Nothing Then
-            Dim [global] As CommentRepository = vsco.Repository
+        If Not member Is Nothing Then
+            Dim [global] As CommentRepository = member.Repository
             If [global].MemberResolverInstance.MemberExists(type) Then
-                Return arrayType + type
+                Return kindPrefix + type
             End If
 
             'resolution using imports
@@ -158,7 +158,7 @@ Friend Class ProjectImportResolver
                 If ns.AliasName.Length = 0 Then Continue For
                 If type.StartsWith(ns.AliasName) Then
                     remainder = remainder.Substring(ns.AliasName.Length + 1)
-                    Return arrayType + ns.Value + type.Substring(ns.AliasName.Length)
+                    Return kindPrefix + ns.Value + type.Substring(ns.AliasName.Length)
                 End If
             Next
 
@@ -167,16 +167,16 @@ Friend Class ProjectImportResolver
             For Each ns As ImportEntry In [Imports]
                 fullName = ns.Value & "." & type
                 If [global].MemberResolverInstance.MemberExists(fullName) Then
-                    Return arrayType + fullName
+                    Return kindPrefix + fullName
                 End If
             Next
 
             remainder = "-"
-            Return arrayType + type
+            Return kindPrefix + type
 
         Else
             remainder = "-"
-            Return arrayType + type
+            Return kindPrefix + type
         End If
     End Function
 

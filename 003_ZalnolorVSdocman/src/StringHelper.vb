@@ -77,7 +77,7 @@ Friend Class StringHelper
   Friend Shared Function IndexOfOutsideQuotes(ByVal Buffer As String, ByVal SubString As String, _
                               Optional ByVal Start As Integer = 1) As Integer
 
-    Dim PrefixLength As Integer = SubString.Length
+    Dim subLength As Integer = SubString.Length
 
     Dim idx As Integer = Start
 
@@ -86,7 +86,7 @@ Friend Class StringHelper
     Try
       For idx = Start To Buffer.Length
         'Firstly test the substring on not-quote character because it is much faster.
-        If Mid(Buffer, idx, PrefixLength).Equals(SubString) Then
+        If Mid(Buffer, idx, subLength).Equals(SubString) Then
           GoTo IndexFound
         ElseIf Buffer.Chars(idx - 1) = ControlChars.Quote Then
           Dim Prv As Integer = idx
@@ -122,9 +122,9 @@ notFound:
     Try
       For idx = Start To Buffer.Length
         For Each CandString As String In SubstringArray
-          Dim PrefixLength As Integer = CandString.Length
+          Dim subLength As Integer = CandString.Length
           'Firstly test the substring on not-quote character because it is much faster.
-          If Mid(Buffer, idx, PrefixLength).Equals(CandString) Then
+          If Mid(Buffer, idx, subLength).Equals(CandString) Then
             Result = CandString
             GoTo IndexFound
           End If
@@ -195,9 +195,9 @@ EndOfQuotePart:
     Try
       While idx > 0
         For Each CandString As String In SubstringArray
-          Dim PrefixLength As Integer = CandString.Length
+          Dim subLength As Integer = CandString.Length
           'Firstly test substrings on not-quote character because it is much faster.
-          If Mid(Buffer, idx, PrefixLength).Equals(CandString) Then
+          If Mid(Buffer, idx, subLength).Equals(CandString) Then
             Result = CandString
             GoTo IndexFound
           End If
@@ -264,34 +264,34 @@ EndOfQuotePart:
   Friend Shared Function FindTopLevelChar(ByVal s As String, ByVal Start As Integer, _
     ByVal OpeningBrace As Char, ByVal ClosingBrace As Char) As Integer
 
-    Dim VectorValue As Integer = 1
+    Dim nestingDepth As Integer = 1
 
     If Start < s.Length Then
 
       Dim RetVal As Integer
-      Dim Cc As Integer = Start
+      Dim charIndex As Integer = Start
 
       Do
         RetVal = -1
-        Select Case s(Cc)
+        Select Case s(charIndex)
           Case ClosingBrace
-            RetVal = Cc
-            VectorValue -= 1
+            RetVal = charIndex
+            nestingDepth -= 1
           Case OpeningBrace
-            VectorValue += 1
+            nestingDepth += 1
           Case ControlChars.Quote
             ' s is indexed from 0 here, but FindClosingQuote counts from 1. Its result minus 1
             ' is the 0-based index of the closing quote.
-            Dim IndexOfTheQuoteEnd As Integer = FindClosingQuote(s, Cc + 2)
+            Dim IndexOfTheQuoteEnd As Integer = FindClosingQuote(s, charIndex + 2)
             If IndexOfTheQuoteEnd > 0 Then
-              Cc = IndexOfTheQuoteEnd - 1
+              charIndex = IndexOfTheQuoteEnd - 1
             End If
         End Select
 
-        Cc += 1
-      Loop While VectorValue > 0 And Cc < s.Length
+        charIndex += 1
+      Loop While nestingDepth > 0 And charIndex < s.Length
 
-      If VectorValue > 0 Then
+      If nestingDepth > 0 Then
         'The end of the code part was not found.
         RetVal = -1
       End If

@@ -90,13 +90,13 @@ Friend Class TopicMemberInfoReader
    End Sub
 
    '-----------------------------------------------------------------------
-   Private Sub ReadCommentSectionsHelper(ByVal comment As LineList, ByVal eCallerType As OutputFormat)
+   Private Sub ReadCommentSectionsHelper(ByVal comment As LineList, ByVal commentStyle As OutputFormat)
       '-----------------------------------------------------------------------
       ' Parse into sections.
       '-----------------------------------------------------------------------
 
       ' Support state variables.
-      Dim mustUnindent As Integer = projectProfile.indentMode
+      Dim savedIndentMode As Integer = projectProfile.indentMode
       ' Indentation is turned off while sections are read. The saved mode is put back on both the
       ' normal and the exception path. Any exception leaves MemberInfo only partly filled.
       projectProfile.indentMode = 0
@@ -106,7 +106,7 @@ Friend Class TopicMemberInfoReader
          '--- Get a comment maker to assist us.
          Dim xmlConvert As IProjectDocumentation
          ' ReadInfo always passes Chm, so from there the XmlCommentReader branch is the one taken.
-         If eCallerType = OutputFormat.Html Then
+         If commentStyle = OutputFormat.Html Then
             xmlConvert = New CommentTagReader(projectProfile, preferences, Repository)
          Else
             xmlConvert = New XmlCommentReader(projectProfile, preferences, Repository)
@@ -183,10 +183,10 @@ Friend Class TopicMemberInfoReader
 
          MemberInfo.UnknownTopLevelTags = ParseNewlineValues(xmlConvert.GetUnknownTopLevelTags())
 
-         projectProfile.indentMode = mustUnindent
+         projectProfile.indentMode = savedIndentMode
 
       Catch
-         projectProfile.indentMode = mustUnindent
+         projectProfile.indentMode = savedIndentMode
       End Try
 
    End Sub

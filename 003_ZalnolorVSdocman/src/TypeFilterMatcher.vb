@@ -3,13 +3,13 @@
 ''' Manages filters by full name, signature etc.
 ''' =================================================================================================
 Friend Class TypeFilterMatcher
-  Private Filters_0 As FilterCollection
+  Private _filters As FilterCollection
   Friend Property Filters() As FilterCollection
     Get
-      Return Filters_0
+      Return _filters
     End Get
     Set(ByVal Value As FilterCollection)
-      Filters_0 = Value
+      _filters = Value
     End Set
   End Property
 
@@ -18,23 +18,23 @@ Friend Class TypeFilterMatcher
   End Sub
 
   Friend Function Matches(ByVal info As CodeMember2) As Boolean
-    Dim include_ As Boolean
+    Dim accepted As Boolean
     If Not (Filters Is Nothing) AndAlso Filters.Count <> 0 Then    ' only if there are filters
       Dim fm As RegexFilter
       Dim name As String
-      Dim sig As String
-      Dim incldone As Boolean
-      Dim inclmatch As Boolean
+      Dim commentAndDeclaration As String
+      Dim hasIncludeFilter As Boolean
+      Dim includeMatched As Boolean
       name = Nothing
-      sig = Nothing
-      inclmatch = False
-      incldone = False
+      commentAndDeclaration = Nothing
+      includeMatched = False
+      hasIncludeFilter = False
 
       For Each fm In Filters
         ' evaluate this filter member
         Select Case fm.InputFilter
           Case RegexFilter.InputKind.Fullname
-            include_ = fm.Matches(info.FullName)
+            accepted = fm.Matches(info.FullName)
 
           Case RegexFilter.InputKind.Signature
             ' The declaration is built at most once per call and is shared with the
@@ -46,11 +46,11 @@ Friend Class TypeFilterMatcher
                 name = info.GetOneLineDeclarationOrEmpty()
               End If
             End If
-            include_ = fm.Matches(name)
+            accepted = fm.Matches(name)
 
           Case RegexFilter.InputKind.SignatureAndComment
-            If sig Is Nothing Then
-              sig = info.CommentLines.Join(vbCrLf)
+            If commentAndDeclaration Is Nothing Then
+              commentAndDeclaration = info.CommentLines.Join(vbCrLf)
               If name Is Nothing Then
                 If Not info.IsVisualBasic Then
                   name = info.GetOneLineDeclarationOrEmpty()
@@ -61,17 +61,17 @@ Friend Class TypeFilterMatcher
               ' The combined text is the comment lines, CRLF, then the declaration. For example,
               ' comment "Adds x" and declaration "Sub Add()" give "Adds x" & vbCrLf & "Sub
               ' Add()". Patterns spanning both parts must allow for the line break.
-              sig = sig & vbCrLf & name
+              commentAndDeclaration = commentAndDeclaration & vbCrLf & name
             End If
-            include_ = fm.Matches(sig)
+            accepted = fm.Matches(commentAndDeclaration)
         End Select
 
         ' process the result
         If fm.IsInclude Then
-          incldone = True
-          If include_ Then inclmatch = True
+          hasIncludeFilter = True
+          If accepted Then includeMatched = True
         Else
-          If include_ Then
+          If accepted Then
             ' An exclude match overrides any include match, including one from an earlier
             ' filter, so the order of filters never changes the outcome.
             Return False    ' exclude regardless of subsequent filters
@@ -79,11 +79,11 @@ Friend Class TypeFilterMatcher
         End If
       Next
 
-      If inclmatch Then     ' match to include found
+      If includeMatched Then     ' match to include found
         Return True
       End If
       ' At least one include filter existed, but none matched.
-      If incldone Then      ' exclude members which are not included
+      If hasIncludeFilter Then      ' exclude members which are not included
         Return False
       End If
       Return True           ' no include filter specified - include all
@@ -103,29 +103,29 @@ Friend Class TypeFilterMatcher
 
     If reference.ExternalInfo IsNot Nothing Then
       If Not (Filters Is Nothing) AndAlso Filters.Count <> 0 Then    ' only if there are filters
-        Dim inclmatch As Boolean = False
-        Dim incldone As Boolean = False
-        Dim include_ As Boolean
+        Dim includeMatched As Boolean = False
+        Dim hasIncludeFilter As Boolean = False
+        Dim accepted As Boolean
 
         For Each fm As RegexFilter In Filters
           ' evaluate this filter member, only full names are checked here
           If fm.InputFilter = RegexFilter.InputKind.Fullname Then
             ' For example, a type "N.C" and a member "Foo" give "N.C.Foo".
             Dim path As String = info.FullName & "." & reference.ExternalInfo.MemInfo.Name
-            include_ = fm.Matches(path)
+            accepted = fm.Matches(path)
 
             ' process the result
             If fm.IsInclude Then
-              incldone = True
-              If include_ Then inclmatch = True
-            ElseIf include_ Then
+              hasIncludeFilter = True
+              If accepted Then includeMatched = True
+            ElseIf accepted Then
               Return False    ' exclude regardless of subsequent filters
             End If
           End If
         Next
 
-        If Not inclmatch Then
-          If Not incldone Then
+        If Not includeMatched Then
+          If Not hasIncludeFilter Then
             Return True
           End If
           Return False

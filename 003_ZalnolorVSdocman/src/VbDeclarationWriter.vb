@@ -239,7 +239,7 @@ Friend Class VbDeclarationWriter
 
         ' The global flag is saved, switched off while the declaration is built, and put back
         ' afterwards, so callers find it as it was.
-        Dim bLastUseFullName As Boolean = HelpSettings.AutoRefresh
+        Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
 
         ' Select Case True takes the first matching branch, so narrower checks must stay above
@@ -295,7 +295,7 @@ Friend Class VbDeclarationWriter
 
         End Select
 
-        HelpSettings.AutoRefresh = bLastUseFullName
+        HelpSettings.AutoRefresh = savedAutoRefresh
 
         Return fullNameString
 
@@ -304,7 +304,7 @@ Friend Class VbDeclarationWriter
     Friend Function GetTitleText() As String Implements ITextSource.GetTitleText
         Dim nameString As String = String.Empty
         ' Saved, switched off and restored around the builders, as in GetDeclaration.
-        Dim bLastUseFullName As Boolean = HelpSettings.AutoRefresh
+        Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
         Select Case True
 
@@ -325,7 +325,7 @@ Friend Class VbDeclarationWriter
             Case Else
                 nameString = String.Empty
         End Select
-        HelpSettings.AutoRefresh = bLastUseFullName
+        HelpSettings.AutoRefresh = savedAutoRefresh
         Return nameString
     End Function
 

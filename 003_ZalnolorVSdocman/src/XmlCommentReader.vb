@@ -1236,9 +1236,9 @@ Friend Class XmlCommentReader
     End Function
 
     Friend Function GetThreadSafety() As GenerationOptions Implements IProjectDocumentation.GetThreadSafety
-        Dim returnFromInterface As New GenerationOptions
-        returnFromInterface.IsDefined = False
-        returnFromInterface.CustomText = String.Empty
+        Dim threadSafetyInfo As New GenerationOptions
+        threadSafetyInfo.IsDefined = False
+        threadSafetyInfo.CustomText = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
             Dim reader As New XmlTextReader(sr)
@@ -1247,17 +1247,17 @@ Friend Class XmlCommentReader
 
             ' <threadsafety>
             If FindElement(reader, "threadsafety") Then
-                returnFromInterface.IsDefined = True
+                threadSafetyInfo.IsDefined = True
 
-                returnFromInterface.IsStatic = (ReadAttribute(reader, "static")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
-                returnFromInterface.IsInstance = (ReadAttribute(reader, "instance")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
-                returnFromInterface.CustomText = ReadCurrentElementText(reader)
+                threadSafetyInfo.IsStatic = (ReadAttribute(reader, "static")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                threadSafetyInfo.IsInstance = (ReadAttribute(reader, "instance")).Equals("true", StringComparison.InvariantCultureIgnoreCase)
+                threadSafetyInfo.CustomText = ReadCurrentElementText(reader)
             End If
 
         Catch
         End Try
 
-        Return returnFromInterface
+        Return threadSafetyInfo
     End Function
 
     Friend Function GetUnknownTopLevelTags() As String Implements IProjectDocumentation.GetUnknownTopLevelTags

@@ -197,7 +197,7 @@ Namespace Settings.Gui
 
         ' project context has been changed
         Private Sub ActiveProjectProfileChanged(ByVal sender As Object, _
-                                ByVal eventArgs_0 As EventArgs, ByVal f_strRemove As String) Handles ProjectListView.SelectedProfileChanged
+                                ByVal eventArgs_0 As EventArgs, ByVal oldProfileName As String) Handles ProjectListView.SelectedProfileChanged
             ' initProjectProfilesCombo clears and refills the profile combo, which raises this
             ' event. The flag makes those programmatic changes skip the New and Remove handling.
             If m_bIsInProjectProfilesIniting Then
@@ -242,7 +242,7 @@ Namespace Settings.Gui
                         remp.ShowDialog()
 
                         ' The row takes the name passed with the event once removal finishes.
-                        ProjectListView.SelectedItems(0).SubItems(1).Text = f_strRemove
+                        ProjectListView.SelectedItems(0).SubItems(1).Text = oldProfileName
                         initProjectProfilesCombo()
                     Case Else
                 End Select
