@@ -288,15 +288,15 @@ Friend Class CppDeclarationWriter
 
     Private Function GetDeclareSyntax() As String 'GetFunctionStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim codeFunction2 As MethodDocumentation = CType(Me._codeMember, MethodDocumentation)
+        Dim memberToRender As MethodDocumentation = CType(Me._codeMember, MethodDocumentation)
         builder.Append(Me.GetAttributes)
         ' The DllImport attribute is written only for Visual Basic declarations.
-        If codeFunction2.IsVisualBasic Then
+        If memberToRender.IsVisualBasic Then
             builder.Append("[DllImport(""")
-            builder.Append(codeFunction2.Library)
+            builder.Append(memberToRender.Library)
             builder.Append("""")
             ' Any conversion mode other than Ansi or Unicode adds no CharSet argument.
-            Select Case codeFunction2.TextConversion
+            Select Case memberToRender.TextConversion
                 Case MethodDocumentation.TextConversionMode.Ansi
                     builder.Append(", CharSet = Ansi")
 
@@ -306,9 +306,9 @@ Friend Class CppDeclarationWriter
             End Select
 
             ' The entry point is written only when an alias is given.
-            If codeFunction2.Alias.Length > 0 Then 'Alias
+            If memberToRender.Alias.Length > 0 Then 'Alias
                 builder.Append(", EntryPoint = """)
-                builder.Append(codeFunction2.Alias)
+                builder.Append(memberToRender.Alias)
                 builder.Append("""")
             End If
             builder.Append(")]$EOL$")
@@ -319,78 +319,78 @@ Friend Class CppDeclarationWriter
         ' External functions are always written as static.
         builder.Append("static ")
 
-        If codeFunction2.IsNotOverridable Then builder.Append("__sealed ")
-        If codeFunction2.IsOverridable Or codeFunction2.IsMustOverride Then builder.Append("virtual ")
+        If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+        If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
         builder.Append("extern ")
         Dim reference As New Zalnolor.VSdocman.DocReference(Me._codeMember.Repository)
-        reference.Label = ToCppTypeName((codeFunction2.ReturnTypeParameter.TypeRef.ShortName))
-        reference.CrefName = "T:" & (codeFunction2.ReturnTypeParameter.TypeRef.FullName)
+        reference.Label = ToCppTypeName((memberToRender.ReturnTypeParameter.TypeRef.ShortName))
+        reference.CrefName = "T:" & (memberToRender.ReturnTypeParameter.TypeRef.FullName)
         builder.Append((Me._textConverter.ConvertItem(reference)))
         ' Anything other than a definite False, including an undetermined value, is treated as a
         ' reference type and gets " __gc*".
-        If codeFunction2.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
         builder.Append(" ")
-        builder.Append(codeFunction2.PureName)
+        builder.Append(memberToRender.PureName)
         builder.Append("(")
         builder.Append(Me.GetParametersSyntax)
         builder.Append(")")
-        builder.Append(FormatManagedArraySuffix(codeFunction2.ReturnTypeParameter.TypeRef.ArraySuffix))
+        builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
         ' " = 0" marks a pure virtual declaration.
-        If codeFunction2.IsMustOverride Then builder.Append(" = 0")
+        If memberToRender.IsMustOverride Then builder.Append(" = 0")
         builder.Append(";")
         Return builder.ToString()
     End Function
 
     Private Function GetDelegateSyntax() As String 'GetDelegateStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim delegate0 As DelegateMember = CType(Me._codeMember, DelegateMember)
+        Dim memberToRender As DelegateMember = CType(Me._codeMember, DelegateMember)
         builder.Append(Me.GetAttributes)
 
         builder.Append(Me.GetGenericHeader)
 
         builder.Append(Me.GetMemberAccessModifier)
         builder.Append("__delegate ")
-        builder.Append(Me.GetTypeString(delegate0.ReturnTypeParameter.TypeRef))
-        If delegate0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
+        If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
         builder.Append(" ")
-        builder.Append(delegate0.PureName)
+        builder.Append(memberToRender.PureName)
         builder.Append("(")
         builder.Append(Me.GetParametersSyntax)
         builder.Append(")")
-        builder.Append(FormatManagedArraySuffix(delegate0.ReturnTypeParameter.TypeRef.ArraySuffix))
-        If delegate0.IsMustOverride Then builder.Append(" = 0")
+        builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+        If memberToRender.IsMustOverride Then builder.Append(" = 0")
         builder.Append(";")
         Return builder.ToString
     End Function
 
     Private Function GetEventSyntax() As String 'GetEventStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim event0 As EventMember = CType(Me._codeMember, EventMember)
+        Dim memberToRender As EventMember = CType(Me._codeMember, EventMember)
         builder.Append(Me.GetAttributes)
         builder.Append(Me.GetMemberAccessModifier)
         builder.Append("__event ")
         ' The Visual Basic branch names the handler delegate "<Name>EventHandler" and later writes
         ' that delegate's declaration as a second line, using the event's own parameters.
-        If event0.IsVisualBasic Then
-            builder.Append(event0.PureName)
+        If memberToRender.IsVisualBasic Then
+            builder.Append(memberToRender.PureName)
             builder.Append("EventHandler __gc* ")
         Else
-            builder.Append(Me.GetTypeString(event0.ReturnTypeParameter.TypeRef))
+            builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
             builder.Append(" ")
         End If
-        builder.Append(event0.PureName)
+        builder.Append(memberToRender.PureName)
         builder.Append(";")
 
-        If event0.IsVisualBasic Then
+        If memberToRender.IsVisualBasic Then
             builder.Append("$EOL$")
             builder.Append("__delegate void ")
-            builder.Append(event0.PureName)
+            builder.Append(memberToRender.PureName)
             builder.Append("EventHandler(")
             builder.Append(GetParametersSyntax())
             builder.Append(")")
@@ -400,17 +400,17 @@ Friend Class CppDeclarationWriter
 
     Private Function GetEventTitle() As String 'GetEventDeclarationStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim event0 As EventMember = CType(Me._codeMember, EventMember)
+        Dim memberToRender As EventMember = CType(Me._codeMember, EventMember)
         builder.Append(Me.GetMemberAccessModifier)
         builder.Append("__event ")
-        If event0.IsVisualBasic Then
-            builder.Append(event0.PureName)
+        If memberToRender.IsVisualBasic Then
+            builder.Append(memberToRender.PureName)
             builder.Append("EventHandler* ")
         Else
-            builder.Append(ToCppTypeName((event0.ReturnTypeParameter.TypeRef.ShortName)))
+            builder.Append(ToCppTypeName((memberToRender.ReturnTypeParameter.TypeRef.ShortName)))
             builder.Append(" ")
         End If
-        builder.Append(event0.PureName)
+        builder.Append(memberToRender.PureName)
         builder.Append(";")
         Return builder.ToString
     End Function
@@ -418,47 +418,47 @@ Friend Class CppDeclarationWriter
     Private Function GetPropertySyntax() As String 'GetPropertyStringCpp
         Dim builder As New System.Text.StringBuilder
         Dim paramList As String = Nothing
-        Dim property0 As PropertyDocumenter = CType(Me._codeMember, PropertyDocumenter)
+        Dim memberToRender As PropertyDocumenter = CType(Me._codeMember, PropertyDocumenter)
         builder.Append(Me.GetAttributes())
         Dim hasGetterText As Boolean = False
-        If property0.HasGetter Then 'CanGet
+        If memberToRender.HasGetter Then 'CanGet
             builder.Append(Me.GetMemberAccessModifier())
-            If property0.IsShared Then
+            If memberToRender.IsShared Then
                 builder.Append("static ")
             ElseIf Me._codeMember.IsModule Then
                 builder.Append("static ")
             End If
-            If property0.IsNotOverridable Then builder.Append("__sealed ")
-            If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
-            builder.Append(Me.GetTypeString(property0.ReturnTypeParameter.TypeRef))
-            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+            If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+            If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
+            builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
 
             builder.Append(" get_")
-            builder.Append(property0.PureName)
+            builder.Append(memberToRender.PureName)
             builder.Append("(")
             paramList = Me.GetParametersSyntax
             builder.Append(paramList)
             builder.Append(")")
-            builder.Append(FormatManagedArraySuffix(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
-            If property0.IsMustOverride Then builder.Append(" = 0")
+            builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+            If memberToRender.IsMustOverride Then builder.Append(" = 0")
             hasGetterText = True
         End If
-        If property0.HasSetter Then 'CanSet
+        If memberToRender.HasSetter Then 'CanSet
             ' The line break is written only when both accessors are present, so a read-only or
             ' write-only property has no leading or trailing break.
             If hasGetterText Then builder.Append("$EOL$")
             builder.Append(Me.GetMemberAccessModifier())
-            If property0.IsShared Then
+            If memberToRender.IsShared Then
                 builder.Append("static ")
             ElseIf Me._codeMember.IsModule Then
                 builder.Append("static ")
             End If
-            If property0.IsNotOverridable Then builder.Append("__sealed ")
-            If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
+            If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+            If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
             builder.Append("void set_")
-            builder.Append(property0.PureName)
+            builder.Append(memberToRender.PureName)
             builder.Append("(")
             ' Reuses the getter's parameter text when there is one, so the list is built only once
             ' per property.
@@ -471,13 +471,13 @@ Friend Class CppDeclarationWriter
                 builder.Append(",")
             End If
             builder.Append("$EOL$   ")
-            builder.Append(Me.GetTypeString(property0.ReturnTypeParameter.TypeRef))
-            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+            builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
-            builder.Append(FormatManagedArraySuffix(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
+            builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
             builder.Append("$EOL$)")
-            If property0.IsMustOverride Then builder.Append(" = 0")
+            If memberToRender.IsMustOverride Then builder.Append(" = 0")
         End If
         Return builder.ToString()
     End Function
@@ -489,44 +489,44 @@ Friend Class CppDeclarationWriter
     Private Function GetPropertyTitle() As String 'GetPropertyStringCpp
         Dim builder As New System.Text.StringBuilder
         Dim paramList As String = Nothing
-        Dim property0 As PropertyDocumenter = CType(Me._codeMember, PropertyDocumenter)
+        Dim memberToRender As PropertyDocumenter = CType(Me._codeMember, PropertyDocumenter)
         Dim hasGetterText As Boolean = False
-        If property0.HasGetter Then 'CanGet
+        If memberToRender.HasGetter Then 'CanGet
             builder.Append(Me.GetMemberAccessModifier())
-            If property0.IsShared Then
+            If memberToRender.IsShared Then
                 builder.Append("static ")
             ElseIf Me._codeMember.IsModule Then
                 builder.Append("static ")
             End If
-            If property0.IsNotOverridable Then builder.Append("__sealed ")
-            If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
-            builder.Append(ToCppTypeName(property0.ReturnTypeParameter.TypeRef.ShortName))
-            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+            If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+            If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
+            builder.Append(ToCppTypeName(memberToRender.ReturnTypeParameter.TypeRef.ShortName))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
 
             builder.Append(" get_")
-            builder.Append(property0.PureName)
+            builder.Append(memberToRender.PureName)
             builder.Append("(")
             paramList = Me.GetParametersTitle
             builder.Append(paramList)
             builder.Append(")")
-            builder.Append(FormatArrayBrackets(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
-            If property0.IsMustOverride Then builder.Append(" = 0")
+            builder.Append(FormatArrayBrackets(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+            If memberToRender.IsMustOverride Then builder.Append(" = 0")
             hasGetterText = True
         End If
-        If property0.HasSetter Then 'CanSet
+        If memberToRender.HasSetter Then 'CanSet
             If hasGetterText Then builder.Append("$EOL$")
             builder.Append(Me.GetMemberAccessModifier())
-            If property0.IsShared Then
+            If memberToRender.IsShared Then
                 builder.Append("static ")
             ElseIf Me._codeMember.IsModule Then
                 builder.Append("static ")
             End If
-            If property0.IsNotOverridable Then builder.Append("__sealed ")
-            If property0.IsOverridable Or property0.IsMustOverride Then builder.Append("virtual ")
+            If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+            If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
             builder.Append("void set_")
-            builder.Append(property0.PureName)
+            builder.Append(memberToRender.PureName)
             builder.Append("(")
             If paramList Is Nothing Then paramList = Me.GetParametersTitle
             ' The title parameter list has no trailing marker, so it is appended whole before the
@@ -535,42 +535,42 @@ Friend Class CppDeclarationWriter
                 builder.Append(paramList)
                 builder.Append(",")
             End If
-            builder.Append(ToCppTypeName(property0.ReturnTypeParameter.TypeRef.ShortName))
-            If property0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+            builder.Append(ToCppTypeName(memberToRender.ReturnTypeParameter.TypeRef.ShortName))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
-            builder.Append(FormatArrayBrackets(property0.ReturnTypeParameter.TypeRef.ArraySuffix))
+            builder.Append(FormatArrayBrackets(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
             builder.Append(")")
-            If property0.IsMustOverride Then builder.Append(" = 0")
+            If memberToRender.IsMustOverride Then builder.Append(" = 0")
         End If
         Return builder.ToString()
     End Function
 
     Private Function GetMethodSyntax() As String 'GetMethodStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim method0 As MethodMember = CType(Me._codeMember, MethodMember)
+        Dim memberToRender As MethodMember = CType(Me._codeMember, MethodMember)
         builder.Append(Me.GetAttributes)
 
         builder.Append(Me.GetGenericHeader)
 
         builder.Append(Me.GetMemberAccessModifier)
-        If method0.IsShared Then
+        If memberToRender.IsShared Then
             builder.Append("static ")
         ElseIf Me._codeMember.IsModule Then
             builder.Append("static ")
         End If
-        If method0.IsNotOverridable Then builder.Append("__sealed ")
-        If method0.IsOverridable Or method0.IsMustOverride Then builder.Append("virtual ")
-        If method0.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
-            builder.Append((Me.GetTypeString(method0.ReturnTypeParameter.TypeRef)))
-            If method0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+        If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
+        If memberToRender.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
+            builder.Append((Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef)))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append(" __gc*")
             End If
             builder.Append(" ")
-            builder.Append(method0.PureName)
+            builder.Append(memberToRender.PureName)
         Else
             ' Constructors have no return type and take the parent type's name.
-            builder.Append(method0.ParentName)
+            builder.Append(memberToRender.ParentName)
         End If
 
         builder.Append("(")
@@ -578,8 +578,8 @@ Friend Class CppDeclarationWriter
         builder.Append(")")
         ' The return type's array suffix goes after the parameter list, for example "()" gives
         ' "int GetItems() __gc[]".
-        builder.Append(FormatManagedArraySuffix(method0.ReturnTypeParameter.TypeRef.ArraySuffix))
-        If method0.IsMustOverride Then builder.Append(" = 0")
+        builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+        If memberToRender.IsMustOverride Then builder.Append(" = 0")
         builder.Append(";")
         Return builder.ToString()
     End Function
@@ -590,34 +590,34 @@ Friend Class CppDeclarationWriter
     ''' </summary>
     Private Function GetMethodTitle() As String 'GetMethodStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim method0 As MethodMember = CType(Me._codeMember, MethodMember)
+        Dim memberToRender As MethodMember = CType(Me._codeMember, MethodMember)
         builder.Append(Me.GetGenericParameters())
 
         builder.Append(Me.GetMemberAccessModifier())
 
-        If method0.IsShared Then
+        If memberToRender.IsShared Then
             builder.Append("static ")
         ElseIf Me._codeMember.IsModule Then
             builder.Append("static ")
         End If
-        If method0.IsNotOverridable Then builder.Append("__sealed ")
-        If method0.IsOverridable Or method0.IsMustOverride Then builder.Append("virtual ")
-        If method0.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
-            builder.Append((ToCppTypeName(method0.ReturnTypeParameter.TypeRef.ShortName)))
-            If method0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        If memberToRender.IsNotOverridable Then builder.Append("__sealed ")
+        If memberToRender.IsOverridable Or memberToRender.IsMustOverride Then builder.Append("virtual ")
+        If memberToRender.FunctionKind <> vsCMFunction.vsCMFunctionConstructor Then
+            builder.Append((ToCppTypeName(memberToRender.ReturnTypeParameter.TypeRef.ShortName)))
+            If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                 builder.Append("*")
             End If
             builder.Append(" ")
-            builder.Append(method0.PureName)
+            builder.Append(memberToRender.PureName)
         Else
-            builder.Append(method0.ParentName)
+            builder.Append(memberToRender.ParentName)
         End If
 
         builder.Append("(")
         builder.Append(Me.GetParametersTitle)
         builder.Append(")")
-        builder.Append(FormatArrayBrackets(method0.ReturnTypeParameter.TypeRef.ArraySuffix))
-        If method0.IsMustOverride Then builder.Append(" = 0")
+        builder.Append(FormatArrayBrackets(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+        If memberToRender.IsMustOverride Then builder.Append(" = 0")
         builder.Append(";")
         Return builder.ToString()
     End Function
@@ -700,25 +700,25 @@ Friend Class CppDeclarationWriter
 
     Private Function GetFieldSyntax() As String 'GetFieldStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim field0 As FieldDocElement = CType(Me._codeMember, FieldDocElement)
+        Dim memberToRender As FieldDocElement = CType(Me._codeMember, FieldDocElement)
         builder.Append(Me.GetAttributes)
         builder.Append(Me.GetMemberAccessModifier)
         ' Fields are always written as "const" and get an initializer only when an init expression
         ' exists.
         builder.Append("const ")
 
-        builder.Append(Me.GetTypeString(field0.ReturnTypeParameter.TypeRef))
+        builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
 
-        If field0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
         builder.Append(" ")
-        builder.Append(field0.PureName)
-        builder.Append(FormatManagedArraySuffix(field0.ReturnTypeParameter.TypeRef.ArraySuffix))
-        If field0.InitExpression.Length <> 0 Then
+        builder.Append(memberToRender.PureName)
+        builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
+        If memberToRender.InitExpression.Length <> 0 Then
             builder.Append(" = ")
-            builder.Append(FormatConstantValue(field0.InitExpression))
+            builder.Append(FormatConstantValue(memberToRender.InitExpression))
         End If
         builder.Append(";")
         Return builder.ToString
@@ -726,31 +726,31 @@ Friend Class CppDeclarationWriter
 
     Private Function GetVariableSyntax() As String
         Dim builder As New System.Text.StringBuilder
-        Dim variable0 As VariableElement = CType(Me._codeMember, VariableElement)
+        Dim memberToRender As VariableElement = CType(Me._codeMember, VariableElement)
         builder.Append(Me.GetAttributes)
         builder.Append(Me.GetMemberAccessModifier)
         ' Shared members and members of a module are both written as static.
-        If variable0.IsShared Then
+        If memberToRender.IsShared Then
             builder.Append("static ")
         ElseIf Me._codeMember.IsModule Then
             builder.Append("static ")
         End If
 
-        builder.Append(Me.GetTypeString(variable0.ReturnTypeParameter.TypeRef))
-        If variable0.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+        builder.Append(Me.GetTypeString(memberToRender.ReturnTypeParameter.TypeRef))
+        If memberToRender.ReturnTypeParameter.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
             builder.Append(" __gc*")
         End If
 
         builder.Append(" ")
-        builder.Append(variable0.PureName)
-        builder.Append(FormatManagedArraySuffix(variable0.ReturnTypeParameter.TypeRef.ArraySuffix))
+        builder.Append(memberToRender.PureName)
+        builder.Append(FormatManagedArraySuffix(memberToRender.ReturnTypeParameter.TypeRef.ArraySuffix))
         builder.Append(";")
         Return builder.ToString
     End Function
 
     Private Function GetStructureSyntax() As String 'GetStructureStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim struct0 As StructureDocElement = CType(Me._codeMember, StructureDocElement)
+        Dim memberToRender As StructureDocElement = CType(Me._codeMember, StructureDocElement)
         builder.Append(Me.GetAttributes)
 
         builder.Append(Me.GetGenericHeader)
@@ -762,10 +762,10 @@ Friend Class CppDeclarationWriter
         builder.Append(Me._codeMember.PureName)
         ' Structures list only their interfaces, each made public and separated by a comma and a
         ' line break.
-        If struct0.ImplementedInterfaces.Count > 0 Then
+        If memberToRender.ImplementedInterfaces.Count > 0 Then
             builder.Append(" : ")
             Dim isFirst As Boolean = True
-            For Each iface As TypeReference In struct0.ImplementedInterfaces
+            For Each iface As TypeReference In memberToRender.ImplementedInterfaces
                 If Not isFirst Then builder.Append(",$EOL$   ")
                 isFirst = False
                 builder.Append("public ")
@@ -777,10 +777,10 @@ Friend Class CppDeclarationWriter
 
     Private Function GetClassSyntax() As String 'GetClassStringCpp
         Dim builder As New System.Text.StringBuilder
-        Dim class0 As ClassElement = CType(Me._codeMember, ClassElement)
+        Dim memberToRender As ClassElement = CType(Me._codeMember, ClassElement)
         ' Modules are written as sealed "__gc" classes with no generic header and no base or
         ' interface list.
-        If class0.ElementKind = vsCMElement.vsCMElementModule Then
+        If memberToRender.ElementKind = vsCMElement.vsCMElementModule Then
             builder.Append(Me.GetAttributes)
 
             builder.Append(Me.GetTypeAccessModifier())
@@ -797,25 +797,25 @@ Friend Class CppDeclarationWriter
 
             builder.Append("__gc ")
 
-            If class0.IsAbstract Then builder.Append("__abstract ")
-            If class0.IsNotInheritable Then builder.Append("__sealed ")
+            If memberToRender.IsAbstract Then builder.Append("__abstract ")
+            If memberToRender.IsNotInheritable Then builder.Append("__sealed ")
             builder.Append("class ")
             builder.Append(Me._codeMember.PureName)
             Dim isFirst As Boolean = True
             'base type
-            Dim base As String = class0.BaseType.FullName
+            Dim base As String = memberToRender.BaseType.FullName
             ' The base class is omitted when it is System.Object, and isFirst then stays True so
             ' the first interface opens the list with " : ".
             If Not base.Equals("System.Object") Then
                 builder.Append(" : ")
                 builder.Append("public ")
                 ' The converted text has dots replaced by "::" as well.
-                builder.Append(Me.GetTypeString(class0.BaseType).Replace(".", "::"))
+                builder.Append(Me.GetTypeString(memberToRender.BaseType).Replace(".", "::"))
                 isFirst = False
             End If
 
-            If class0.ImplementedInterfaces.Count > 0 Then
-                For Each element As TypeReference In class0.ImplementedInterfaces
+            If memberToRender.ImplementedInterfaces.Count > 0 Then
+                For Each element As TypeReference In memberToRender.ImplementedInterfaces
                     If Not isFirst Then
                         builder.Append(",$EOL$   ")
                     Else
@@ -833,7 +833,7 @@ Friend Class CppDeclarationWriter
 
     Private Function GetInterfaceSyntax() As String 'GetInterfaceString
         Dim builder As New System.Text.StringBuilder
-        Dim cppInterface0 As InterfaceElement = CType(Me._codeMember, InterfaceElement)
+        Dim memberToRender As InterfaceElement = CType(Me._codeMember, InterfaceElement)
         builder.Append(Me.GetAttributes)
 
         builder.Append(Me.GetGenericHeader)
@@ -845,10 +845,10 @@ Friend Class CppDeclarationWriter
 
         ' Interfaces list their inherited interfaces in the same way as a structure lists its
         ' interfaces.
-        If cppInterface0.GetInherits().Count > 0 Then
+        If memberToRender.GetInherits().Count > 0 Then
             builder.Append(" : ")
             Dim isFirst As Boolean = True
-            For Each iface As TypeReference In cppInterface0.GetInherits()
+            For Each iface As TypeReference In memberToRender.GetInherits()
                 If Not isFirst Then builder.Append(",$EOL$   ")
                 isFirst = False
                 builder.Append("public ")

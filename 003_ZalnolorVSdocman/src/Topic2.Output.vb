@@ -18,8 +18,8 @@ Partial Friend Class Topic2
     ''' Compiles the topic's page: a code topic through its member's Compile, a custom topic
     ''' through the template's custom topic body.
     ''' </summary>
-    Friend Function Render(ByVal area As CommentRepository, ByVal context As TemplateExpander) As String
-        Dim page As String = Me.CompileTopicTitle(area, context)
+    Friend Function Render(ByVal repository As CommentRepository, ByVal context As TemplateExpander) As String
+        Dim page As String = Me.CompileTopicTitle(repository, context)
         If page Is Nothing Then page = String.Empty
         Return page
     End Function
@@ -27,16 +27,16 @@ Partial Friend Class Topic2
     ''' <summary>
     ''' Compiles the page now and keeps it in Content, which the single-file output appends later.
     ''' </summary>
-    Friend Sub Generate(ByVal area As CommentRepository, ByVal context As TemplateExpander)
-        m_content = Me.Render(area, context)
+    Friend Sub Generate(ByVal repository As CommentRepository, ByVal context As TemplateExpander)
+        m_content = Me.Render(repository, context)
     End Sub
 
     ''' <summary>
     ''' Fills the member macros from the custom topic's title and XML comment and expands the
     ''' template's custom topic body.
     ''' </summary>
-    Private Function CompileTitleText(ByVal area As CommentRepository, ByVal context As TemplateExpander) As String
-        Dim reader As New XmlCommentReader(Me.ProjectProfile, area.Preferences, area)
+    Private Function CompileTitleText(ByVal repository As CommentRepository, ByVal context As TemplateExpander) As String
+        Dim reader As New XmlCommentReader(Me.ProjectProfile, repository.Preferences, repository)
         reader.CommentLines = Me.Comment
         reader.Member = Nothing
         context.SetValue("MEMBER-NAME", Me.Title)

@@ -312,7 +312,7 @@ Partial Friend Class Topic2
     ''' Compiles the title once, with a level mark instead of a number, so the same text can
     ''' later be shown at any outline level.
     ''' </summary>
-    Friend Sub PrepareCompiledTitle(ByVal area As CommentRepository, ByVal context As TemplateExpander)
+    Friend Sub PrepareCompiledTitle(ByVal repository As CommentRepository, ByVal context As TemplateExpander)
         If Me.IsProcessed Then
             Dim l As Integer = Me.Level
             ' A level of -1 makes CompileTopicTitle write NavRefLevelMark instead of a number.
@@ -320,7 +320,7 @@ Partial Friend Class Topic2
             Me.Level = -1
             ' The navreflevelmark constant (%OUT_LEV_MARK%) will be replaced by the real 
             '  outline level string in runtime.
-            Me.m_CompiledTitle = Me.CompileTopicTitle(area, context)
+            Me.m_CompiledTitle = Me.CompileTopicTitle(repository, context)
             Me.Level = l
         End If
 
@@ -330,11 +330,11 @@ Partial Friend Class Topic2
     ''' <summary>
     ''' Compiles the title of the topic. Returns Nothing if the topic is not processed.
     ''' </summary>
-    ''' <param name="area"></param>
+    ''' <param name="repository"></param>
     ''' <param name="context"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function CompileTopicTitle(ByVal area As CommentRepository, ByVal context As TemplateExpander) As String
+    Friend Function CompileTopicTitle(ByVal repository As CommentRepository, ByVal context As TemplateExpander) As String
         ' For topics that are not processed the function falls through and returns Nothing.
         If Me.IsProcessed Then
             If Me.Level = -1 Then
@@ -348,7 +348,7 @@ Partial Friend Class Topic2
             If Not Me.CodeModel Is Nothing Then
                 Return Me.CodeModel.Compile(context)
             Else
-                Return Me.CompileTitleText(area, context)
+                Return Me.CompileTitleText(repository, context)
             End If
 
         End If

@@ -29,10 +29,10 @@ Public MustInherit Class MemberInfoWriter
 
         AddBlock(lines, "summary", info.Summary, True)
         For Each item As ListMemberItem In info.TypeParams
-            AddElement(lines, "typeparam", " name=""" & Attr(ParameterName(item)) & """", item.Label, False)
+            AddElement(lines, "typeparam", " name=""" & EscapeAttribute(ParameterName(item)) & """", item.Label, False)
         Next
         For Each item As ListMemberItem In info.Params
-            AddElement(lines, "param", " name=""" & Attr(ParameterName(item)) & """", item.Label, False)
+            AddElement(lines, "param", " name=""" & EscapeAttribute(ParameterName(item)) & """", item.Label, False)
         Next
         AddBlock(lines, "remarks", info.Remarks, False)
         If info.MemberType = MemberInfo.MemTypes.mtProperty Then
@@ -42,10 +42,10 @@ Public MustInherit Class MemberInfoWriter
         End If
         AddBlock(lines, "example", info.Example, False)
         For Each item As ListMemberItem In info.Exceptions
-            AddElement(lines, "exception", " cref=""" & Attr(item.Name) & """", item.Label, True)
+            AddElement(lines, "exception", " cref=""" & EscapeAttribute(item.Name) & """", item.Label, True)
         Next
         For Each item As ListMemberItem In info.Permissions
-            AddElement(lines, "permission", " cref=""" & Attr(item.Name) & """", item.Label, True)
+            AddElement(lines, "permission", " cref=""" & EscapeAttribute(item.Name) & """", item.Label, True)
         Next
         If info.ThreadSafety.IsDefined Then
             AddElement(lines, "threadsafety", " static=""" & info.ThreadSafety.Static.ToString().ToLower() & _
@@ -57,9 +57,9 @@ Public MustInherit Class MemberInfoWriter
         Next
         For Each group As ListMemberItemCollection In info.Settings
             For Each item As ListMemberItem In group
-                Dim attributes As String = " param=""" & Attr(ParameterName(item)) & """"
-                If item.Constant.Length > 0 Then attributes &= " const=""" & Attr(item.Constant) & """"
-                If item.ConstantValue.Length > 0 Then attributes &= " value=""" & Attr(item.ConstantValue) & """"
+                Dim attributes As String = " param=""" & EscapeAttribute(ParameterName(item)) & """"
+                If item.Constant.Length > 0 Then attributes &= " const=""" & EscapeAttribute(item.Constant) & """"
+                If item.ConstantValue.Length > 0 Then attributes &= " value=""" & EscapeAttribute(item.ConstantValue) & """"
                 AddElement(lines, "set", attributes, item.Label, False)
             Next
         Next
@@ -72,7 +72,7 @@ Public MustInherit Class MemberInfoWriter
             AddText(lines, UserTagNames(i), info.UserTagValues(i))
         Next
         For Each include As IncludeInfo In info.Includes
-            lines.Add("<include file=""" & Attr(include.File) & """ path=""" & Attr(include.Path) & """/>")
+            lines.Add("<include file=""" & EscapeAttribute(include.File) & """ path=""" & EscapeAttribute(include.Path) & """/>")
         Next
         If info.UnknownTopLevelTags.Trim().Length > 0 Then AddLines(info.UnknownTopLevelTags, lines)
         Return lines
@@ -82,9 +82,9 @@ Public MustInherit Class MemberInfoWriter
     ''' Adds each line of a section's text. A writer whose comments mark the line ends that must
     ''' stay (the $EOL$ markers) overrides it.
     ''' </summary>
-    Protected Overridable Sub AddLines(ByVal text As String, ByVal value As StringCollection)
+    Protected Overridable Sub AddLines(ByVal text As String, ByVal lines As StringCollection)
         For Each line As String In SplitLines(text)
-            value.Add(line)
+            lines.Add(line)
         Next
     End Sub
 
@@ -123,8 +123,8 @@ Public MustInherit Class MemberInfoWriter
 
     ''' <summary>A link whose name starts with "^" is an href, any other a cref.</summary>
     Private Shared Function LinkAttribute(ByVal name As String) As String
-        If name.StartsWith("^") Then Return " href=""" & Attr(name.Substring(1)) & """"
-        Return " cref=""" & Attr(name) & """"
+        If name.StartsWith("^") Then Return " href=""" & EscapeAttribute(name.Substring(1)) & """"
+        Return " cref=""" & EscapeAttribute(name) & """"
     End Function
 
     ''' <summary>The link's label; an empty one becomes the name's last part unless the item forbids it.</summary>
@@ -145,7 +145,7 @@ Public MustInherit Class MemberInfoWriter
     End Function
 
     ''' <summary>Escapes a text for an attribute value in double quotes.</summary>
-    Private Shared Function Attr(ByVal value As String) As String
+    Private Shared Function EscapeAttribute(ByVal value As String) As String
         Dim sb As New StringBuilder(value)
         sb.Replace("&", "&amp;")
         sb.Replace("<", "&lt;")
