@@ -141,11 +141,11 @@ Friend Class ParamInfo
   Protected Overridable Function GetParamDeclarationString(ByVal param As CodeParameter) As String
     Dim res As String = String.Empty
     Try
-      Dim helperEditPoint As EditPoint = param.StartPoint.CreateEditPoint()
-      Dim helperEditPoint2 As EditPoint = param.EndPoint.CreateEditPoint()
+      Dim startPoint As EditPoint = param.StartPoint.CreateEditPoint()
+      Dim endPoint As EditPoint = param.EndPoint.CreateEditPoint()
 
-      res = helperEditPoint.GetText(helperEditPoint2)
-      res = Zalnolor.VSdocman.CodeMember2.JoinLines(res, vbCrLf, helperEditPoint.DTE.Version)
+      res = startPoint.GetText(endPoint)
+      res = Zalnolor.VSdocman.CodeMember2.JoinLines(res, vbCrLf, startPoint.DTE.Version)
     Catch
     End Try
     Return res
@@ -211,9 +211,9 @@ Friend Class ParamInfo
   Friend Shared Function ParseParameters(ByVal declaration As String, _
       ByVal member As CodeMember2) As MemberEntryCollection
 
-    Dim helperArrayList As MemberEntryCollection = Nothing
+    Dim params As MemberEntryCollection = Nothing
     Try
-      helperArrayList = New MemberEntryCollection()
+      params = New MemberEntryCollection()
       declaration = Zalnolor.VSdocman.AttributeInfo2.SkipLeadingAttributes(declaration)
       ' For "Sub F(a, b)" the "(" is at 6 and the ")" at 11, so startPos is 7, endPos is 10 and
       ' paramsStr is "a, b".
@@ -229,11 +229,11 @@ Friend Class ParamInfo
         ' endPos is the last character of the parameter, so +2 passes the comma. The next piece
         ' starts with a space, which ParseParamString trims.
         paramsStr = Mid(paramsStr, endPos + 2)
-        helperArrayList.Add(newParam)
+        params.Add(newParam)
       End While
     Catch
     End Try
-    Return helperArrayList
+    Return params
   End Function
 
   Protected Overridable Sub ParseParamString(ByVal paramDeclaration As String, ByVal cm As CodeMember2)
@@ -365,10 +365,10 @@ Friend Class ParamInfo
   ''' </summary>
   Protected Overridable Function FindEndOfTypeName(ByVal line As String, ByVal typeStart As Integer) As Integer
     Dim spaceIdx As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(line, " ", typeStart)
-    Dim typeArgEndIdx As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(line, "(Of ", typeStart)
+    Dim ofIndex As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(line, "(Of ", typeStart)
 
-    If typeArgEndIdx > 0 And typeArgEndIdx < spaceIdx Then
-      spaceIdx = FindMatchingClose(line, typeArgEndIdx + 1, "("c, ")"c)
+    If ofIndex > 0 And ofIndex < spaceIdx Then
+      spaceIdx = FindMatchingClose(line, ofIndex + 1, "("c, ")"c)
       Return spaceIdx
     End If
 
@@ -384,10 +384,10 @@ Friend Class ParamInfo
   Protected Shared Function FindParamEnd(ByVal text As String, ByVal startPos As Integer) As Integer
     startPos += Zalnolor.VSdocman.AttributeInfo2.GetLeadingAttributes(text).Length
     Dim num As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, ", ", startPos)
-    Dim typeArgEndIdx As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, "(Of ", startPos)
+    Dim ofIndex As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, "(Of ", startPos)
 
-    If typeArgEndIdx > 0 And typeArgEndIdx < num Then
-      num = FindMatchingClose(text, typeArgEndIdx + 1, "("c, ")"c)
+    If ofIndex > 0 And ofIndex < num Then
+      num = FindMatchingClose(text, ofIndex + 1, "("c, ")"c)
     Else
       If num > 0 Then
         Return num - 1

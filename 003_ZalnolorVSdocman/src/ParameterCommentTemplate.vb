@@ -91,10 +91,10 @@ Friend Class ParameterCommentTemplate
         tpl.SetValue("COMPUTER-NAME", System.Environment.MachineName)
         tpl.SetValue("USER-NAME", System.Environment.UserName)
         Dim environmentVariables As IDictionary = System.Environment.GetEnvironmentVariables()
-        Dim dictionaryEntry2 As Object
+        Dim entry As Object
         ' Each environment variable becomes a macro named %NAME%, with the key upper-cased.
-        For Each dictionaryEntry2 In environmentVariables
-            Dim item As DictionaryEntry = CType(dictionaryEntry2, DictionaryEntry)
+        For Each entry In environmentVariables
+            Dim item As DictionaryEntry = CType(entry, DictionaryEntry)
             tpl.SetValue("%" & item.Key.ToString().ToUpper() & "%", item.Value.ToString())
         Next
 
@@ -134,15 +134,15 @@ Friend Class ParameterCommentTemplate
     ''' </summary>
     Friend Function GetParameterNote() As String
         Dim result As String = String.Empty
-        Dim flag As Boolean = False
+        Dim hasOptionalParameter As Boolean = False
 
         For Each param As ParamInfo In CodeMember.GetParamCollection()
             If param.IsOptional And Not param.IsParamArray Then
-                flag = True
+                hasOptionalParameter = True
                 Exit For
             End If
         Next
-        If flag Then
+        If hasOptionalParameter Then
             If CurrentParameter.IsOptional Then
                 result = GetOptionalText()
                 If CurrentParameter.DefaultValue.Length <> 0 Then

@@ -17,7 +17,7 @@ Friend Class ProjectTypeCollector
     Private m_visibleTypes As TypeCollection = Nothing
     Private m_allTypes As TypeCollection = Nothing
     Private m_namespaces As NamespaceIndex = Nothing
-    Private m_methodNamespaces As NamespaceIndex = Nothing
+    Private m_allNamespaces As NamespaceIndex = Nothing
     Private m_extensionMethodList As List(Of MethodInfo) = Nothing
     Private m_extensionMethods() As MethodInfo = Nothing
     Private m_descriptorCache As New EntryCollection
@@ -92,10 +92,10 @@ Friend Class ProjectTypeCollector
         End Get
     End Property
 
-    Friend ReadOnly Property MethodNamespaces() As NamespaceIndex
+    Friend ReadOnly Property AllNamespaces() As NamespaceIndex
         Get
-            If m_methodNamespaces Is Nothing Then EnsureTypesLoaded()
-            Return m_methodNamespaces
+            If m_allNamespaces Is Nothing Then EnsureTypesLoaded()
+            Return m_allNamespaces
         End Get
     End Property
 
@@ -134,7 +134,7 @@ Friend Class ProjectTypeCollector
         Dim types As TypeCollection
         m_allTypes = New TypeCollection
         m_visibleTypes = New TypeCollection
-        m_methodNamespaces = New NamespaceIndex
+        m_allNamespaces = New NamespaceIndex
         m_namespaces = New NamespaceIndex
         m_extensionMethodList = New List(Of MethodInfo)
         Dim addToVisible As Boolean = True
@@ -142,7 +142,7 @@ Friend Class ProjectTypeCollector
             Try
                 types = GetAssemblyTypes(Me.TargetProject)
                 For Each foundType As Type In types
-                    RegisterType(foundType, m_allTypes, m_visibleTypes, m_methodNamespaces, m_namespaces, m_extensionMethodList, addToVisible)
+                    RegisterType(foundType, m_allTypes, m_visibleTypes, m_allNamespaces, m_namespaces, m_extensionMethodList, addToVisible)
                 Next
             Catch
             End Try
@@ -151,7 +151,7 @@ Friend Class ProjectTypeCollector
 
     ''' <summary>
     ''' RegisterType fills the "all" and "visible" sets from one call. EnsureTypesLoaded passes
-    ''' m_methodNamespaces as allNamespaceIndex and m_namespaces as visibleNamespaceIndex, and
+    ''' m_allNamespaces as allNamespaceIndex and m_namespaces as visibleNamespaceIndex, and
     ''' isVisible is always True from there, so both indexes and both collections receive the same
     ''' types.
     ''' </summary>

@@ -32,9 +32,9 @@ Friend Class RegexFilterCollectionEditor
     End Sub
     Private Sub FillList()
         ListBoxFilters.Items.Clear()
-        Dim obj3 As RegexFilter
-        For Each obj3 In FilterCollection
-            ListBoxFilters.Items.Add(obj3)
+        Dim filter As RegexFilter
+        For Each filter In FilterCollection
+            ListBoxFilters.Items.Add(filter)
         Next
         If ListBoxFilters.Items.Count > 0 Then
             ListBoxFilters.SelectedIndex = 0
@@ -46,9 +46,9 @@ Friend Class RegexFilterCollectionEditor
         ' from FilterCollection keeps the old list. The field is set directly, so FillList does
         ' not run again.
         m_FilterCollection = New FilterCollection
-        Dim obj3 As RegexFilter
-        For Each obj3 In ListBoxFilters.Items
-            FilterCollection.Add(obj3)
+        Dim filter As RegexFilter
+        For Each filter In ListBoxFilters.Items
+            FilterCollection.Add(filter)
 
         Next
     End Sub
@@ -93,14 +93,14 @@ Friend Class RegexFilterCollectionEditor
         Try
             Dim sel As Integer = ListBoxFilters.SelectedIndex
             If sel >= 0 Then
-                Dim filter As New RegexFilterEditor
-                filter.Filter = CType(ListBoxFilters.SelectedItem, RegexFilter)
-                filter.ShowDialog(FindForm)
+                Dim editor As New RegexFilterEditor
+                editor.Filter = CType(ListBoxFilters.SelectedItem, RegexFilter)
+                editor.ShowDialog(FindForm)
                 ' The dialog edits the same object in place. Setting it into Items again makes the
                 ' list show the new DisplayName.
                 RefreshItem(ListBoxFilters, ListBoxFilters.SelectedItem)
                 ListBoxFilters.Focus() ' hack for Enter event not called after modal dialog
-                EditSelectedFilter = filter.Cancelled
+                EditSelectedFilter = editor.Cancelled
             End If
         Catch
         End Try
