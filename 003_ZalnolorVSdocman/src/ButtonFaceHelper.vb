@@ -290,9 +290,9 @@ Friend Class ButtonFaceHelper
         Try
             ' The returned bitmap belongs to the caller. Finally disposes only the two source
             ' bitmaps. On failure the function returns Nothing.
-            Dim naifRes As New Resources.ResourceManager(assemblyPath, Reflection.Assembly.GetExecutingAssembly)
-            bitmap = CType(naifRes.GetObject(bitmapResourceName), Drawing.Bitmap)
-            mask = CType(naifRes.GetObject(maskResourceName), Drawing.Bitmap)
+            Dim resourceManager As New Resources.ResourceManager(assemblyPath, Reflection.Assembly.GetExecutingAssembly)
+            bitmap = CType(resourceManager.GetObject(bitmapResourceName), Drawing.Bitmap)
+            mask = CType(resourceManager.GetObject(maskResourceName), Drawing.Bitmap)
 
             res = ConvertToTransparent(bitmap, mask)
 

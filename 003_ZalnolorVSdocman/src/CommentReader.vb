@@ -115,18 +115,18 @@ Friend Class CommentReader
         m_projectProfile.indentMode = 0
 
         Try
-            Dim i_Comment As IProjectDocumentation
+            Dim reader As IProjectDocumentation
 
             If commentLang = OutputFormat.Html Then
-                i_Comment = New CommentTagReader(m_projectProfile, m_preferences, m_member.Repository)
+                reader = New CommentTagReader(m_projectProfile, m_preferences, m_member.Repository)
             Else
-                i_Comment = New XmlCommentReader(m_projectProfile, m_preferences, m_member.Repository)
+                reader = New XmlCommentReader(m_projectProfile, m_preferences, m_member.Repository)
             End If
-            i_Comment.IsEnabled = True
-            i_Comment.Member = m_member
-            i_Comment.CommentLines = manualComments
+            reader.IsEnabled = True
+            reader.Member = m_member
+            reader.CommentLines = manualComments
 
-            Me.MemberInfo.Summary = i_Comment.GetSummary()
+            Me.MemberInfo.Summary = reader.GetSummary()
             ' Only one trailing CR is dropped. Otherwise it would become a trailing line break or
             ' a space in the replacement below.
             If Me.MemberInfo.Summary.EndsWith(vbCr) Then
@@ -135,14 +135,14 @@ Friend Class CommentReader
 
             Me.MemberInfo.Summary = ReplaceAutoInsertEolMarkers(Me.MemberInfo.Summary)
 
-            Me.MemberInfo.Remarks = ReplaceAutoInsertEolMarkers(i_Comment.GetRemarks())
-            Me.MemberInfo.Example = ReplaceAutoInsertEolMarkers(i_Comment.GetExample())
-            Me.MemberInfo.Version = ReplaceAutoInsertEolMarkers(i_Comment.GetVersion())
-            Me.MemberInfo.Author = ReplaceAutoInsertEolMarkers(i_Comment.GetAuthor())
-            Me.MemberInfo.Revision = ReplaceAutoInsertEolMarkers(i_Comment.GetRevision())
+            Me.MemberInfo.Remarks = ReplaceAutoInsertEolMarkers(reader.GetRemarks())
+            Me.MemberInfo.Example = ReplaceAutoInsertEolMarkers(reader.GetExample())
+            Me.MemberInfo.Version = ReplaceAutoInsertEolMarkers(reader.GetVersion())
+            Me.MemberInfo.Author = ReplaceAutoInsertEolMarkers(reader.GetAuthor())
+            Me.MemberInfo.Revision = ReplaceAutoInsertEolMarkers(reader.GetRevision())
 
             Dim i_UsrTags As EntryCollection
-            i_UsrTags = i_Comment.GetUserTags()
+            i_UsrTags = reader.GetUserTags()
             ' An empty collection gives a zero-length array. The collection is 1-based, so item i
             ' goes to index i - 1.
             Me.MemberInfo.UserTagValues = New String(i_UsrTags.Count - 1) {}
@@ -151,29 +151,29 @@ Friend Class CommentReader
                 Me.MemberInfo.UserTagValues(i - 1) = usrTag
             Next
 
-            Me.MemberInfo.See = ListMemberConverter.ToListMemberItemCollection(i_Comment.GetSeeAlso())
+            Me.MemberInfo.See = ListMemberConverter.ToListMemberItemCollection(reader.GetSeeAlso())
             For Each itm As ListMemberItem In Me.MemberInfo.See
                 itm.DontAutoGenerateLabelIfEmpty = True
             Next
             Me.MemberInfo.See = ReplaceAutoInsertEolMarkers(Me.MemberInfo.See)
 
-            Me.MemberInfo.Exceptions = ListMemberConverter.ToListMemberItemCollection(i_Comment.GetExceptions())
+            Me.MemberInfo.Exceptions = ListMemberConverter.ToListMemberItemCollection(reader.GetExceptions())
             For Each itm As ListMemberItem In Me.MemberInfo.Exceptions
                 itm.DontAutoGenerateLabelIfEmpty = True
             Next
             Me.MemberInfo.Exceptions = ReplaceAutoInsertEolMarkers(Me.MemberInfo.Exceptions)
 
-            Me.MemberInfo.Permissions = ListMemberConverter.ToListMemberItemCollection(i_Comment.GetPermissions())
+            Me.MemberInfo.Permissions = ListMemberConverter.ToListMemberItemCollection(reader.GetPermissions())
             For Each itm As ListMemberItem In Me.MemberInfo.Permissions
                 itm.DontAutoGenerateLabelIfEmpty = True
             Next
             Me.MemberInfo.Permissions = ReplaceAutoInsertEolMarkers(Me.MemberInfo.Permissions)
 
-            Me.MemberInfo.TypeParams = ReplaceAutoInsertEolMarkers(ListMemberConverter.ToListMemberItemCollection(i_Comment.GetTypeParams()))
-            Me.MemberInfo.Params = ReplaceAutoInsertEolMarkers(ListMemberConverter.ToListMemberItemCollection(i_Comment.GetParams()))
+            Me.MemberInfo.TypeParams = ReplaceAutoInsertEolMarkers(ListMemberConverter.ToListMemberItemCollection(reader.GetTypeParams()))
+            Me.MemberInfo.Params = ReplaceAutoInsertEolMarkers(ListMemberConverter.ToListMemberItemCollection(reader.GetParams()))
 
             Dim i_SettingsCol As List(Of EntryCollection)
-            i_SettingsCol = i_Comment.GetSettingsLists()
+            i_SettingsCol = reader.GetSettingsLists()
             Me.MemberInfo.Settings = New ListMemberItemCollectionCollection()
             ' At least three collections are expected. With fewer, the exception is caught and the
             ' fields after this point stay unset.
@@ -182,10 +182,10 @@ Friend Class CommentReader
             Me.MemberInfo.Settings.Add(ReplaceAutoInsertEolMarkers(ListMemberConverter.ToListMemberItemCollection(i_SettingsCol(2))), Nothing, Nothing, Nothing)
 
 
-            Me.MemberInfo.Returns = ReplaceAutoInsertEolMarkers(i_Comment.GetReturns())
+            Me.MemberInfo.Returns = ReplaceAutoInsertEolMarkers(reader.GetReturns())
 
             Dim i_returnsTagCondComment As String
-            i_returnsTagCondComment = i_Comment.GetValue()
+            i_returnsTagCondComment = reader.GetValue()
             ' The conditional returns text replaces the plain returns text only when it is not
             ' empty.
             If i_returnsTagCondComment.Length = 0 Then
@@ -193,19 +193,19 @@ Friend Class CommentReader
                 Me.MemberInfo.Returns = ReplaceAutoInsertEolMarkers(i_returnsTagCondComment)
             End If
 
-            Me.MemberInfo.Includesource = ReplaceAutoInsertEolMarkers(i_Comment.GetIncludeSource())
-            Me.MemberInfo.Compilewhen = ReplaceAutoInsertEolMarkers(i_Comment.GetCompileWhen())
+            Me.MemberInfo.Includesource = ReplaceAutoInsertEolMarkers(reader.GetIncludeSource())
+            Me.MemberInfo.Compilewhen = ReplaceAutoInsertEolMarkers(reader.GetCompileWhen())
 
-            Me.MemberInfo.Includes = i_Comment.GetIncludes()
+            Me.MemberInfo.Includes = reader.GetIncludes()
 
             Dim i_TSBase As GenerationOptions
-            i_TSBase = i_Comment.GetThreadSafety()
+            i_TSBase = reader.GetThreadSafety()
             Me.MemberInfo.ThreadSafety.IsDefined = i_TSBase.IsDefined
             Me.MemberInfo.ThreadSafety.Static = i_TSBase.IsStatic
             Me.MemberInfo.ThreadSafety.Instance = i_TSBase.IsInstance
             Me.MemberInfo.ThreadSafety.CustomText = ReplaceAutoInsertEolMarkers(i_TSBase.CustomText)
 
-            Me.MemberInfo.UnknownTopLevelTags = ReplaceAutoInsertEolMarkers(i_Comment.GetUnknownTopLevelTags())
+            Me.MemberInfo.UnknownTopLevelTags = ReplaceAutoInsertEolMarkers(reader.GetUnknownTopLevelTags())
             m_projectProfile.indentMode = if_OrigIndent
         Catch
             m_projectProfile.indentMode = if_OrigIndent

@@ -433,7 +433,7 @@ Friend Class CommentRepository
     ''' <returns>
     '''   <c>true</c> if the condition is among the conditional constants of the project profile; otherwise, <c>false</c>.
     ''' </returns>
-    Private Function ShouldAdd(ByVal condition As String) As Boolean
+    Private Function IsConditionDefined(ByVal condition As String) As Boolean
         ' Matching ignores case because StringDictionary keys ignore case.
         Return _conditionalConstants.ContainsKey(condition.ToUpper)
     End Function
@@ -2354,7 +2354,7 @@ Friend Class CommentRepository
                 ' The pending comment is cleared after the description has been read.
                 _codeElement.PendingComment = Nothing
                 If cc.Length <> 0 Then
-                    returnValue = ShouldAdd(cc)
+                    returnValue = IsConditionDefined(cc)
                 Else
                     returnValue = True
                 End If

@@ -28,9 +28,9 @@ Friend Class ConstructorCodeMember
         Set(value As CodeMember2)
             _codeMember = value
             If (Not Me.CodeMember Is Nothing) AndAlso (TypeOf Me.CodeMember Is MethodMember) Then
-                Dim classClassMember As MethodMember = DirectCast(Me.CodeMember, MethodMember)
+                Dim method As MethodMember = DirectCast(Me.CodeMember, MethodMember)
                 NameCondition.Input = String.Empty
-                TypeCondition.Input = classClassMember.ParentFullName
+                TypeCondition.Input = method.ParentFullName
             End If
         End Set
     End Property
