@@ -979,15 +979,15 @@ Friend Class ProjectProfile
     Private Sub SetDefaultCustomTopics()
         ' The root topic is titled after helpTitle and keyed by its hash. An empty helpTitle
         ' yields a root topic with an empty title.
-        Dim fldEmpty As New Topic2(Me.helpTitle, Topic2.StripTopicName(Me.helpTitle), LineList.FromText("<summary></summary>"), False, False, Me)
-        fldEmpty.IsDefault = True
+        Dim rootTopic As New Topic2(Me.helpTitle, Topic2.StripTopicName(Me.helpTitle), LineList.FromText("<summary></summary>"), False, False, Me)
+        rootTopic.IsDefault = True
 
         Dim emptyFolder As New Topic2(String.Empty, String.Empty, New LineList(), False, True, Me)
         emptyFolder.Namespaces = String.Empty
-        fldEmpty.Topics.AddTopic(emptyFolder)
+        rootTopic.Topics.AddTopic(emptyFolder)
         ' A new collection replaces any existing topics rather than adding to them.
         Me.customTopics = New TopicCollection()
-        Me.customTopics.AddTopic(fldEmpty)
+        Me.customTopics.AddTopic(rootTopic)
     End Sub 'SetDefaultCustomTopics
 
     Protected Overrides Sub CopyTo(ByVal target As Profile, ByVal propsToCopy As System.Configuration.SettingsPropertyCollection)

@@ -33,21 +33,21 @@ Namespace Settings
 
             If propValue.Property.PropertyType Is GetType(FilterCollection) Then
 
-                Dim classTags As New FilterCollection
-                classTags.LoadXml(CStr(serializedValue))
-                propValue.PropertyValue = classTags
+                Dim filters As New FilterCollection
+                filters.LoadXml(CStr(serializedValue))
+                propValue.PropertyValue = filters
 
             ElseIf propValue.Property.PropertyType Is GetType(TopicCollection) Then
-                Dim classPropertiesOverride As New TopicCollection
-                Dim defProj As New ProjectProfile
-                classPropertiesOverride.Xml_DeserializeTopic(CStr(serializedValue), defProj)
-                propValue.PropertyValue = classPropertiesOverride
+                Dim topics As New TopicCollection
+                Dim ownerProfile As New ProjectProfile
+                topics.Xml_DeserializeTopic(CStr(serializedValue), ownerProfile)
+                propValue.PropertyValue = topics
 
             ElseIf propValue.Property.PropertyType Is GetType(CommentSettings) Then
 
-                Dim files As New CommentSettings
-                files.LoadSettings(CStr(serializedValue))
-                propValue.PropertyValue = files
+                Dim settings As New CommentSettings
+                settings.LoadSettings(CStr(serializedValue))
+                propValue.PropertyValue = settings
 
             ElseIf propValue.Name = "rootNamespaceText" Then
 
@@ -71,18 +71,18 @@ Namespace Settings
             ' These checks test the runtime value, so a Nothing value skips the collection
             ' branches and falls through to the name checks or the base class.
             If TypeOf propValue.PropertyValue Is FilterCollection Then
-                Dim classTags As FilterCollection = CType(value, FilterCollection)
-                Return classTags.ToXmlString()
+                Dim filters As FilterCollection = CType(value, FilterCollection)
+                Return filters.ToXmlString()
 
             ElseIf TypeOf propValue.PropertyValue Is TopicCollection Then
 
-                Dim classPropertiesOverride As TopicCollection = CType(value, TopicCollection)
+                Dim topics As TopicCollection = CType(value, TopicCollection)
 
-                Return classPropertiesOverride.Xml_SerializeTopic()
+                Return topics.Xml_SerializeTopic()
 
             ElseIf TypeOf propValue.PropertyValue Is CommentSettings Then
-                Dim files As CommentSettings = CType(value, CommentSettings)
-                Return files.ToXml()
+                Dim settings As CommentSettings = CType(value, CommentSettings)
+                Return settings.ToXml()
 
             ElseIf propValue.Name = "rootNamespaceText" Then
 
