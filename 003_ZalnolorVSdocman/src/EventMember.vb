@@ -76,50 +76,50 @@ Friend Class EventMember
     Protected Friend Overrides Function GetImplements() As EntryCollection
         Dim all As New EntryCollection
         If Me._implements Is Nothing Then
-            Dim lastPosA As Integer
-            Dim name1 As String
-            Dim name2 As String
-            Dim member2 As String
-            Dim member3 As String = Nothing
+            Dim lastDotPos As Integer
+            Dim typeName As String
+            Dim memberName As String
+            Dim crefTarget As String
+            Dim remainder As String = Nothing
             Dim declaration As String = Me.GetOneLineDeclaration()
             ' The arithmetic treats the result as a 1-based position with 0 for not found. A
             ' clause at position p has its space at index p-1, and skipping the 12 characters of "
             ' Implements " lands at index p+11.
-            Dim dotPos As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " Implements ", 1) - 1
-            If dotPos = -1 Then
+            Dim implementsPos As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " Implements ", 1) - 1
+            If implementsPos = -1 Then
                 Return all
             End If
-            dotPos += 1
-            declaration = declaration.Substring(dotPos + 11)
+            implementsPos += 1
+            declaration = declaration.Substring(implementsPos + 11)
             Dim names() As String = TypeReference.SplitTypeList(declaration)
-            For Each member1 As String In names
-                member1 = member1.Trim()
-                ' member3 comes back as "-" when the name could not be resolved. Otherwise it
-                ' replaces the label, while member2 becomes the cref target.
-                member2 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(member1, Me, member3)
-                If member3 <> "-" Then
-                    member1 = member3
+            For Each implementedName As String In names
+                implementedName = implementedName.Trim()
+                ' remainder comes back as "-" when the name could not be resolved. Otherwise it
+                ' replaces the label, while crefTarget becomes the cref target.
+                crefTarget = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(implementedName, Me, remainder)
+                If remainder <> "-" Then
+                    implementedName = remainder
                 Else
                     ' Fallback: split at the last dot, resolve only the type part, and rejoin it
-                    ' with the member name. If that also fails, member2 keeps the first call's
+                    ' with the member name. If that also fails, crefTarget keeps the first call's
                     ' result and the label stays as written.
-                    name1 = member1
-                    name2 = member1
-                    lastPosA = name1.LastIndexOf("."c)
-                    If lastPosA >= 0 Then
-                        name1 = name1.Substring(0, lastPosA)
-                        name2 = name2.Substring(lastPosA + 1)
+                    typeName = implementedName
+                    memberName = implementedName
+                    lastDotPos = typeName.LastIndexOf("."c)
+                    If lastDotPos >= 0 Then
+                        typeName = typeName.Substring(0, lastDotPos)
+                        memberName = memberName.Substring(lastDotPos + 1)
                     End If
-                    name1 = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(name1, Me, member3)
-                    If member3 <> "-" Then
-                        member2 = name1 + "." + name2
+                    typeName = Me.Repository._fileRegistry.Item(Me.ContainingItem).ResolveTypeName(typeName, Me, remainder)
+                    If remainder <> "-" Then
+                        crefTarget = typeName + "." + memberName
                     End If
                 End If
-                Dim cref1 As New DocReference(Me.Repository)
-                cref1.Label = member1
+                Dim reference As New DocReference(Me.Repository)
+                reference.Label = implementedName
                 ' For example, "E:" + "Ns.IFoo.Changed".
-                cref1.CrefName = Me.CrefPrefix + member2
-                all.Add(cref1)
+                reference.CrefName = Me.CrefPrefix + crefTarget
+                all.Add(reference)
             Next
             Me._implements = all
             Return all
