@@ -613,7 +613,7 @@ Friend Class HelpCompiler
         ' Keeps the solution-wide index from pass 1. Pass 2 overwrites _topics for each project;
         ' this copy is used to look up topics by LinkId and is put back into _topics before the
         ' final contents and index.
-        Dim classCustomTopics As TopicCollection = _topics
+        Dim solutionTopics As TopicCollection = _topics
 
         Template.SetValue("COMPILING-SOLUTION-TO-SINGLE", "yes")
 
@@ -671,7 +671,7 @@ Friend Class HelpCompiler
             End If
         End If
 
-        Dim mtfExt As String = Template.GetValue("MEMBER-EXT", False)
+        Dim memberFileExt As String = Template.GetValue("MEMBER-EXT", False)
 
         'PASS 2
         HelpSettings.Logger.Write("Pass 2")
@@ -744,12 +744,12 @@ Friend Class HelpCompiler
                 For Each topic As Topic2 In _topics
                     If topic.HasCodeModel = True Then
                         Dim windowCloser As New DocumentWindowCloser
-                        classCustomTopics(topic.Id).Generate(repository, Template)
+                        solutionTopics(topic.Id).Generate(repository, Template)
                         windowCloser.CloseWhenFlagged(topic, CurrentProject)
                     End If
                 Next
             Else
-                mtfExt = Template.GetValue("MEMBER-EXT", False)
+                memberFileExt = Template.GetValue("MEMBER-EXT", False)
                 If (_topics Is Nothing = False) AndAlso (_topics.Count > 0) Then
                     ' One closer is shared by all topics of this project. Windows are closed after
                     ' each topic whether or not the topic was written.
@@ -763,7 +763,7 @@ Friend Class HelpCompiler
                         If topic.IsProcessed = True Then
                             If topic.HasCodeModel = True Then
                                 HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                                WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
+                                WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & memberFileExt, topic.Render(repository, Template))
                             End If
                         End If
 
@@ -806,7 +806,7 @@ Friend Class HelpCompiler
         Template.SetValue("SUPPORTED-OTHERS", CurrentProfile.supportedOthers)
 
         If Not Template.GetValue("SPLIT", False).Equals("0") Then
-            mtfExt = Template.GetValue("MEMBER-EXT", False)
+            memberFileExt = Template.GetValue("MEMBER-EXT", False)
             ' In split mode only included merged topics are written. In single mode every merged
             ' topic is generated.
             For Each topic As Topic2 In repository._mergedTopics
@@ -817,20 +817,20 @@ Friend Class HelpCompiler
 
                 If topic.IsProcessed = True Then
                     HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                    WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
+                    WriteOutputFile(CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & memberFileExt, topic.Render(repository, Template))
                 End If
             Next
         Else
             For Each topic As Topic2 In repository._mergedTopics
                 Dim windowCloser As New DocumentWindowCloser
-                classCustomTopics(topic.Id).Generate(repository, Template)
+                solutionTopics(topic.Id).Generate(repository, Template)
                 windowCloser.CloseWhenFlagged(topic, CurrentProject)
             Next
         End If
 
         ApplyCommonProfile(repository, commonProfile)
         ' Restores the solution-wide index from pass 1 for the final table of contents and index.
-        _topics = classCustomTopics
+        _topics = solutionTopics
 
         If Template.GetValue("SPLIT", False).Equals("0") Then
             ' Code topics are sorted into per-kind collections, which AppendTopicTree uses to find
@@ -915,7 +915,7 @@ Friend Class HelpCompiler
                 ' Custom topics are the roots: their Level starts at 0, and each child gets its
                 ' parent's Level plus one.
                 topic.Level = 0
-                AppendTopicTree(topic, projectName, mtfExt)
+                AppendTopicTree(topic, projectName, memberFileExt)
             Next
 
             If FileSaver._errorReported = True Then
@@ -927,7 +927,7 @@ Friend Class HelpCompiler
             ' output file.
             HelpSettings.ProgressDialog.SetStatus("index...")
             Template.SetObjectValue("INDEX-LINK-LIST", BuildIndexLinks(_topics, repository))
-            AppendOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & projectName & mtfExt, Template.GetValue("vbdoc-index-body", False))
+            AppendOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & projectName & memberFileExt, Template.GetValue("vbdoc-index-body", False))
             If FileSaver._errorReported = True Then
                 Abort()
                 Exit Sub
@@ -1167,31 +1167,31 @@ Friend Class HelpCompiler
             result = 2
             ' Example: "A" & marker & " part2.htm" & vbCr & "B" writes "A" to fileName and "B" to
             ' "part2.htm". Further markers inside "B" repeat the split.
-            Dim ipi As Int32 = content.IndexOf(TemplateExpander.SpecialCharacters)
+            Dim pos As Int32 = content.IndexOf(TemplateExpander.SpecialCharacters)
 
             'IF THE FILE IS NOT COMPOUND
-            If ipi < 0 Then
+            If pos < 0 Then
                 'generate file
                 result = FileSaver.WriteFile(fileName, content, False)
             Else 'IF IT IS COMPOUND...
-                Dim str As String = content.Substring(0, ipi)
-                Dim strNext As String = content.Substring(ipi + TemplateExpander.SpecialCharacters.Length)
+                Dim firstPart As String = content.Substring(0, pos)
+                Dim remainingContent As String = content.Substring(pos + TemplateExpander.SpecialCharacters.Length)
 
-                Dim contextString As String
+                Dim nextFileName As String
                 ' Only vbCr ends the file name line, so with vbCrLf the vbLf stays at the start of
                 ' the next file's content. With no vbCr at all, the whole rest is taken as the
                 ' file name and that file gets empty content.
-                ipi = strNext.IndexOf(vbCr)
+                pos = remainingContent.IndexOf(vbCr)
 
-                If ipi < 0 Then
-                    contextString = strNext.Trim
-                    strNext = String.Empty
+                If pos < 0 Then
+                    nextFileName = remainingContent.Trim
+                    remainingContent = String.Empty
                 Else
-                    contextString = strNext.Substring(0, ipi).Trim
-                    strNext = strNext.Substring(ipi + 1)
+                    nextFileName = remainingContent.Substring(0, pos).Trim
+                    remainingContent = remainingContent.Substring(pos + 1)
                 End If
-                result = FileSaver.WriteFile(fileName, str, False) 'generate file - smaller one
-                result = WriteOutputFile(contextString, strNext) 'generate the rest of current file (recursion)
+                result = FileSaver.WriteFile(fileName, firstPart, False) 'generate file - smaller one
+                result = WriteOutputFile(nextFileName, remainingContent) 'generate the rest of current file (recursion)
             End If
         Catch
         End Try
@@ -1207,27 +1207,27 @@ Friend Class HelpCompiler
         Dim result As Integer
         Try
             result = 2
-            Dim ipi As Integer = content.IndexOf(TemplateExpander.SpecialCharacters)
+            Dim pos As Integer = content.IndexOf(TemplateExpander.SpecialCharacters)
 
-            If ipi < 0 Then 'IF THE FILE IS NOT COMPOUND
+            If pos < 0 Then 'IF THE FILE IS NOT COMPOUND
                 result = FileSaver.AppendToFile(fileName, content, False) 'generate file
             Else 'IF IT IS COMPOUND...
-                Dim str As String = content.Substring(0, ipi)
-                Dim strNext As String = content.Substring(ipi + TemplateExpander.SpecialCharacters.Length)
+                Dim firstPart As String = content.Substring(0, pos)
+                Dim remainingContent As String = content.Substring(pos + TemplateExpander.SpecialCharacters.Length)
 
-                Dim contextString As String
-                ipi = strNext.IndexOf(vbCr)
+                Dim nextFileName As String
+                pos = remainingContent.IndexOf(vbCr)
 
-                If ipi >= 0 Then
-                    contextString = strNext.Substring(0, ipi).Trim
-                    strNext = strNext.Substring(ipi + 1)
+                If pos >= 0 Then
+                    nextFileName = remainingContent.Substring(0, pos).Trim
+                    remainingContent = remainingContent.Substring(pos + 1)
                 Else
-                    contextString = strNext.Trim
-                    strNext = String.Empty
+                    nextFileName = remainingContent.Trim
+                    remainingContent = String.Empty
                 End If
 
-                result = FileSaver.AppendToFile(fileName, str, False) 'generate file - smaller one
-                result = WriteOutputFile(contextString, strNext) 'generate the rest of current file (recursion)
+                result = FileSaver.AppendToFile(fileName, firstPart, False) 'generate file - smaller one
+                result = WriteOutputFile(nextFileName, remainingContent) 'generate the rest of current file (recursion)
             End If
         Catch
         End Try
@@ -1356,7 +1356,7 @@ Friend Class HelpCompiler
             fileExt = Template.GetValue("INDEX-EXT", False)
             WriteOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & projectName & fileExt, Template.GetValue("vbdoc-index-body", False))
             If FileSaver._errorReported = False Then
-                Dim mtfExt As String = Template.GetValue("MEMBER-EXT", False)
+                Dim memberFileExt As String = Template.GetValue("MEMBER-EXT", False)
 
                 'generate member topics
                 If (_topics Is Nothing = False) AndAlso (_topics.Count > 0) Then
@@ -1369,7 +1369,7 @@ Friend Class HelpCompiler
 
                         If topic.IsProcessed = True Then
                             HelpSettings.ProgressDialog.SetStatus(topic.Title)
-                            WriteOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & mtfExt, topic.Render(repository, Template))
+                            WriteOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & topic.EncodedLink & memberFileExt, topic.Render(repository, Template))
                         End If
 
                         ' Windows are closed for every topic, whether it is included or not.
@@ -1849,9 +1849,9 @@ Friend Class HelpCompiler
 
         For Each newItem As CodeMember2 In repository.AllItems
             If newItem.IsEnumItem = False Then
-                Dim pomString As String = newItem.UniqueCrefId
-                If indexTopics.ContainsKey(pomString) = False Then
-                    indexTopics.AddTopic(New Topic2(newItem), pomString)
+                Dim crefId As String = newItem.UniqueCrefId
+                If indexTopics.ContainsKey(crefId) = False Then
+                    indexTopics.AddTopic(New Topic2(newItem), crefId)
                 End If
             End If
         Next
@@ -2021,10 +2021,10 @@ Friend Class HelpCompiler
                             ' A constructor is labelled with the last part of its parent's name,
                             ' so "N.Shapes.Circle" gives "Circle". With no dot, InStrRev returns 0
                             ' and the whole name is kept.
-                            Dim bParent As String = cIndItem.ParentFullName
-                            Dim lastDot As Int32 = InStrRev(bParent, ".")
-                            bParent = Mid(bParent, lastDot + 1)
-                            classLink.Label = bParent
+                            Dim parentName As String = cIndItem.ParentFullName
+                            Dim lastDot As Int32 = InStrRev(parentName, ".")
+                            parentName = Mid(parentName, lastDot + 1)
+                            classLink.Label = parentName
                             If IsOverloaded(cIndItem) = True Then
                                 classLink.Label = classLink.Label & " " & cIndItem.GetParamListShort()
                             End If
@@ -2081,11 +2081,11 @@ Friend Class HelpCompiler
         For Each item As CodeMember2 In repository.AllItems
             ' Or evaluates both sides, so HasComment is read even when CommentLines is Nothing.
             If item.CommentLines Is Nothing = True Or item.HasComment = False Then
-                Dim insr As CommentInfo = item.GetInheritedComment()
-                If Not insr.XmlComment Is Nothing Then
-                    If insr.XmlComment.Count > 0 Then
-                        item.CommentLines = insr.XmlComment
-                        item.CommentFormat = insr.Format
+                Dim inheritedComment As CommentInfo = item.GetInheritedComment()
+                If Not inheritedComment.XmlComment Is Nothing Then
+                    If inheritedComment.XmlComment.Count > 0 Then
+                        item.CommentLines = inheritedComment.XmlComment
+                        item.CommentFormat = inheritedComment.Format
                     End If
                 End If
             End If
