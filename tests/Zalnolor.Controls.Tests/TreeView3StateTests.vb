@@ -1,5 +1,9 @@
 Imports Zalnolor.Controls
 
+' Windows Forms controls and the fonts they measure are not built for several threads at once:
+' the two test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class TreeView3StateTests
 
    <Fact>
