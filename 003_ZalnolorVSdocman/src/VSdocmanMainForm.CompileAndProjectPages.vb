@@ -33,13 +33,13 @@ Partial Friend Class VSdocmanMainForm
     Dim projectNames As New List(Of String)
 
     ' The main project goes first in the list. Combined projects are sorted by their names and appended after the main project.
-    For Each projectSettings As ProjectSettings2 In Me.Preferences.ProjectSettingsData.Values
+    For Each projectSettings As ProjectSettings2 In Me.SettingsState.ProjectSettingsData.Values
       projectNames.Add(DteProjectHelper.GetFolderName(projectSettings.Project.Name))
     Next
     projectNames.Sort()
     ' The main project is inserted by its Name as is, while the others go through GetFolderName.
     ' It always comes first, whatever its sort order.
-    projectNames.Insert(0, Preferences.SolutionFolderSettings.Project.Name)
+    projectNames.Insert(0, SettingsState.SolutionFolderSettings.Project.Name)
 
     ' Items have AutoSize off, so sizes are set by hand. Each item takes the menu width, and the
     ' menu height is the sum of the item heights plus padding. For example, five 22-pixel items
@@ -60,7 +60,7 @@ Partial Friend Class VSdocmanMainForm
         mi.Select()
       End If
       ' change the fore color of main project
-      If projectToAdd = Preferences.SolutionFolderSettings.Project.Name Then
+      If projectToAdd = SettingsState.SolutionFolderSettings.Project.Name Then
         mi.ForeColor = Color.DarkGreen
       End If
     Next
@@ -80,15 +80,15 @@ Partial Friend Class VSdocmanMainForm
 
       Dim selProject As Project = Nothing
 
-      For Each projectSettings As ProjectSettings2 In Me.Preferences.ProjectSettingsData.Values
+      For Each projectSettings As ProjectSettings2 In Me.SettingsState.ProjectSettingsData.Values
         ' If several profiles share a folder name, the last one wins. The main project is tried
         ' only when none matched.
         If e.ClickedItem.Text = DteProjectHelper.GetFolderName(projectSettings.Project.Name) Then
           selProject = projectSettings.Project
         End If
       Next
-      If selProject Is Nothing AndAlso e.ClickedItem.Text = DteProjectHelper.GetFolderName(Preferences.SolutionFolderSettings.Project.Name) Then
-        selProject = Preferences.SolutionFolderSettings.Project
+      If selProject Is Nothing AndAlso e.ClickedItem.Text = DteProjectHelper.GetFolderName(SettingsState.SolutionFolderSettings.Project.Name) Then
+        selProject = SettingsState.SolutionFolderSettings.Project
       End If
       ' A click that matches no project leaves the form as it is.
       If selProject Is Nothing Then Exit Sub
@@ -109,7 +109,7 @@ Partial Friend Class VSdocmanMainForm
     ' The order matters: the profile is loaded, copied into the form, shown in the controls, and
     ' then the panels are repainted for the new project.
     Dim prProfile As New ProjectProfile()
-    Dim pDef As ProjectSettings2 = Me.Preferences.GetProjectSettings(project)
+    Dim pDef As ProjectSettings2 = Me.SettingsState.GetProjectSettings(project)
     pDef.LoadProfile(Me.GetProjectProfileName(project), prProfile)
 
     Me.CopyProjectProfile(prProfile)
@@ -829,26 +829,26 @@ Partial Friend Class VSdocmanMainForm
   Private Sub OnXmlPrefixChanged(sender As Object, e As EventArgs) Handles XMLprefixBox.TextChanged
     Try
       ' Stored raw on each keystroke. Trimming and the apostrophe check wait for Leave.
-      Preferences.CurrentPreferences.xmlCommentLinePrefixVb = XMLprefixBox.Text
+      SettingsState.CurrentPreferences.xmlCommentLinePrefixVb = XMLprefixBox.Text
     Catch
     End Try
   End Sub
 
   Private Sub NormalizeXmlPrefix(sender As Object, e As EventArgs) Handles XMLprefixBox.Leave
     Try
-      Preferences.CurrentPreferences.xmlCommentLinePrefixVb = XMLprefixBox.Text
-      Preferences.CurrentPreferences.xmlCommentLinePrefixVb = Trim(Preferences.CurrentPreferences.xmlCommentLinePrefixVb)
+      SettingsState.CurrentPreferences.xmlCommentLinePrefixVb = XMLprefixBox.Text
+      SettingsState.CurrentPreferences.xmlCommentLinePrefixVb = Trim(SettingsState.CurrentPreferences.xmlCommentLinePrefixVb)
       ' The prefix must start with an apostrophe, the VB comment mark, or it is reset to "'''".
       ' For example, "  '''  " becomes "'''" and "//" is replaced by "'''".
-      If Preferences.CurrentPreferences.xmlCommentLinePrefixVb.StartsWith("'") Then
+      If SettingsState.CurrentPreferences.xmlCommentLinePrefixVb.StartsWith("'") Then
         ' Written back only when trimming changed it, since setting Text raises
         ' OnXmlPrefixChanged again.
-        If Preferences.CurrentPreferences.xmlCommentLinePrefixVb <> XMLprefixBox.Text Then
-          XMLprefixBox.Text = Preferences.CurrentPreferences.xmlCommentLinePrefixVb
+        If SettingsState.CurrentPreferences.xmlCommentLinePrefixVb <> XMLprefixBox.Text Then
+          XMLprefixBox.Text = SettingsState.CurrentPreferences.xmlCommentLinePrefixVb
         End If
       Else
         XMLprefixBox.Text = "'''"
-        Preferences.CurrentPreferences.xmlCommentLinePrefixVb = "'''"
+        SettingsState.CurrentPreferences.xmlCommentLinePrefixVb = "'''"
       End If
     Catch
     End Try

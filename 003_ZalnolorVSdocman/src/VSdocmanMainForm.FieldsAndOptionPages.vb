@@ -77,7 +77,7 @@ Partial Friend Class VSdocmanMainForm
     Private Sub XmlPrefixTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles XMLprefixBoxCs.TextChanged
         ' Every handler here uses an empty Catch, so any exception is discarded without a message.
         Try
-            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
+            SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
         Catch
         End Try
     End Sub
@@ -89,17 +89,17 @@ Partial Friend Class VSdocmanMainForm
     ''' </summary>
     Private Sub XmlPrefixValidated(ByVal sender As Object, ByVal e As EventArgs) Handles XMLprefixBoxCs.Leave
         Try
-            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
-            Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = VB.Trim(Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp)
-            If Not Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp.StartsWith("/") Then
+            SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp = XMLprefixBoxCs.Text
+            SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp = VB.Trim(SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp)
+            If Not SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp.StartsWith("/") Then
                 ' Setting Text first also raises TextChanged. The next line then stores "///"
                 ' directly, so both orders end with the same value.
                 XMLprefixBoxCs.Text = "///"
-                Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp = "///"
-            ElseIf Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp <> XMLprefixBoxCs.Text Then
+                SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp = "///"
+            ElseIf SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp <> XMLprefixBoxCs.Text Then
                 ' Writing the trimmed value back raises TextChanged, which stores the same trimmed
                 ' value again, so the box and the preference agree.
-                XMLprefixBoxCs.Text = Preferences.CurrentPreferences.xmlCommentLinePrefixCsharp
+                XMLprefixBoxCs.Text = SettingsState.CurrentPreferences.xmlCommentLinePrefixCsharp
             End If
 
         Catch
@@ -293,7 +293,7 @@ Partial Friend Class VSdocmanMainForm
     Private Overloads Sub ButtonCheckUpdates_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonCheckUpdates.Click
         Try
             Dim _updateChecker As UpdateChecker = New UpdateChecker
-            _updateChecker.CheckForUpdatesNow(Preferences.CurrentPreferences)
+            _updateChecker.CheckForUpdatesNow(SettingsState.CurrentPreferences)
         Catch
         End Try
     End Sub

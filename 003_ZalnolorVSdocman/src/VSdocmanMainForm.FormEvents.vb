@@ -24,9 +24,9 @@ Partial Friend Class VSdocmanMainForm
                 SaveProjectSettings()
                 SaveAllSettings()
 
-                If Preferences.IsModified() Then
+                If SettingsState.IsModified() Then
                     'ask user: save or not
-                    Dim frm As New Settings.SaveCompleteSettingsDialog(Preferences)
+                    Dim frm As New Settings.SaveCompleteSettingsDialog(SettingsState)
                     Select Case frm.ShowDialog()
                         Case System.Windows.Forms.DialogResult.No
                             'do nothing
@@ -37,12 +37,12 @@ Partial Friend Class VSdocmanMainForm
                             e.Cancel = True
                             Exit Sub
                         Case System.Windows.Forms.DialogResult.Yes
-                            Preferences.ApplyChanges()
+                            SettingsState.ApplyChanges()
                     End Select
                 End If
                 ' Reached after Yes or No. After No the pending flag is dropped, and those changes
                 ' are not offered for saving again.
-                Preferences.DeleteTemporaryFiles()
+                SettingsState.DeleteTemporaryFiles()
             End If
 
         Catch
@@ -105,9 +105,9 @@ Partial Friend Class VSdocmanMainForm
                 prjProfiles.Add(prjProf)
             Next
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
+            SettingsState.SolutionStore.LoadProfile(SettingsState.SolutionStore.GetActiveProfileName(), solProfile)
             ' The third argument is True only in CompileSoluToOneButton_Click.
-            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, Preferences.CurrentPreferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, SettingsState.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -123,7 +123,7 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
             'compile project in the solution
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
+            SettingsState.SolutionStore.LoadProfile(SettingsState.SolutionStore.GetActiveProfileName(), solProfile)
             Dim projList As ProjectCollection
             ' Only projects the solution profile includes are built, each with the profile the
             ' solution assigns to it.
@@ -131,11 +131,11 @@ Partial Friend Class VSdocmanMainForm
             Dim prjProfiles As New List(Of ProjectProfile)
             For Each prj As EnvDTE.Project In projList
                 Dim prjProf As New ProjectProfile
-                Dim dta As ProjectSettings2 = Preferences.GetProjectSettings(prj)
+                Dim dta As ProjectSettings2 = SettingsState.GetProjectSettings(prj)
                 dta.LoadProfile(solProfile.GetProjectInfo(prj).ProfileName, prjProf)
                 prjProfiles.Add(prjProf)
             Next
-            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, Preferences.CurrentPreferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, False, SettingsState.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -151,9 +151,9 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
 
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
+            SettingsState.SolutionStore.LoadProfile(SettingsState.SolutionStore.GetActiveProfileName(), solProfile)
 
-            Dim frm As New ConfirmCompileSolutionToSingleDlg(Me.CurrentProject, Preferences)
+            Dim frm As New ConfirmCompileSolutionToSingleDlg(Me.CurrentProject, SettingsState)
 
             'init selected props
             frm.SelectedPropertyNames = New List(Of String)(solProfile.CommonProjectProfile.SelectedProperties)
@@ -165,15 +165,15 @@ Partial Friend Class VSdocmanMainForm
                 Case Else
                     If frm.EditCommonRequested Then
                         'select current project
-                        ApplyProjectSelection(Preferences.SolutionStore.Project)
+                        ApplyProjectSelection(SettingsState.SolutionStore.Project)
                     End If
                     Exit Sub
             End Select
 
             'get the settings back from confirm dlg
-            Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
+            SettingsState.SolutionStore.LoadProfile(SettingsState.SolutionStore.GetActiveProfileName(), solProfile)
             solProfile.CommonProjectProfile.SelectedProperties = frm.SelectedPropertyNames
-            Preferences.SolutionStore.SaveProfile(solProfile)
+            SettingsState.SolutionStore.SaveProfile(solProfile)
 
             'we need all projects in the solution for compiler
             Dim projList As ProjectCollection
@@ -181,11 +181,11 @@ Partial Friend Class VSdocmanMainForm
             Dim prjProfiles As New List(Of ProjectProfile)
             For Each prj As EnvDTE.Project In projList
                 Dim prjProf As New ProjectProfile
-                Dim dta As ProjectSettings2 = Preferences.GetProjectSettings(prj)
+                Dim dta As ProjectSettings2 = SettingsState.GetProjectSettings(prj)
                 dta.LoadProfile(solProfile.GetProjectInfo(prj).ProfileName, prjProf)
                 prjProfiles.Add(prjProf)
             Next
-            Dispatcher.CompileProjectList(prjProfiles, solProfile, True, Preferences.CurrentPreferences)
+            Dispatcher.CompileProjectList(prjProfiles, solProfile, True, SettingsState.CurrentPreferences)
             Me.Activate()
         Catch
         End Try
@@ -200,8 +200,8 @@ Partial Friend Class VSdocmanMainForm
             SaveProjectSettings()
             SaveAllSettings()
             'save preferences
-            Preferences.ApplyChanges()
-            Preferences.DeleteTemporaryFiles()
+            SettingsState.ApplyChanges()
+            SettingsState.DeleteTemporaryFiles()
 
             ' DialogResult must be OK before Close, so FormClosing skips its save-and-prompt path.
             ' ClearSaveNeeded above also keeps it from prompting.
@@ -223,8 +223,8 @@ Partial Friend Class VSdocmanMainForm
 
     Private Sub SaveSolutionSettings()
         Dim solProfile As New SolutionProfile
-        Preferences.SolutionStore.LoadProfile(Preferences.SolutionStore.GetActiveProfileName(), solProfile)
-        Preferences.SolutionStore.SaveProfile(solProfile)
+        SettingsState.SolutionStore.LoadProfile(SettingsState.SolutionStore.GetActiveProfileName(), solProfile)
+        SettingsState.SolutionStore.SaveProfile(solProfile)
     End Sub
 
     Private Sub SaveProjectSettings()
@@ -238,7 +238,7 @@ Partial Friend Class VSdocmanMainForm
 
     Private Sub SaveAllSettings()
         ReadPreferencesFromControls()
-        ProfileSettings.SavePreferencesToFile(Preferences.PreferencesFilePath, Preferences.CurrentPreferences)
+        ProfileSettings.SavePreferencesToFile(SettingsState.PreferencesFilePath, SettingsState.CurrentPreferences)
     End Sub
 
     Private Sub ReadPreferencesFromControls()
@@ -247,7 +247,7 @@ Partial Friend Class VSdocmanMainForm
         On Error Resume Next
 
         '***VSdocman - Comment Editor***
-        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.Preferences.CurrentPreferences
+        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.SettingsState.CurrentPreferences
 
         If RadioButton1.Checked Then
             pref.commentStyleRecognize = OutputFormat.Default
@@ -342,7 +342,7 @@ Partial Friend Class VSdocmanMainForm
         PopulateProjectProfileList()
 
         ' The project drop-down is offered only when settings exist for more than one project.
-        If Preferences.ProjectSettingsData.Count > 1 Then
+        If SettingsState.ProjectSettingsData.Count > 1 Then
             DropDownButtonProjects.Visible = True
             DropDownButtonProjects2.Visible = True
         Else
@@ -406,7 +406,7 @@ Partial Friend Class VSdocmanMainForm
 
         'Custom topics
         If Not Me._selectedProfile Is Nothing Then
-            TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, Preferences.CurrentPreferences, prj.customTopics)
+            TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, SettingsState.CurrentPreferences, prj.customTopics)
         End If
 
         Select Case prj.fileNamingConvention
@@ -506,7 +506,7 @@ Partial Friend Class VSdocmanMainForm
     Private Sub LoadPreferencesIntoControls()
         On Error Resume Next
 
-        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.Preferences.CurrentPreferences
+        Dim pref As Zalnolor.VSdocman.Settings.Preferences = Me.SettingsState.CurrentPreferences
         Select Case pref.commentStyleRecognize
             Case OutputFormat.Default
                 RadioButton1.Checked = True
@@ -550,7 +550,7 @@ Partial Friend Class VSdocmanMainForm
     ''' Shows the custom topics of the selected profile in the topic editor.
     ''' </summary>
     Private Sub FillCustomTopicTree()
-        TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, Preferences.CurrentPreferences, Me._selectedProfile.customTopics)
+        TopicCollectionEditor1.Initialize(Me.Dte, Me._selectedProfile, SettingsState.CurrentPreferences, Me._selectedProfile.customTopics)
     End Sub
 
     ''' <summary>
@@ -683,7 +683,7 @@ Partial Friend Class VSdocmanMainForm
         Try
             Dim alProfileNames As LineList
 
-            alProfileNames = Preferences.SolutionStore.GetProfileNames()
+            alProfileNames = SettingsState.SolutionStore.GetProfileNames()
             Dim sortedArray As New ArrayList()
             For Each item As String In alProfileNames
                 If item <> "default" Then
@@ -699,7 +699,7 @@ Partial Friend Class VSdocmanMainForm
             ' This last entry is not a profile. Choosing it opens the profile manager.
             SolutionProfilesComboBox.Items.Add(Me._profileManagerItemText)
 
-            Dim name As String = Preferences.SolutionStore.GetActiveProfileName()
+            Dim name As String = SettingsState.SolutionStore.GetActiveProfileName()
             If Not SolutionProfilesComboBox.Items.Contains(name) Then
                 SolutionProfilesComboBox.SelectedItem = "default"
             Else
@@ -813,7 +813,7 @@ Partial Friend Class VSdocmanMainForm
 
 
             If selectedProfile = _profileManagerItemText Then
-                Dim frm As New Zalnolor.VSdocman.Settings.Gui.ProfileManager(Me.Preferences)
+                Dim frm As New Zalnolor.VSdocman.Settings.Gui.ProfileManager(Me.SettingsState)
                 frm.ShowDialog()
                 ' Rebuilding the list reselects the current profile, or "default" if that is gone.
                 ' That is why SelectedItem is read again below: the manager entry itself must
@@ -824,16 +824,16 @@ Partial Friend Class VSdocmanMainForm
             selectedProfile = CType(Me.SolutionProfilesComboBox.SelectedItem, String)
 
             'make currently selected combo item profile the current one
-            Preferences.SolutionStore.SetActiveProfileName(selectedProfile)
+            SettingsState.SolutionStore.SetActiveProfileName(selectedProfile)
 
 
             Dim solProfile As New SolutionProfile
-            Preferences.SolutionStore.LoadProfile(selectedProfile, solProfile)
+            SettingsState.SolutionStore.LoadProfile(selectedProfile, solProfile)
             'get the currently selected item
             Dim prjSelectedProfileName As String = solProfile.GetProjectInfo(Me.CurrentProject).ProfileName
 
             Dim prjProf As New ProjectProfile
-            Preferences.GetProjectSettings(Me.CurrentProject).LoadProfile(prjSelectedProfileName, prjProf)
+            SettingsState.GetProjectSettings(Me.CurrentProject).LoadProfile(prjSelectedProfileName, prjProf)
 
             CopyProjectProfile(prjProf)
 
@@ -847,8 +847,8 @@ Partial Friend Class VSdocmanMainForm
         Dim curPrjName As String
         Try
             Dim solProfile As New SolutionProfile
-            curPrjName = Preferences.SolutionStore.GetActiveProfileName()
-            Preferences.SolutionStore.LoadProfile(curPrjName, solProfile)
+            curPrjName = SettingsState.SolutionStore.GetActiveProfileName()
+            SettingsState.SolutionStore.LoadProfile(curPrjName, solProfile)
 
             ' Any failure, such as a project the solution profile cannot resolve, falls back to
             ' "default".

@@ -6,7 +6,7 @@ Imports EnvDTE
 Partial Friend Class VSdocmanMainForm
     Inherits System.Windows.Forms.Form
 
-    Private ReadOnly Property Preferences() As Settings.SettingsManager
+    Private ReadOnly Property SettingsState() As Settings.SettingsManager
         Get
             Return _settingsState
         End Get
@@ -26,8 +26,8 @@ Partial Friend Class VSdocmanMainForm
     ''' </summary>
     Private ReadOnly Property CurrentProjectSettings() As Settings.ProjectSettings2
         Get
-            If (Preferences IsNot Nothing) Then
-                Return Preferences.GetProjectSettings(CurrentProject)
+            If (SettingsState IsNot Nothing) Then
+                Return SettingsState.GetProjectSettings(CurrentProject)
             End If
 
             Return Nothing
@@ -284,7 +284,7 @@ Partial Friend Class VSdocmanMainForm
                 ' Control values are saved into the settings first, so the file holds unsaved
                 ' edits and not only the last stored state.
                 SaveAllSettings()
-                Settings.ProfileSettings.SavePreferencesToFile(.FileName, Preferences.CurrentPreferences)
+                Settings.ProfileSettings.SavePreferencesToFile(.FileName, SettingsState.CurrentPreferences)
             End With
 
         Catch
@@ -305,7 +305,7 @@ Partial Friend Class VSdocmanMainForm
                 If res = DialogResult.Cancel Or Len(.FileName) = 0 Then Exit Sub
 
 
-                Settings.ProfileSettings.LoadPreferencesFromFile(.FileName, Preferences.CurrentPreferences)
+                Settings.ProfileSettings.LoadPreferencesFromFile(.FileName, SettingsState.CurrentPreferences)
 
                 ' Reloads the controls from the imported values. Without it the form would show
                 ' the old values and could save them back over the import.
@@ -330,7 +330,7 @@ Partial Friend Class VSdocmanMainForm
 
             ' Only the preferences are reset; project settings are left alone, as the prompt
             ' promises.
-            Preferences.CurrentPreferences.SetDefaultValues()
+            SettingsState.CurrentPreferences.SetDefaultValues()
 
             ' Reloads the controls, as after import, so the defaults become visible.
             LoadCurrentProjectProfile()
@@ -346,8 +346,8 @@ Partial Friend Class VSdocmanMainForm
 
                 ' The list offered for copying holds every project with stored settings, plus
                 ' SolutionStore.Project inserted at index 0 so it comes first.
-                Dim projectList As List(Of Project) = New List(Of Project)(Preferences.ProjectSettingsData.Keys)
-                projectList.Insert(0, Preferences.SolutionStore.Project)
+                Dim projectList As List(Of Project) = New List(Of Project)(SettingsState.ProjectSettingsData.Keys)
+                projectList.Insert(0, SettingsState.SolutionStore.Project)
 
                 Dim dlg As New Settings.Gui.CopyProjectProperties(CurrentProject, projectList)
                 Dim res As DialogResult = dlg.ShowDialog()
@@ -359,7 +359,7 @@ Partial Friend Class VSdocmanMainForm
                 SaveProjectSettings()
 
                 ' Copy project settings
-                Preferences.CopySettings(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
+                SettingsState.CopySettings(dlg.FromProject, dlg.ToProjects, dlg.PropertiesToCopy)
             End If
         Catch
 
