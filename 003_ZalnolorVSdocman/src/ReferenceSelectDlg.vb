@@ -209,11 +209,11 @@ Friend Class ReferenceSelectDlg
             If rootSymbol IsNot Nothing Then
                 rootSymbol.Kind = SymbolKind.KindNone
                 If rootSymbol.Children.Count > 0 Then
-                    Dim treeNode2 As TreeNode = Me.TreeView1.Nodes.Add(referencedAssembliesLabel)
-                    treeNode2.Tag = rootSymbol
-                    treeNode2.ImageIndex = 14
-                    treeNode2.SelectedImageIndex = treeNode2.ImageIndex
-                    Me.AddChildNodes(treeNode2)
+                    Dim referencedAssembliesNode As TreeNode = Me.TreeView1.Nodes.Add(referencedAssembliesLabel)
+                    referencedAssembliesNode.Tag = rootSymbol
+                    referencedAssembliesNode.ImageIndex = 14
+                    referencedAssembliesNode.SelectedImageIndex = referencedAssembliesNode.ImageIndex
+                    Me.AddChildNodes(referencedAssembliesNode)
                 End If
             End If
 
@@ -222,11 +222,11 @@ Friend Class ReferenceSelectDlg
             ' The custom topics root is a new, empty-named symbol. AddTopicNodes attaches
             ' topic symbols to it as it builds the nodes.
             If currentProfile.customTopics.Count > 0 Then
-                Dim treeNode3 As TreeNode = Me.TreeView1.Nodes.Add(customTopicsLabel)
-                treeNode3.Tag = rootSymbol
-                treeNode3.ImageIndex = 14
-                treeNode3.SelectedImageIndex = treeNode3.ImageIndex
-                Me.AddTopicNodes(currentProfile.customTopics, treeNode3)
+                Dim customTopicsNode As TreeNode = Me.TreeView1.Nodes.Add(customTopicsLabel)
+                customTopicsNode.Tag = rootSymbol
+                customTopicsNode.ImageIndex = 14
+                customTopicsNode.SelectedImageIndex = customTopicsNode.ImageIndex
+                Me.AddTopicNodes(currentProfile.customTopics, customTopicsNode)
             End If
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -350,7 +350,7 @@ Friend Class ReferenceSelectDlg
     ''' <summary>
     ''' When the profile has no SelectedCodeFiles, they are filled with every project item, and
     ''' that list stays stored in the profile. Web project files without a code model are opened
-    ''' first, and bl records that their windows must be closed afterward.
+    ''' first, and openedForCodeModel records that their windows must be closed afterward.
     ''' </summary>
     Friend Sub CollectProjectSymbols(ByVal project As EnvDTE.Project)
         Try
@@ -361,14 +361,14 @@ Friend Class ReferenceSelectDlg
                     Dim codeModel As FileCodeModel = DteProjectHelper.GetFileCodeModel(item)
 
                     Dim windowCloser As New DocumentWindowCloser()
-                    Dim bl As Boolean = False
+                    Dim openedForCodeModel As Boolean = False
                     'For WebProjects; FileCodeModel is nothing, need to open file.
                     If codeModel Is Nothing Then
                         Try
                             CType(item.Object, VsWebSite.VSWebProjectItem).Load()
                             CType(item.Object, VsWebSite.VSWebProjectItem).WaitUntilReady()
                             codeModel = item.FileCodeModel
-                            bl = True
+                            openedForCodeModel = True
                         Catch
                         End Try
                     End If
@@ -390,7 +390,7 @@ Friend Class ReferenceSelectDlg
                         End Try
                     Next element
                     windowCloser.CloseItemWindows(item, project)
-                    If bl Then
+                    If openedForCodeModel Then
                         DocumentWindowCloser.CloseProjectItemWindows(item)
                     End If
                 Catch
@@ -457,7 +457,7 @@ Friend Class ReferenceSelectDlg
 
             Dim positionDot As Integer
             Dim prevPart As String
-            Dim treeNodeCollection1 As System.Windows.Forms.TreeNodeCollection
+            Dim levelNodes As System.Windows.Forms.TreeNodeCollection
             Dim searchedValue As String
             Dim rootNode As String = String.Empty
 
@@ -504,27 +504,27 @@ Friend Class ReferenceSelectDlg
             End If
 
             selected_ = String.Concat(rootNode, selected_)
-            treeNodeCollection1 = TreeView1.Nodes
+            levelNodes = TreeView1.Nodes
             positionDot = InStr(selected_, ".")
             Do While positionDot > 0
                 prevPart = Strings.Left(selected_, positionDot - 1)
                 selected_ = Mid(selected_, positionDot + 1)
 
-                For Each foundNode In treeNodeCollection1
+                For Each foundNode In levelNodes
                     ' Root nodes are matched by their label text. Deeper nodes are matched by
                     ' symbol Name, because their text also holds the parameter list.
                     If foundNode.Parent Is Nothing AndAlso foundNode.Text.Equals(prevPart) Then
-                        treeNodeCollection1 = foundNode.Nodes
+                        levelNodes = foundNode.Nodes
                         Exit For
                     ElseIf DirectCast(foundNode.Tag, SymbolNode).Name.Equals(prevPart) Then
-                        treeNodeCollection1 = foundNode.Nodes
+                        levelNodes = foundNode.Nodes
                         Exit For
                     End If
                 Next foundNode
                 positionDot = InStr(selected_, ".")
             Loop
 
-            For Each foundNode In treeNodeCollection1
+            For Each foundNode In levelNodes
                 If DirectCast(foundNode.Tag, SymbolNode).GetDocCommentId() = searchedValue Then
                     Exit For
                 End If
@@ -952,22 +952,22 @@ Friend Class ReferenceSelectDlg
     ''' still searched.
     ''' </summary>
     Private Sub AddMatchingNodes(ByVal node As TreeNode, ByVal filterText As String, ByVal targetNodes As TreeNodeCollection)
-        Dim treeNode2 As TreeNode
+        Dim referencedAssembliesNode As TreeNode
         Dim fullName As String
 
         If Me.NodeMatches(node, filterText) Then
-            treeNode2 = DirectCast(node.Clone, TreeNode)
-            treeNode2.Nodes.Clear()
-            fullName = treeNode2.Text
-            Dim treeNode3 As System.Windows.Forms.TreeNode = node.Parent
-            While treeNode3 IsNot Nothing
-                If treeNode3.Parent Is Nothing Then Exit While
-                fullName = String.Concat(treeNode3.Text, ".", fullName)
-                treeNode3 = treeNode3.Parent
+            referencedAssembliesNode = DirectCast(node.Clone, TreeNode)
+            referencedAssembliesNode.Nodes.Clear()
+            fullName = referencedAssembliesNode.Text
+            Dim customTopicsNode As System.Windows.Forms.TreeNode = node.Parent
+            While customTopicsNode IsNot Nothing
+                If customTopicsNode.Parent Is Nothing Then Exit While
+                fullName = String.Concat(customTopicsNode.Text, ".", fullName)
+                customTopicsNode = customTopicsNode.Parent
             End While
-            treeNode2.Text = fullName
+            referencedAssembliesNode.Text = fullName
 
-            targetNodes.Add(treeNode2)
+            targetNodes.Add(referencedAssembliesNode)
         End If
 
         For Each childNode As TreeNode In node.Nodes

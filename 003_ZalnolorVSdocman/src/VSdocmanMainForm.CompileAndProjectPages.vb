@@ -47,14 +47,14 @@ Partial Friend Class VSdocmanMainForm
     menu.Width = width
     menu.Items.Clear()
     ' create menu items
-    Dim clr As Integer = 0
+    Dim menuHeight As Integer = 0
     Dim mi As ToolStripItem
     For Each projectToAdd As String In projectNames
       mi = menu.Items.Add(projectToAdd)
       mi.ToolTipText = projectToAdd
       mi.AutoSize = False
       mi.Width = menu.Width
-      clr += mi.Height
+      menuHeight += mi.Height
       ' determine currently selected project (one from menu list)
       If projectToAdd = selProjName Then
         mi.Select()
@@ -65,7 +65,7 @@ Partial Friend Class VSdocmanMainForm
       End If
     Next
 
-    menu.Height = clr + menu.Padding.Top + menu.Padding.Bottom
+    menu.Height = menuHeight + menu.Padding.Top + menu.Padding.Bottom
 
   End Sub
 

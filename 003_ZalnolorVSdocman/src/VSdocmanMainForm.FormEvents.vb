@@ -844,11 +844,11 @@ Partial Friend Class VSdocmanMainForm
     End Sub
 
     Private Function GetProjectProfileName(ByVal project As EnvDTE.Project) As String
-        Dim curPrjName As String
+        Dim activeSolutionProfileName As String
         Try
             Dim solProfile As New SolutionProfile
-            curPrjName = SettingsState.SolutionStore.GetActiveProfileName()
-            SettingsState.SolutionStore.LoadProfile(curPrjName, solProfile)
+            activeSolutionProfileName = SettingsState.SolutionStore.GetActiveProfileName()
+            SettingsState.SolutionStore.LoadProfile(activeSolutionProfileName, solProfile)
 
             ' Any failure, such as a project the solution profile cannot resolve, falls back to
             ' "default".

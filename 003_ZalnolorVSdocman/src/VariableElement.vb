@@ -18,7 +18,7 @@ Friend Class VariableElement
 
     Private strInitExpression As String = Nothing
     Private returnTypeParam As ParamInfo = Nothing
-    Private enumShared As TriState = TriState.[True]
+    Private sharedState As TriState = TriState.[True]
 
     Private ptStartPoint As EditPoint = Nothing
     Private ptEndPoint As EditPoint = Nothing
@@ -187,10 +187,10 @@ Friend Class VariableElement
     Protected Friend Overrides ReadOnly Property IsShared() As Boolean
         Get
             Try
-                If Me.enumShared = TriState.[True] Then
-                    Me.enumShared = CType(CInt(Me.Variable.IsShared), TriState)
+                If Me.sharedState = TriState.[True] Then
+                    Me.sharedState = CType(CInt(Me.Variable.IsShared), TriState)
                 End If
-                Return (CInt(Me.enumShared) <> 0)
+                Return (CInt(Me.sharedState) <> 0)
             Catch
             End Try
 

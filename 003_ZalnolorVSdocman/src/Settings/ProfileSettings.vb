@@ -415,24 +415,24 @@ Namespace Settings
             Dim rect As New Rectangle(left, top, form.Width, form.Height)
             ' This becomes True if any single screen overlaps the form by at least 20 x 20 pixels.
             ' The form does not have to fit on one screen.
-            Dim setLeft As Boolean = False
+            Dim isOnScreen As Boolean = False
             For Each currentScreen As Screen In Screen.AllScreens
                 Dim result As Rectangle = Rectangle.Intersect(rect, currentScreen.Bounds)
                 ' Intersect returns an empty rectangle when there is no overlap. Example: an 800 x
                 ' 600 form at left -790 on a screen starting at 0 overlaps only 10 pixels wide and
                 ' is not moved.
                 If result.Width > 19 And result.Height > 19 Then
-                    setLeft = True
+                    isOnScreen = True
                 End If
             Next
 
-            If setLeft Then
+            If isOnScreen Then
                 form.Left = left
                 form.Top = top
             End If
 
             ' When False, the form keeps its previous position.
-            Return setLeft
+            Return isOnScreen
         End Function
 
         ''' <summary>

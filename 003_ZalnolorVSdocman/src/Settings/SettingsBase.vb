@@ -35,8 +35,8 @@ Friend MustInherit Class SettingsBase
             Dim flag As Boolean = Not HelpSettings.ForceRebuild
             If flag Then
                 If showWarning Then
-                    Dim cdt As New Gui.SettingsWarning(dte, settingsFile)
-                    cdt.ShowDialog()
+                    Dim warningDialog As New Gui.SettingsWarning(dte, settingsFile)
+                    warningDialog.ShowDialog()
                 End If
             End If
         Catch

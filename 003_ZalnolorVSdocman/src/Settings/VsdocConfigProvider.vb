@@ -27,7 +27,7 @@ Namespace Settings
         Private xmlDoc As New XmlDocument() With {.XmlResolver = Nothing}
         Private m_config As String
 
-        Private m_cachedProfiles As New ProfileProperties()
+        Private m_cachedProfile As New ProfileProperties()
         Private m_dte As DTE
         Private m_showedWarning As Boolean = False
 
@@ -77,13 +77,13 @@ Namespace Settings
                 ' Only one profile is cached at a time, and an empty ProfileName means nothing is
                 ' loaded yet. Asking for another profile rereads it from xmlDoc, so alternating
                 ' between two profiles rereads each time. Names are compared case-sensitively.
-                If String.IsNullOrEmpty(m_cachedProfiles.ProfileName) OrElse (Not m_cachedProfiles.ProfileName.Equals(profileName)) Then
+                If String.IsNullOrEmpty(m_cachedProfile.ProfileName) OrElse (Not m_cachedProfile.ProfileName.Equals(profileName)) Then
 
-                    m_cachedProfiles = getStoredProfile(profileName)
-                    m_cachedProfiles.ProfileName = profileName
+                    m_cachedProfile = getStoredProfile(profileName)
+                    m_cachedProfile.ProfileName = profileName
                 End If
 
-                Return m_cachedProfiles
+                Return m_cachedProfile
             End Get
         End Property
 
