@@ -1567,20 +1567,20 @@ Friend MustInherit Class CodeMember2
         If Me.Repository.IsEnabled Then
             Return New LineList
         End If
-        Dim lines2 As LineList
-        Dim lines1 As LineList = Me.GenerateXmlComment
-        lines2 = New LineList
-        If (lines1 Is Nothing) = False Then
+        Dim result As LineList
+        Dim generated As LineList = Me.GenerateXmlComment
+        result = New LineList
+        If (generated Is Nothing) = False Then
             If keepCursorMarker Then
-                lines2 = lines1
+                result = generated
             Else
-                Dim num2 As Integer
-                For num2 = 1 To lines1.Count
-                    lines2.Add(lines1(num2).Replace(CommentSettings2.CursorPlaceholder, String.Empty))
+                Dim i As Integer
+                For i = 1 To generated.Count
+                    result.Add(generated(i).Replace(CommentSettings2.CursorPlaceholder, String.Empty))
                 Next
             End If
         End If
-        Return lines2
+        Return result
     End Function
 
     '''<summary>

@@ -188,13 +188,13 @@ Friend Class CommentEditorHost
         ' Nothing, no editor is set up.
         Dim param As Object = Nothing
         Dim toolWindowGuid As New Guid(Constants.GUID_EDITOR_TOOL_WINDOW_PERSISTANCE_STRING)
-        Dim commentsFound As CodeMember2
+        Dim member As CodeMember2
 
         'Show the existing non-modal window and load another comments
         If comEditorWnd IsNot Nothing And editor IsNot Nothing Then
             editor.DteParentWindow = comEditorWnd
-            commentsFound = CommentEditorSetup(editor, projectProfile)
-            If commentsFound IsNot Nothing Then
+            member = CommentEditorSetup(editor, projectProfile)
+            If member IsNot Nothing Then
                 ' The window is made visible only when a member was found at the caret.
                 comEditorWnd.Visible = True
             End If
@@ -204,8 +204,8 @@ Friend Class CommentEditorHost
             If param IsNot Nothing Then
                 editor = CType(param, Zalnolor.CommentEditor.CommentEditorCtl)
                 editor.DteParentWindow = comEditorWnd
-                commentsFound = CommentEditorSetup(editor, projectProfile)
-                If commentsFound IsNot Nothing Then
+                member = CommentEditorSetup(editor, projectProfile)
+                If member IsNot Nothing Then
                     comEditorWnd.Visible = True
                 End If
 
