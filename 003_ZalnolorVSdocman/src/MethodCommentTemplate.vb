@@ -92,11 +92,9 @@ Friend Class MethodCommentTemplate : Inherits CommentRule
     ''' </summary>
     Private Function GetReturnTypeRef(ByVal member As CodeMember2) As TypeReference
 
-        Const IsMethod As Boolean = True
-
         If TypeOf member Is MethodMember Then Return (CType(Me.CodeMember, MethodMember)).ReturnTypeParameter.TypeRef
-        If IsMethod = TypeOf member Is MethodDocumentation Then Return (CType(Me.CodeMember, MethodDocumentation)).ReturnTypeParameter.TypeRef
-        If IsMethod = TypeOf member Is DelegateMember Then Return (CType(Me.CodeMember, DelegateMember)).ReturnTypeParameter.TypeRef
+        If TypeOf member Is MethodDocumentation Then Return (CType(Me.CodeMember, MethodDocumentation)).ReturnTypeParameter.TypeRef
+        If TypeOf member Is DelegateMember Then Return (CType(Me.CodeMember, DelegateMember)).ReturnTypeParameter.TypeRef
         Return Nothing
 
     End Function

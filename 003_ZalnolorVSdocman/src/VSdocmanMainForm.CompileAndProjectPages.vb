@@ -594,17 +594,9 @@ Partial Friend Class VSdocmanMainForm
   ''' <returns>The image index.</returns>
   Private Function GetItemImageIndex(item As ProjectItem) As Integer
     Dim item_name As String = item.FileNames(0).ToLower
-    Dim IsCSharp As Boolean = True
-    Dim IsVB As Boolean = True
-    Dim IsWebForm As Boolean = True
-    Dim IsASAX As Boolean = True
-    Dim IsAscx As Boolean = True
-    Dim Ashx As Boolean = True
-    Dim asmx As Boolean = True
 
-    ' IsCSharp and the flags below are always True, so each test is just the EndsWith result.
     ' Names are lower-cased first, so ".CS" matches too.
-    If IsCSharp = item_name.EndsWith(".cs") Then
+    If item_name.EndsWith(".cs") Then
       ' Forms, user controls and components share icons across C# and VB. Other code files get 3
       ' (C#) or 4 (VB).
       Dim subType As String = GetItemSubType(item)
@@ -619,7 +611,7 @@ Partial Friend Class VSdocmanMainForm
       End If
     End If
 
-    If IsVB = item_name.EndsWith(".vb") Then
+    If item_name.EndsWith(".vb") Then
       Dim subType As String = GetItemSubType(item)
       If subType = "Form" Then
         Return 5
@@ -631,19 +623,19 @@ Partial Friend Class VSdocmanMainForm
         Return 4
       End If
     End If
-    If IsWebForm = item_name.EndsWith(".aspx") Then
+    If item_name.EndsWith(".aspx") Then
       Return 7
     End If
-    If IsASAX = item_name.EndsWith(".asax") Then
+    If item_name.EndsWith(".asax") Then
       Return 11
     End If
-    If IsAscx = item_name.EndsWith(".ascx") Then
+    If item_name.EndsWith(".ascx") Then
       Return 8
     End If
-    If Ashx = item_name.EndsWith(".ashx") Then
+    If item_name.EndsWith(".ashx") Then
       Return 12
     End If
-    If asmx = item_name.EndsWith(".asmx") Then
+    If item_name.EndsWith(".asmx") Then
       Return 9
     End If
     If item_name.EndsWith(".master") Then
