@@ -903,89 +903,89 @@ Friend Class XmlCommentReader
     End Function
 
     Public Function GetSettingsLists() As System.Collections.Generic.List(Of EntryCollection) Implements IProjectDocumentation.GetSettingsLists
-        Dim documentationParam As String = String.Empty
-        Dim conditionsParam As String = String.Empty
-        Dim returnedParam As String = String.Empty
-        Dim ReadDocumHelper_Documentation As New EntryCollection
-        Dim ReadDocumHelper_Conditions As New EntryCollection
-        Dim ReadDocumHelper_Returned As New EntryCollection
-        Dim ReadDocumHelper4Classes As New System.Collections.Generic.List(Of EntryCollection)
-        ReadDocumHelper4Classes.Add(ReadDocumHelper_Documentation)
-        ReadDocumHelper4Classes.Add(ReadDocumHelper_Conditions)
-        ReadDocumHelper4Classes.Add(ReadDocumHelper_Returned)
+        Dim firstParamName As String = String.Empty
+        Dim secondParamName As String = String.Empty
+        Dim thirdParamName As String = String.Empty
+        Dim firstGroup As New EntryCollection
+        Dim secondGroup As New EntryCollection
+        Dim thirdGroup As New EntryCollection
+        Dim settingsLists As New System.Collections.Generic.List(Of EntryCollection)
+        settingsLists.Add(firstGroup)
+        settingsLists.Add(secondGroup)
+        settingsLists.Add(thirdGroup)
 
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
             Dim reader As New XmlTextReader(sr)
             reader.WhitespaceHandling = WhitespaceHandling.All
             reader.Read()
-            Dim tm As DocReference
+            Dim setting As DocReference
             While Not reader.EOF
 
                 ' <set param="" const="" value="">
                 If FindElement(reader, "set") Then
 
-                    tm = New DocReference(Repository)
-                    Dim str1 As String = String.Empty
+                    setting = New DocReference(Repository)
+                    Dim paramName As String = String.Empty
                     Dim constText As String = String.Empty
                     Dim valueText As String = String.Empty
-                    str1 = String.Empty
-                    str1 = ReadAttribute(reader, "param")
+                    paramName = String.Empty
+                    paramName = ReadAttribute(reader, "param")
 
                     constText = ReadAttribute(reader, "const")
 
                     valueText = ReadAttribute(reader, "value")
 
-                    Dim str As String
-                    str = ReadCurrentElementText(reader)
-                    If Not str.Length = 0 Then tm.Label = str
+                    Dim label As String
+                    label = ReadCurrentElementText(reader)
+                    If Not label.Length = 0 Then setting.Label = label
 
-                    If Not constText.Length = 0 Then tm.ConstantName = constText
+                    If Not constText.Length = 0 Then setting.ConstantName = constText
 
-                    If Not valueText.Length = 0 Then tm.ConstantValue = valueText
+                    If Not valueText.Length = 0 Then setting.ConstantValue = valueText
 
-                    If str1.Length = 0 Then Continue While
+                    If paramName.Length = 0 Then Continue While
 
-                    tm.ParameterName = str1
-                    tm.CrefName = tm.ParameterName
+                    setting.ParameterName = paramName
+                    setting.CrefName = setting.ParameterName
 
-                    If Not documentationParam.Equals(str1) Then
+                    If Not firstParamName.Equals(paramName) Then
 
-                        If Not conditionsParam.Equals(str1) Then
+                        If Not secondParamName.Equals(paramName) Then
 
-                            If Not returnedParam.Equals(str1) Then
+                            If Not thirdParamName.Equals(paramName) Then
 
-                                If documentationParam.Length = 0 Then
-                                    documentationParam = str1
-                                    ReadDocumHelper_Documentation.Add(tm)
-                                ElseIf conditionsParam.Length = 0 Then
+                                If firstParamName.Length = 0 Then
+                                    firstParamName = paramName
+                                    firstGroup.Add(setting)
+                                ElseIf secondParamName.Length = 0 Then
 
-                                    conditionsParam = str1
-                                    ReadDocumHelper_Conditions.Add(tm)
+                                    secondParamName = paramName
+                                    secondGroup.Add(setting)
 
-                                ElseIf returnedParam.Length = 0 Then
+                                ElseIf thirdParamName.Length = 0 Then
 
-                                    returnedParam = str1
-                                    ReadDocumHelper_Returned.Add(tm)
+                                    thirdParamName = paramName
+                                    thirdGroup.Add(setting)
 
                                 End If
 
                             Else
-                                ReadDocumHelper_Returned.Add(tm)
+                                thirdGroup.Add(setting)
 
                             End If
 
                         Else
-                            ReadDocumHelper_Conditions.Add(tm)
+                            secondGroup.Add(setting)
 
                         End If
 
                     Else
-                        ReadDocumHelper_Documentation.Add(tm)
+                        firstGroup.Add(setting)
                     End If
 
                 Else
-                    Return ReadDocumHelper4Classes
+                    Return settingsLists
 
                 End If
 
@@ -994,7 +994,7 @@ Friend Class XmlCommentReader
         Catch
         End Try
 
-        Return ReadDocumHelper4Classes
+        Return settingsLists
 
     End Function
 
