@@ -102,6 +102,7 @@ Friend Class ButtonFaceHelper
                 CType(button, Microsoft.VisualStudio.CommandBars._CommandBarButton).Mask = _
                     CType(Support.ImageToIPictureDisp(mask), stdole.StdPicture)
             Catch : End Try
+            res2.Dispose()
 
         Catch : Finally
             Try
@@ -160,7 +161,9 @@ Friend Class ButtonFaceHelper
 
             'Restore original data to system clipboard and clear backup clipboard formats
             RestoreClipboard()
-        Catch : End Try
+        Catch : Finally
+            RestoreClipboard()
+        End Try
     End Sub
 
     ''' <summary>
@@ -177,7 +180,7 @@ Friend Class ButtonFaceHelper
             ' Fallback names, kept if no matching stream format is found on the clipboard.
             bitmapFace = "Toolbar Button Face"
             bitmapMask = "Toolbar Button Mask"
-            ' This backup is restored at 405, before PasteButtonImage takes its own backup.
+            ' This backup is restored below, also on failure, before PasteButtonImage takes its own backup.
             ' storedData holds only one backup, so the two must not overlap.
             BackupClipboard()
 
@@ -222,7 +225,9 @@ Friend Class ButtonFaceHelper
                         Catch : End Try
                 End Select
             Next
-        Catch : End Try
+        Catch
+            RestoreClipboard()
+        End Try
     End Sub
 
     ''' <summary>
@@ -327,13 +332,16 @@ Friend Class ButtonFaceHelper
             mask = CType(res.GetObject(maskResourceName), Drawing.Bitmap)
 
             Dim res2 As Drawing.Bitmap = ConvertToTransparent(bitmap, mask)
+            Dim hBmp As IntPtr = res2.GetHbitmap()
 
             Try
                 ' SetTabPicture takes an Object. If the IntPtr handle is rejected, the same handle
                 ' is passed as an Int32.
-                window.SetTabPicture(res2.GetHbitmap())
+                window.SetTabPicture(hBmp)
             Catch
-                window.SetTabPicture(res2.GetHbitmap.ToInt32)
+                window.SetTabPicture(hBmp.ToInt32)
+            Finally
+                res2.Dispose()
             End Try
 
         Catch : Finally
