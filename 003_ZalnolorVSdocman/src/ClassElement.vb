@@ -291,7 +291,8 @@ Friend Class ClassElement
 
                   mySuperClass = Str.Substring("Inherits ".Length).Trim
 
-                  idx = mySuperClass.LastIndexOf("."c, idx)
+                  idx = mySuperClass.IndexOf("("c)
+                  If idx >= 0 Then idx = mySuperClass.LastIndexOf("."c, idx) Else idx = mySuperClass.LastIndexOf("."c)
 
                   If idx >= 0 Then
                     mySuperClass = mySuperClass.Substring(idx + 1)

@@ -133,9 +133,25 @@ Public Class CompileTests
             "            Return 1" & vbCrLf &
             "        End Function" & vbCrLf &
             "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf,
+            "Imports I = System.IO" & vbCrLf &
+            "Namespace Shapes" & vbCrLf &
+            "    ''' <summary>A list of numbers.</summary>" & vbCrLf &
+            "    Public Class IntList" & vbCrLf &
+            "        Inherits List(Of Integer)" & vbCrLf &
+            "        Implements IDisposable" & vbCrLf &
+            "        ''' <summary>Frees it.</summary>" & vbCrLf &
+            "        Public Sub Dispose() Implements IDisposable.Dispose" & vbCrLf &
+            "        End Sub" & vbCrLf &
+            "    End Class" & vbCrLf &
             "End Namespace" & vbCrLf)
         Try
             Dim pages = Compile(dte, "VbLib", Sub(p) Return)
+            ' A generic base written without its namespace, and an alias that is only the first
+            ' letter of an implemented interface.
+            Assert.Contains("Inherited from List<T>", pages("IntList Class"))
+            Assert.Contains("Implements IDisposable", pages("IntList Class"))
+            Assert.Contains("IDisposable.Dispose", pages("IntList.Dispose Method"))
             Dim interfaceSummary As String = Regex.Match(pages("IShape.Area Method"), "<h1>.*?</h1>\s*<p>(.*?)</p>").Groups(1).Value
             Assert.NotEmpty(interfaceSummary)
             Assert.Contains("<p>" & interfaceSummary & "</p>", pages("Square.Area Method"))
