@@ -84,8 +84,12 @@ Friend Class CodeElementHelper
             If Not (lineContent.StartsWith(commentPrefix)) Then
                 Exit While
             End If
+            Dim previousLine As Integer = searchPoint.Line
             searchPoint.LineDown(1)
             isVbComment = True
+            If searchPoint.Line = previousLine Then
+                searchPoint.EndOfDocument()
+            End If
         End While
         If isVbComment Then
             ' A comment block that runs to the end of the document has no member after it, so
