@@ -325,19 +325,23 @@ Friend Class CodeTypeRefInfo
             baseName = GetSimpleName(baseName)
             sb.Append(baseName)
             sb.Append("<")
-            ' argsText keeps the trailing '>' and is split at every comma, nested ones
-            ' included; no '>' is appended here, so any closing bracket reaches the output
-            ' only through the last argument.
-            Dim argsText As String = typeName.Substring(ltPos + 1, typeName.Length - (ltPos + 1))
-            Dim args As String() = argsText.Split(New Char() {","c})
+            ' argsText stops before the last '>' and is split only at top-level commas; each
+            ' argument is normalized recursively, and the text from the last '>' on is kept.
+            Dim gtPos As Integer = typeName.LastIndexOf(">"c)
+            If gtPos < ltPos Then
+                gtPos = typeName.Length
+            End If
+            Dim argsText As String = typeName.Substring(ltPos + 1, gtPos - (ltPos + 1))
+            Dim args As String() = SplitTypeArgumentList(argsText)
             Dim first As Boolean = True
             For Each arg As String In args
                 If Not first Then
                     sb.Append(", ")
                 End If
                 first = False
-                sb.Append(GetSimpleName(arg.Trim()))
+                sb.Append(NormalizeGenericName(arg.Trim()))
             Next
+            sb.Append(typeName.Substring(gtPos))
             Return sb.ToString()
         End If
         Return GetSimpleName(typeName)

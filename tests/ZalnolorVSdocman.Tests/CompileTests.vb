@@ -200,6 +200,28 @@ Public Class CompileTests
     End Sub
 
     <Fact>
+    Public Sub IncludedParagraphsKeepTheirOrderAndNestedGenericReferencesTheirNames()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "Namespace Shapes" & vbCrLf &
+            "    ''' <summary>A holder of <see cref=""System.Collections.Generic.Dictionary{System.String, System.Collections.Generic.List{System.Int32}}""/>" & vbCrLf &
+            "    ''' filled by <see cref=""Holder.Fill(List{Double})""/>.</summary>" & vbCrLf &
+            "    ''' <remarks><include file=""Notes.xml"" path=""doc/p/*""/></remarks>" & vbCrLf &
+            "    Public Class Holder" & vbCrLf &
+            "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf)
+        Try
+            IO.File.WriteAllText(Path.Combine(Path.GetDirectoryName(FindProject(dte, "VbLib").FullName), "Notes.xml"),
+                "<doc><p><para>One</para><para>Two</para></p></doc>")
+            Dim holder As String = Compile(dte, "VbLib", Sub(p) Return)("Holder Class")
+            Assert.Contains("Dictionary<String, List<Int32>>", holder)
+            Assert.Contains("Fill(List<Double>)", holder)
+            Assert.Matches("One</p>\s*<p>Two", holder)
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FormsOtherSyntaxesUserTagsTypeParametersAndPlatformsShowOnThePages()
         Dim dte As EnvDTE.DTE = OpenSample(
             "Namespace Model" & vbCrLf &
