@@ -29,12 +29,12 @@ Friend Class CommentCondition
         Set(value As String)
             _pattern = value
             ' create regexp pattern
-            value = "\A" & value & "\Z"
+            value = "\A(?:" & value & ")\Z"
             ' \A and \Z make the whole input match. \Z also allows one trailing newline, so
             ' "Foo" matches "Foo" and "Foo" plus a newline, but not "FooBar". Multiline
             ' affects only ^ and $. _pattern is stored before the Regex is built, so an
             ' invalid pattern throws ArgumentException while Pattern already returns the new
-            ' text and _regex keeps the old one. Nothing is concatenated as "", giving "\A\Z".
+            ' text and _regex keeps the old one. Nothing is concatenated as "", giving "\A(?:)\Z".
             _regex = New System.Text.RegularExpressions.Regex(value, System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.Compiled)
         End Set
     End Property

@@ -373,10 +373,10 @@ Friend Class RegexCondition
 		Set(ByVal Value As String)
 			FPattern = Value
 			' The pattern is anchored so it must match the whole input, not a substring.
-			' Example: "Foo.*" becomes "\AFoo.*\Z", which matches "FooBar" but not "MyFooBar".
+			' Example: "Foo.*" becomes "\A(?:Foo.*)\Z", which matches "FooBar" but not "MyFooBar".
 			' \Z still allows one trailing newline, and Multiline only changes ^ and $ written
-			' inside the pattern. A Nothing pattern concatenates as empty, giving "\A\Z".
-			Value = "\A" & Value & "\Z"
+			' inside the pattern. A Nothing pattern concatenates as empty, giving "\A(?:)\Z".
+			Value = "\A(?:" & Value & ")\Z"
 			' A new compiled regex is built on every assignment, including every clone and
 			' every load. An invalid pattern therefore throws here, not at match time.
 			FRegex = New System.Text.RegularExpressions.Regex(Value, System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.Compiled)

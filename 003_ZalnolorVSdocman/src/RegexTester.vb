@@ -123,7 +123,7 @@ Friend Class RegexTester
            regexText.Equals(".*") = False Then
 
             ' it is more than ".*" so we have to test it
-            regexText = "\A" & regexText & "\Z"
+            regexText = "\A(?:" & regexText & ")\Z"
             Dim compiledRegex As Regex
             ' Only construction is wrapped here, so a malformed pattern becomes
             ' RegexCompileException, while errors from matching pass through unchanged.

@@ -104,8 +104,8 @@ Partial Friend Class Topic2
         Set(ByVal value As String)
             m_namespaces = value
             ' Anchoring makes the pattern match the whole path. For example, "Foo\..*" matches
-            ' "Foo.Bar" but not "X.Foo.Bar". An empty value becomes "\A\Z".
-            value = "\A" & value & "\Z"
+            ' "Foo.Bar" but not "X.Foo.Bar". An empty value becomes "\A(?:)\Z".
+            value = "\A(?:" & value & ")\Z"
             ' Every assignment builds and compiles a new regex, so set this rarely.
             m_namespaceRegex = New Regex(value, RegexOptions.Compiled)
         End Set

@@ -264,8 +264,13 @@ Public Class EditingTests
                 Dim rule As New MethodCommentTemplate()
                 rule.CommentTemplate = "<summary>Measures $CURSOR$</summary>"
                 rule.NameCondition.Pattern = ".*\.Distance"
+                ' An alternation must match the whole name too, so Area is not taken for Are.
+                Dim alternation As New MethodCommentTemplate()
+                alternation.CommentTemplate = "<summary>Partial $CURSOR$</summary>"
+                alternation.NameCondition.Pattern = ".*\.Are|.*\.Volume"
                 Dim rules As CommentRuleList = p.methodAutoCommentSettings.Rules
                 p.methodAutoCommentSettings.Rules = New CommentRuleList()
+                p.methodAutoCommentSettings.Rules.Add(alternation)
                 p.methodAutoCommentSettings.Rules.Add(rule)
                 For Each other As CommentRule In rules
                     p.methodAutoCommentSettings.Rules.Add(other)
