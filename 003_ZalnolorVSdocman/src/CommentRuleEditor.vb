@@ -152,6 +152,7 @@ Friend Class CommentRuleEditor
                 ' Setting Text raises TextChanged, which stores the pattern in the working rule.
                 TextBoxNameCond.Text = dlg.AppliedRegex
             End If
+            dlg.Dispose()
         Catch
         End Try
     End Sub
@@ -164,6 +165,7 @@ Friend Class CommentRuleEditor
             If Not dlg.Cancelled Then
                 TextBoxTypeCond.Text = dlg.AppliedRegex
             End If
+            dlg.Dispose()
         Catch
         End Try
     End Sub

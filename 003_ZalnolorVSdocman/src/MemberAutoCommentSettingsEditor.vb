@@ -269,6 +269,7 @@ Friend Class MemberAutoCommentSettingsEditor
                 PutListValues(RulesListBox, RulesListBox.SelectedItem)
                 RulesListBox.Focus()
                 cancelled = r.Cancelled
+                r.Dispose()
             End If
         Catch
         End Try

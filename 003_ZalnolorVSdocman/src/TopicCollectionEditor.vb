@@ -653,6 +653,7 @@ Friend Class TopicCollectionEditor
             If Not regexTester.Cancelled Then
                 Me.TextBoxNamespacePattern.Text = regexTester.AppliedRegex
             End If
+            regexTester.Dispose()
         Catch
         End Try
     End Sub
