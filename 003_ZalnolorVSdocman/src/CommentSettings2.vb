@@ -63,6 +63,7 @@ Friend Class CommentSettings2
     Public Function GetComment(ByVal codeMember As CodeMember2) As LineList
 
         'Nacteni komentaru
+        m_inheritedComment = New CommentInfo()
         Try
             ' LoadInheritedComment sets IsEnabled only while it runs, so a call made during
             ' that load goes straight to the rules. Any error here also falls through to the
@@ -127,14 +128,20 @@ Friend Class CommentSettings2
             End If
             'Toto je metoda zdedit komentar
             codeMember.Repository.IsEnabled = True
-            result = codeMember.GetInheritedComment()
-            codeMember.Repository.Release()
-            If Not result.IsEmpty AndAlso result.IsInherited Then
-                ' Only non-empty comments that were actually inherited are reordered and
-                ' wrapped.
-                result.XmlComment = Me.WordWrapComments(result.XmlComment, codeMember.FileNames, codeMember.Repository.Preferences)
-            End If
-            codeMember.Repository.IsEnabled = False
+            Try
+                Try
+                    result = codeMember.GetInheritedComment()
+                Finally
+                    codeMember.Repository.Release()
+                End Try
+                If Not result.IsEmpty AndAlso result.IsInherited Then
+                    ' Only non-empty comments that were actually inherited are reordered and
+                    ' wrapped.
+                    result.XmlComment = Me.WordWrapComments(result.XmlComment, codeMember.FileNames, codeMember.Repository.Preferences)
+                End If
+            Finally
+                codeMember.Repository.IsEnabled = False
+            End Try
         End If
 
         Return result
