@@ -701,6 +701,7 @@ Partial Friend Class CommentTagReader
                 Dim strObject As String
                 Dim intTagEndIdx As Integer = FindFirstSeparator(line)
                 If intTagEndIdx = 0 Then
+                    strObject = line
                     refDrObject.ParameterName = line
                 Else
                     strObject = Trim(Microsoft.VisualBasic.Left(line, intTagEndIdx - 1))
