@@ -120,7 +120,7 @@ Friend Class CppDeclarationBuilder
         ElseIf ((expression = "Short") OrElse (expression = "Int16")) Then
             result = "short"
         ElseIf ((expression = "Long") OrElse (expression = "Int64")) Then
-            result = "long"
+            result = "long long"
         ElseIf ((expression = "Char") OrElse (expression = "Double")) Then
             result = vbTypeName.ToLower()
         ElseIf (expression = "Boolean") Then
@@ -140,12 +140,12 @@ Friend Class CppDeclarationBuilder
     End Function
 
     ''' <summary>
-    ''' Returns True only when the name is none of the eight listed C++ keyword names. The
+    ''' Returns True only when the name is none of the listed C++ keyword names. The
     ''' comparison is case-sensitive.
     ''' </summary>
     Friend Shared Function IsPrimitiveType(ByVal typeName As String) As Boolean
         Dim expression As String = typeName
-        Return ((expression <> "int") AndAlso ((expression <> "short") AndAlso ((expression <> "long") AndAlso ((expression <> "char") AndAlso ((expression <> "double") AndAlso ((expression <> "bool") AndAlso ((expression <> "float") AndAlso (expression <> "void"))))))))
+        Return ((expression <> "int") AndAlso ((expression <> "short") AndAlso ((expression <> "long") AndAlso (expression <> "long long") AndAlso ((expression <> "char") AndAlso ((expression <> "double") AndAlso ((expression <> "bool") AndAlso ((expression <> "float") AndAlso (expression <> "void"))))))))
     End Function
 
     ''' <summary>
@@ -776,7 +776,7 @@ Friend Class CppDeclarationBuilder
             builder.Append(" abstract ")
         End If
         If methodMember.IsNotOverridable Then
-            builder.Append("sealed ")
+            builder.Append(" sealed ")
         End If
         Return builder.ToString
     End Function
@@ -1165,7 +1165,7 @@ Friend Class CppDeclarationBuilder
             If Not baseTypeName.Equals("System.Object") Then
                 builder.Append(": ")
                 builder.Append("public ")
-                builder.Append(Me.GetTypeName(classElement.BaseType).Replace(".", "::"))
+                builder.Append(Me.GetTypeName(classElement.BaseType))
                 isFirst = False
             End If
 
