@@ -44,7 +44,7 @@ Friend Class CppDeclarationWriter
                 result = "short"
 
             Case "Long", "Int64"
-                result = "long"
+                result = "__int64"
 
             Case "Char"
                 result = typeName.ToLower
@@ -81,7 +81,7 @@ Friend Class CppDeclarationWriter
     Friend Shared Function IsReferenceType(ByVal typeName As String) As Boolean
         Dim cppName As String = typeName
         If cppName = "int" Then Return False
-        If cppName = "short" OrElse cppName = "long" OrElse cppName = "char" OrElse cppName = "double" OrElse cppName = "bool" OrElse cppName = "float" OrElse cppName = "void" Then Return False
+        If cppName = "short" OrElse cppName = "long" OrElse cppName = "__int64" OrElse cppName = "char" OrElse cppName = "double" OrElse cppName = "bool" OrElse cppName = "float" OrElse cppName = "void" Then Return False
         Return True
     End Function
 
@@ -239,7 +239,7 @@ Friend Class CppDeclarationWriter
                 result = Me.GetVariableSyntax()
 
             Case TypeOf Me._codeMember Is EnumDocElement
-                Return String.Empty
+                result = String.Empty
 
             Case TypeOf Me._codeMember Is StructureDocElement
                 result = Me.GetStructureSyntax()
@@ -809,8 +809,7 @@ Friend Class CppDeclarationWriter
             If Not base.Equals("System.Object") Then
                 builder.Append(" : ")
                 builder.Append("public ")
-                ' The converted text has dots replaced by "::" as well.
-                builder.Append(Me.GetTypeString(memberToRender.BaseType).Replace(".", "::"))
+                builder.Append(Me.GetTypeString(memberToRender.BaseType))
                 isFirst = False
             End If
 

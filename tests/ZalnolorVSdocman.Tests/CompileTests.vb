@@ -236,6 +236,9 @@ Public Class CompileTests
             "        ''' <user1>Checked by QA.</user1>" & vbCrLf &
             "        Public Sub AddLine(Of T)(ByVal price As Decimal)" & vbCrLf &
             "        End Sub" & vbCrLf &
+            "        ''' <summary>Counts the lines.</summary>" & vbCrLf &
+            "        Public Function Count() As Long" & vbCrLf &
+            "        End Function" & vbCrLf &
             "    End Class" & vbCrLf &
             "End Namespace" & vbCrLf)
         Try
@@ -247,6 +250,7 @@ Public Class CompileTests
             Dim addLine As String = pages.First(Function(page) page.Key.StartsWith("Order.AddLine")).Value
             Assert.Contains("<h3>C++</h3>", addLine)
             Assert.Contains("<h3>JScript</h3>", addLine)
+            Assert.Contains("public: __int64 Count()", pages("Order.Count Method"))
             Assert.Contains("<h2>User Field 1</h2>" & vbCrLf & "<p>Checked by QA.</p>", addLine)
             Assert.DoesNotContain("User Field 2", addLine)
             Assert.Matches("<h2>Type Parameters</h2>\s*<dl>\s*<dt><i>T</i></dt><dd>The line's kind.</dd>", addLine)
