@@ -360,7 +360,7 @@ Friend Class DeclarationWriter
                 codeSyntax = Me.RenderVariable()
 
             Case TypeOf Me._codeMember Is EnumDocElement
-                Return String.Empty
+                codeSyntax = String.Empty
 
             Case TypeOf Me._codeMember Is StructureDocElement
                 codeSyntax = Me.RenderStructure()
