@@ -15,6 +15,7 @@ Friend Class DesCrypto
 
         Dim sourceStream As New FileStream(sourceFile, FileMode.Open, FileAccess.Read)
         Dim targetStream As New FileStream(targetFile, FileMode.Create, FileAccess.Write)
+        Try
         Dim des As New DESCryptoServiceProvider
         ' The same bytes serve as both key and IV. DES needs eight bytes, so the password must be
         ' 16 hex digits.
@@ -27,6 +28,10 @@ Friend Class DesCrypto
         sourceStream.Close()
         cryptoStream.Write(data, 0, data.Length)
         cryptoStream.Close()
+        Finally
+            sourceStream.Close()
+            targetStream.Close()
+        End Try
 
     End Sub
 
