@@ -89,7 +89,7 @@ Friend Class DocReference
 
    Friend Property Label() As String
       Get
-         Dim oldQuiet As Boolean
+         Dim oldQuiet As Boolean = HelpSettings.AutoRefresh
          Dim result As String = Nothing
          Try
             ' The label is computed only while it is empty. A resolution that yields an empty name
@@ -106,6 +106,7 @@ Friend Class DocReference
             End If
             result = _label
          Catch
+            HelpSettings.AutoRefresh = oldQuiet
          End Try
          Return result
       End Get
@@ -823,9 +824,14 @@ Friend Class DocReference
 
       Private Sub SolveAccessibility(ByVal propertyInfo As System.Reflection.PropertyInfo)
          ' The getter decides the access level. The setter is used only when no getter is found.
+         ' Public accessors are tried first, then non-public ones.
          Dim methodInfo As System.Reflection.MethodInfo = propertyInfo.GetGetMethod
          If methodInfo Is Nothing Then
             methodInfo = propertyInfo.GetSetMethod()
+         End If
+         If methodInfo Is Nothing Then
+            methodInfo = propertyInfo.GetGetMethod(True)
+            If methodInfo Is Nothing Then methodInfo = propertyInfo.GetSetMethod(True)
          End If
          SolveAccessibility(methodInfo)
       End Sub
