@@ -40,19 +40,19 @@ Friend Class DocumentIncluder
                     Dim list As List(Of String) = LoadIncludeFragments(sourceFile, file, path)
                     If list IsNot Nothing Then
                         Dim s As String
-                        ' Each fragment goes directly after the include node, so fragments end up
-                        ' in reverse of the list order.
+                        ' Each fragment goes directly before the include node, so fragments keep
+                        ' the list order.
                         For Each s In list
                             Dim newNode As XmlDocumentFragment = documentXml.CreateDocumentFragment
                             newNode.InnerXml = s
-                            node.ParentNode.InsertAfter(newNode, node)
+                            node.ParentNode.InsertBefore(newNode, node)
                         Next
                     End If
                 Catch
                 End Try
             Next
             ' Removal waits until all insertions are done, because each include node is the anchor
-            ' for InsertAfter.
+            ' for InsertBefore.
             For Each node In nodes
                 node.ParentNode.RemoveChild(node)
             Next
