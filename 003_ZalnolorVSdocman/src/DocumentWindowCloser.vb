@@ -111,6 +111,10 @@ Friend Class DocumentWindowCloser
             found = True
             Exit Do
           End If
+          If pIVsPersistDocData <> IntPtr.Zero Then
+            Marshal.Release(pIVsPersistDocData)
+            pIVsPersistDocData = IntPtr.Zero
+          End If
         Loop
 
         If found Then
@@ -118,12 +122,12 @@ Friend Class DocumentWindowCloser
           Dim ivsSolution As IVsSolution = DirectCast(sp, IVsSolution)
           Dim dwSaveOptions As UInteger = 30UI
           Dim closeResult As Integer = ivsSolution.CloseSolutionElement(dwSaveOptions, pIVsHierarchy, rgelt(0))
-          ErrorHandler.ThrowOnFailure(closeResult)
           ' The document data pointer returned by GetDocumentInfo holds a reference, which is
           ' released here.
           If pIVsPersistDocData <> IntPtr.Zero Then
             Marshal.Release(pIVsPersistDocData)
           End If
+          ErrorHandler.ThrowOnFailure(closeResult)
         End If
       End If
     Catch
