@@ -19,6 +19,12 @@ Public Class DteProjectHelper
     Private Shared IsWebApplicationDic As New Dictionary(Of String, Boolean)
 
     ''' <summary>
+    ''' True while GetFileCodeModel searches the solution projects for a CPS item, so that nested
+    ''' lookups do not start the same search again.
+    ''' </summary>
+    Private Shared searchingCpsItems As Boolean = False
+
+    ''' <summary>
     ''' Returns true if the project's kind is the relative-files (web site) project kind
     ''' </summary>
     Friend Shared Function IsSolutionFolder(ByVal project As EnvDTE.Project) As Boolean
@@ -447,15 +453,18 @@ Public Class DteProjectHelper
             ' For CPS-kind projects the item's own FileCodeModel was Nothing. The same file is
             ' then searched for in all solution projects, and the first code model found is
             ' returned.
-            If kind.Contains(VSProjectKindCPS) Then
-
-                For Each item As EnvDTE.ProjectItem In GetProjectItems(projectItem)
-                    Dim codeModel As EnvDTE.FileCodeModel = item.FileCodeModel
-                    If Not codeModel Is Nothing Then
-                        Return codeModel
-                    End If
-                Next
-
+            If kind.Contains(VSProjectKindCPS) AndAlso Not searchingCpsItems Then
+                searchingCpsItems = True
+                Try
+                    For Each item As EnvDTE.ProjectItem In GetProjectItems(projectItem)
+                        Dim codeModel As EnvDTE.FileCodeModel = item.FileCodeModel
+                        If Not codeModel Is Nothing Then
+                            Return codeModel
+                        End If
+                    Next
+                Finally
+                    searchingCpsItems = False
+                End Try
             End If
         End If
         Return Nothing
@@ -463,7 +472,7 @@ Public Class DteProjectHelper
 
     ''' <summary>
     ''' Walks every valid project fully with GetAllProjectItems, keeping items that match by name,
-    ''' kind and document path. It stops right after the first match that has a code model.
+    ''' kind and file path. It stops right after the first match that has a code model.
     ''' </summary>
     Private Shared Function GetProjectItems(ByVal projectItem As EnvDTE.ProjectItem) As IEnumerable(Of EnvDTE.ProjectItem)
 
@@ -484,7 +493,7 @@ Public Class DteProjectHelper
                 If projItem.Name <> projectItem.Name Then Continue For
 
                 If projItem.Kind <> projectItem.Kind Then Continue For
-                If projItem.Document.FullName <> projectItem.Document.FullName Then Continue For
+                If projItem.FileNames(1) <> projectItem.FileNames(1) Then Continue For
 
                 rv.Add(projItem)
 
