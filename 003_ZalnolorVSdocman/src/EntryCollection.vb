@@ -32,9 +32,11 @@ Friend Class EntryCollection
             Dim result As New EntryCollection()
 
             For Each entry As DocReference In Me
-                ' A repeated or null Label makes the dictionary add throw, so the catch returns an
-                ' empty collection instead.
-                result.AddWithKey(entry.Duplicate(), entry.Label)
+                ' An entry with a repeated or null Label is kept, but only in the list, without a key.
+                Dim copy As DocReference = entry.Duplicate()
+                If entry.Label Is Nothing OrElse Not result.TryAdd(copy, entry.Label) Then
+                    result.Add(copy)
+                End If
             Next
 
             Return result
