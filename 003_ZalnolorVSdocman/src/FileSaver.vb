@@ -76,8 +76,11 @@ Friend Class FileSaver
                 Else
                     writer = New StreamWriter(fileName, False, Encoding.Default)
                 End If
-                writer.Write(container)
-                writer.Close()
+                Try
+                    writer.Write(container)
+                Finally
+                    writer.Close()
+                End Try
                 result = 0
             Catch e As Exception
                 Dim j As Integer
@@ -127,8 +130,11 @@ Friend Class FileSaver
                 Else
                     writer = New StreamWriter(fileName, True, Encoding.Default)
                 End If
-                writer.Write(container)
-                writer.Close()
+                Try
+                    writer.Write(container)
+                Finally
+                    writer.Close()
+                End Try
                 result = 0
             Catch e As Exception
                 Dim j As Integer
