@@ -182,8 +182,7 @@ Friend Class FunctionElement
       Try
         ' If building the id throws, the field stays Nothing and the next call tries again.
         If m_UniqueCrefId Is Nothing Then
-          m_UniqueCrefId = CodeTypeRefInfo.ToMetadataName2(FullName, False)
-          m_UniqueCrefId &= GetCrefParamList()
+          m_UniqueCrefId = CodeTypeRefInfo.ToMetadataName2(FullName, False) & GetCrefParamList()
         End If
       Catch ex As Exception
       End Try

@@ -467,11 +467,10 @@ Friend Class MethodMember
                         ' format, appended to the parent type's metadata name. The parameter
                         ' list follows, so a constructor of N.C taking one parameter becomes
                         ' N.C.#ctor(...).
-                        m_uniqueCrefId = TypeReference.ToMetadataName(ParentFullName, True) & ".#ctor"
+                        m_uniqueCrefId = TypeReference.ToMetadataName(ParentFullName, True) & ".#ctor" & GetCrefParamList()
                     Else
-                        m_uniqueCrefId = TypeReference.ToMetadataName(FullName, False)
+                        m_uniqueCrefId = TypeReference.ToMetadataName(FullName, False) & GetCrefParamList()
                     End If
-                    m_uniqueCrefId &= GetCrefParamList()
                 End If
             Catch
             End Try

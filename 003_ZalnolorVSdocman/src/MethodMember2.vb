@@ -97,11 +97,10 @@ Friend Class MethodMember2
                     ' Constructors are identified by the type name followed by ".#ctor" rather
                     ' than by their own name.
                     If FunctionKind = EnvDTE.vsCMFunction.vsCMFunctionConstructor Then
-                        _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(ParentFullName, True) + ".#ctor"
+                        _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(ParentFullName, True) + ".#ctor" & GetCrefParamList()
                     Else
-                        _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(FullName, False)
+                        _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(FullName, False) & GetCrefParamList()
                     End If
-                    _uniqueCrefId &= GetCrefParamList()
                 End If
             Catch
             End Try

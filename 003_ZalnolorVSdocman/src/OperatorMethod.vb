@@ -113,14 +113,15 @@ Friend Class OperatorMethod
                     ' The cref id uses the operator's metadata name, not the display name, so that
                     ' it matches documentation ids.
                     Dim fullName As String = ParentFullName + "." + OperatorNames.GetOperatorMetadataName(Kind)
-                    _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(fullName, False)
+                    Dim id As String = CodeTypeRefInfo.ToMetadataName2(fullName, False)
                     ' Parameters will follow here.
-                    _uniqueCrefId &= GetCrefParamList()
+                    id &= GetCrefParamList()
 
                     ' For cast operators usually the return type is part of the <cref> string.
                     If (Kind = OperatorKind.Explicit Or Kind = OperatorKind.Implicit) Then
-                        _uniqueCrefId &= "~" & GetTypeRefFullName(NativeFunction.Type, Me)
+                        id &= "~" & GetTypeRefFullName(NativeFunction.Type, Me)
                     End If
+                    _uniqueCrefId = id
                 End If
             Catch
             End Try

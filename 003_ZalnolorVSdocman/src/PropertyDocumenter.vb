@@ -537,8 +537,7 @@ Friend Class PropertyDocumenter
                 ' a property without parameters. On failure the field stays Nothing, and the next
                 ' call retries.
                 If _uniqueCrefId Is Nothing Then
-                    _uniqueCrefId = TypeReference.ToMetadataName(FullName, False)
-                    _uniqueCrefId += GetCrefParamList()
+                    _uniqueCrefId = TypeReference.ToMetadataName(FullName, False) + GetCrefParamList()
                 End If
             Catch
             End Try
