@@ -67,6 +67,7 @@ Friend Class Help2Viewer
                 dexplorePath = dexplorePath.Trim(""""c)
                 dexplorePath = IO.Path.GetDirectoryName(dexplorePath)
             End If
+            key.Close()
             If Not dexplorePath.EndsWith("\") Then
                 dexplorePath &= "\"
             End If
@@ -74,7 +75,7 @@ Friend Class Help2Viewer
             name = IO.Path.GetFileNameWithoutExtension(name)
             ' Shell returns as soon as the process starts, so the dialog closes without waiting
             ' for DExplore.
-            Shell("""" & dexplorePath & "DExplore.exe"" /helpcol ms-help://vbdm." & name, AppWinStyle.MinimizedFocus)
+            Shell("""" & dexplorePath & "DExplore.exe"" /helpcol ms-help://vbdm." & name, AppWinStyle.NormalFocus)
             Me.Close()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error while showing documentation")
