@@ -46,7 +46,7 @@ Friend Class InterestLinks
     End Sub
     Public Shadows Function ShowDialog() As System.Windows.Forms.DialogResult Implements Zalnolor.CommentEditor.IInterestingLinksDialog.ShowDialog
 
-        MyBase.ShowDialog()
+        Return MyBase.ShowDialog()
 
 
     End Function
@@ -75,7 +75,7 @@ Friend Class InterestLinks
 
             Next
 
-            Me.Close()
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch
 
         End Try
@@ -84,6 +84,10 @@ Friend Class InterestLinks
     Private Sub InterestLinks_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Try
+
+            ' Result is recreated on each load, so it holds only the references chosen in this
+            ' showing.
+            Result = New ListMemberItemCollection
 
             Dim inx As Integer
             List1.BeginUpdate()
@@ -108,16 +112,11 @@ Friend Class InterestLinks
 
             List1.Sorted = True
 
+        Catch
+        Finally
             List1.EndUpdate()
 
             List1.Refresh()
-
-            ' Result is recreated on each load, so it holds only the references chosen in this
-            ' showing.
-            Result = New ListMemberItemCollection
-
-        Catch
-
         End Try
     End Sub
 End Class
