@@ -22,8 +22,8 @@ Friend Class JScriptDeclarationWriter
 #Region "Private Exception"
 
     ''' <summary>
-    ''' Thrown by GetTypeLink when a referenced type is generic. GetDeclaration catches it and returns
-    ''' the generic marker in place of the partly built text.
+    ''' Thrown by GetTypeLink when a referenced type is generic. GetDeclaration and GetTitleText
+    ''' catch it and return the generic marker in place of the partly built text.
     ''' </summary>
     Private Class GenericNotSupportedException
         Inherits ApplicationException
@@ -298,7 +298,7 @@ Friend Class JScriptDeclarationWriter
                     result = GetVariableSyntax()
                 Case TypeOf member Is EnumDocElement
                     ' Enums get no JScript declaration text.
-                    Return String.Empty
+                    result = String.Empty
                 Case TypeOf member Is StructureDocElement
                     result = GetStructureSyntax()
                 Case TypeOf member Is ClassElement
@@ -323,6 +323,7 @@ Friend Class JScriptDeclarationWriter
         Dim result As String = String.Empty
         Dim previousAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
+        Try
         Select Case True
             Case TypeOf member Is OperatorMember
                 result = "$TEXT-JSCRIPT-DOESNT-SUPPORT-OVERLOADED-OPERATOR$"
@@ -337,6 +338,9 @@ Friend Class JScriptDeclarationWriter
             Case Else
                 result = String.Empty
         End Select
+        Catch ex As GenericNotSupportedException
+            result = "$TEXT-JSCRIPT-DOESNT-SUPPORT-GENERIC$"
+        End Try
         HelpSettings.AutoRefresh = previousAutoRefresh
         Return result
     End Function
