@@ -59,7 +59,7 @@ Friend Class LineList
     End Sub
 
     Public Overrides Function ToString() As String
-        Return _data.ToString()
+        Return Join(vbCrLf)
     End Function
 
     Public Function Contains(ByVal line As String) As Boolean
