@@ -111,7 +111,7 @@ Namespace Logging
                 Dim errorTask As New ErrorTask
                 errorTask.ErrorCategory = category
                 errorTask.Document = document
-                errorTask.Line = line - 1
+                If line <> Integer.MinValue Then errorTask.Line = line - 1
                 errorTask.Column = column
                 errorTask.Text = text
                 AddHandler errorTask.Navigate, AddressOf errorTask_Navigate
