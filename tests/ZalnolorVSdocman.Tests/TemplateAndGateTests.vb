@@ -75,12 +75,14 @@ Public Class TemplateAndGateTests
         logger.WriteEntry("Dead link", "A.vb", 3, 1)
         logger.Flush()
         logger.WriteEntry("Dead link", "A.vb", 3, 1)
+        logger.WriteEntry("No line", "A.vb", Integer.MinValue, Integer.MinValue)
 
         Dim lines As String() = File.ReadAllLines(logFile)
         File.Delete(logFile)
         Assert.Equal("Started", lines(0))
         Assert.Equal(New String("-"c, 60), lines(1))
         Assert.Equal(2, lines.Count(Function(l) l.Contains("Dead link")))
+        Assert.Contains("A.vb: warning VSdocman: No line", lines)
     End Sub
 
     ''' <summary>

@@ -32,8 +32,9 @@ Friend MustInherit Class LogSinkBase
                     sb.Append(","c)
                     sb.Append(column.ToString())
                 End If
-                sb.Append("): warning VSdocman: ")
+                sb.Append(")"c)
             End If
+            sb.Append(": warning VSdocman: ")
         End If
         sb.Append(message)
         Return sb.ToString()
