@@ -308,7 +308,10 @@ Friend Class MemberAutoCommentSettingsEditor
                 RulesListBox.Items.RemoveAt(index)
                 UpdateListButtons()
                 UpdateRuleList()
-                ' Selects the item that moved into the removed slot.
+                ' Selects the item that moved into the removed slot, or the new last item.
+                If index >= RulesListBox.Items.Count Then
+                    index = RulesListBox.Items.Count - 1
+                End If
                 RulesListBox.SelectedIndex = index
                 RulesListBox.Focus()
             End If
