@@ -20,14 +20,14 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
                 ' Nothing means not parsed yet. String.Empty means parsed with no alias, so a
                 ' missing alias is not searched for again.
                 If aliasValue Is Nothing Then
-                    Dim pos As Integer = DeclarationWithoutParams.IndexOf("Alias ")
+                    Dim pos As Integer = DeclarationWithoutParams.IndexOf(" Alias ")
 
                     If pos < 0 Then
                         aliasValue = String.Empty
                     Else
-                        ' The 6 skips the length of "Alias ". The opening quote must come after
+                        ' The 7 skips the length of " Alias ". The opening quote must come after
                         ' the keyword, not before it.
-                        pos = DeclarationWithoutParams.IndexOf(""""c, pos + 6)
+                        pos = DeclarationWithoutParams.IndexOf(""""c, pos + 7)
 
                         If pos < 0 Then
                             aliasValue = String.Empty
@@ -125,8 +125,8 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
                 ' Unicode is tested before Auto, and Ansi is the result when neither word appears,
                 ' which is Visual Basic's default for Declare. Only the text before the parameter
                 ' list is searched, so parameter names and types cannot match.
-                If DeclarationWithoutParams.IndexOf("Unicode") < 0 Then
-                    If DeclarationWithoutParams.IndexOf("Auto") < 0 Then
+                If DeclarationWithoutParams.IndexOf(" Unicode ") < 0 Then
+                    If DeclarationWithoutParams.IndexOf(" Auto ") < 0 Then
                         textConversionValue = TextConversionMode.Ansi
                     Else
                         textConversionValue = TextConversionMode.Auto
@@ -205,10 +205,9 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
         Get
             Try
                 If uniqueCrefIdValue Is Nothing Then
-                    uniqueCrefIdValue = TypeReference.ToMetadataName(FullName, False)
                     ' The "M:" prefix is not part of this value; CrefPrefix supplies it. A method
                     ' with no parameters gets no parentheses at all.
-                    uniqueCrefIdValue += GetCrefParamList()
+                    uniqueCrefIdValue = TypeReference.ToMetadataName(FullName, False) + GetCrefParamList()
                 End If
             Catch
             End Try
