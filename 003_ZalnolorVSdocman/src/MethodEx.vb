@@ -110,8 +110,8 @@ Friend Class OperatorMember
                     ' The cref id uses the metadata name, not the display name, for example
                     ' "Ns.Money.op_Addition" followed by the parameter list.
                     Dim s As String = Me.ParentFullName & "." & OperatorNames.GetOperatorMetadataName(Me.OperatorName)
-                    sUniqueCrefId = TypeReference.ToMetadataName(s, False)
-                    sUniqueCrefId += Me.GetCrefParamList()
+                    Dim id As String = TypeReference.ToMetadataName(s, False)
+                    id += Me.GetCrefParamList()
 
                     ' If method is conversion method, append its type.
                     If (OperatorName = OperatorKind.CtypeNarrowing) Or _
@@ -120,8 +120,9 @@ Friend Class OperatorMember
                         ' Conversion operators can differ only by return type, so the return
                         ' type is appended after "~", as in XML documentation ids for
                         ' op_Implicit and op_Explicit.
-                        sUniqueCrefId &= "~" & GetTypeRefFullName(NativeFunction.Type, Me)
+                        id &= "~" & GetTypeRefFullName(NativeFunction.Type, Me)
                     End If
+                    sUniqueCrefId = id
                 End If
             Catch
             End Try
@@ -253,7 +254,7 @@ Friend Class OperatorNames
             Case OperatorKind.False : Return "op_False"
             Case OperatorKind.GreaterThan : Return "op_GreaterThan"
             Case OperatorKind.GreaterThanOrEqual : Return "op_GreaterThanOrEqual"
-            Case OperatorKind.CtypeWidening : Return "op_implicit"
+            Case OperatorKind.CtypeWidening : Return "op_Implicit"
             Case OperatorKind.Increment : Return "op_Increment"
             Case OperatorKind.Inequality : Return "op_Inequality"
             Case OperatorKind.IntegerDivision : Return "op_IntegerDivision"

@@ -263,7 +263,9 @@ Public Class CompileTests
     <Fact>
     Public Sub FilesOfOneNameInTwoFoldersGetTheirPagesAndTheXmlDocumentationFileIsNamedByTheAssembly()
         Dim dte As EnvDTE.DTE = OpenSample({
-            New KeyValuePair(Of String, String)("A\Item.vb", "Namespace Alpha" & vbCrLf & "    ''' <summary>An alpha item.</summary>" & vbCrLf & "    Public Class AlphaItem" & vbCrLf & "    End Class" & vbCrLf & "End Namespace" & vbCrLf),
+            New KeyValuePair(Of String, String)("A\Item.vb", "Namespace Alpha" & vbCrLf & "    ''' <summary>An alpha item.</summary>" & vbCrLf & "    Public Class AlphaItem" & vbCrLf &
+                "        ''' <summary>Makes an item of a price.</summary>" & vbCrLf & "        Public Shared Widening Operator CType(ByVal price As Decimal) As AlphaItem" & vbCrLf & "        End Operator" & vbCrLf &
+                "    End Class" & vbCrLf & "End Namespace" & vbCrLf),
             New KeyValuePair(Of String, String)("B\Item.vb", "Namespace Beta" & vbCrLf & "    ''' <summary>A beta item.</summary>" & vbCrLf & "    Public Class BetaItem" & vbCrLf & "    End Class" & vbCrLf & "End Namespace" & vbCrLf)})
         Try
             Dim pages = Compile(dte, "VbLib", Sub(p) p.comWriteDescription = True)
@@ -273,6 +275,7 @@ Public Class CompileTests
 
             Dim xml As String = IO.File.ReadAllText(Path.Combine(Path.GetDirectoryName(FindProject(dte, "VbLib").FullName), "Sample.VbLib.xml"))
             Assert.Matches("<member name=""T:Sample.VbLib.Beta.BetaItem"">\s*<summary>\s*A beta item.</summary>", xml)
+            Assert.Contains("<member name=""M:Sample.VbLib.Alpha.AlphaItem.op_Implicit(System.Decimal)~Sample.VbLib.Alpha.AlphaItem"">", xml)
         Finally
             dte.Quit()
         End Try
