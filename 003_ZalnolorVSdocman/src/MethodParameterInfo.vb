@@ -272,9 +272,9 @@ Friend Class MethodParameterInfo
     ByVal cm As CodeMember2)
 
         line = line.Trim
-        line = line.Replace("[", " [")
         line = line.Replace("]", "] ")
         line = StringHelper.CollapseWhitespace(line)
+        line = line.Replace(" [", "[")
 
         ' 27-01-2007: Check just for "ref" keyword
         If StringHelper.IndexOfOutsideQuotes(line, "ref ", 1) Then
@@ -300,8 +300,12 @@ Friend Class MethodParameterInfo
         End If
 
         Dim p As Integer = 1
+        If line.StartsWith("this ") Then
+            m_isThis = True
+            p = p + Len("this ")
+        End If
         ' "out " has the same length as "ref ", so this offset also skips an out modifier. It
-        ' assumes the modifier begins the line.
+        ' assumes the modifier begins the line or follows "this ".
         If Not IsByVal Then p = p + Len("ref ")
         If IsParamArray Then p = p + Len("params ")
         Dim prmType As String
@@ -319,6 +323,9 @@ Friend Class MethodParameterInfo
 
         prmType = Trim(prmType)
         _name = Mid(line, p)
+        If StringHelper.IndexOfOutsideQuotes(_name, "=", 1) > 0 Then
+            _name = Left(_name, StringHelper.IndexOfOutsideQuotes(_name, "=", 1) - 1)
+        End If
         _name = Trim(_name)
 
         ' 29-06-2006: Parses default value
