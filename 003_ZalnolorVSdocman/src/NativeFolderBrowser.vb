@@ -142,7 +142,10 @@ Friend Class NativeFolderBrowser
 
     ' The root item list is written directly into the structure through the ByRef argument.
     SHGetSpecialFolderLocation(_browseInfo._ownerHandle, CType(folder, Integer), _browseInfo._rootFolderId)
-    Return BrowseForFolder("")
+    Dim path As String = BrowseForFolder("")
+    CoTaskMemFree(New IntPtr(_browseInfo._rootFolderId))
+    _browseInfo._rootFolderId = 0
+    Return path
 
   End Function
 
@@ -163,6 +166,9 @@ Friend Class NativeFolderBrowser
     _initializing = True
 
     Dim pidl As IntPtr = SHBrowseForFolder(_browseInfo)
+
+    Marshal.FreeHGlobal(_browseInfo._initialPathPointer)
+    _browseInfo._initialPathPointer = IntPtr.Zero
 
     Dim path As String = GetPathFromPidl(pidl)
 
