@@ -109,11 +109,11 @@ Friend Class ParameterCommentTemplate
         tpl.SetValue("DESCRIPTION-ATTRIBUTE", String.Empty)
         tpl.SetValue("TYPE-PARAMETERS", String.Empty)
 
-        ' Requires CurrentParameter.TypeRef to be set.
+        ' Type macros are left empty when CurrentParameter.TypeRef is not set.
         Dim typeRef As TypeReference = CurrentParameter.TypeRef
-        tpl.SetValue("TYPE-NAME", typeRef.ShortName)
-        tpl.SetValue("TYPE-FULLNAME", typeRef.FullNameWithSuffix)
-        tpl.SetValue("TYPE-CREF", "T:" + typeRef.FullName)
+        tpl.SetValue("TYPE-NAME", If(typeRef Is Nothing, String.Empty, typeRef.ShortName))
+        tpl.SetValue("TYPE-FULLNAME", If(typeRef Is Nothing, String.Empty, typeRef.FullNameWithSuffix))
+        tpl.SetValue("TYPE-CREF", If(typeRef Is Nothing, String.Empty, "T:" + typeRef.FullName))
 
         tpl.SetValue("PARAMETERS", String.Empty)
         tpl.SetValue("PROPERTY-GET-OR-SET", String.Empty)
