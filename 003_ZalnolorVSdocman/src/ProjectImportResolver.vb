@@ -83,11 +83,11 @@ Friend Class ProjectImportResolver
         'resolution using imports
         For Each codeImport As ImportEntry In [Imports]
             If codeImport.AliasName.Length = 0 Then Continue For
-            If type.StartsWith(codeImport.AliasName) Then
+            If type = codeImport.AliasName OrElse type.StartsWith(codeImport.AliasName & ".") Then
                 ' The alias and the one character after it are cut from the input name. For
                 ' example, alias IO for System.IO and type IO.File return System.IO.File with
                 ' remainder File.
-                remainder = remainder.Substring(codeImport.AliasName.Length + 1)
+                remainder = remainder.Substring(Math.Min(codeImport.AliasName.Length + 1, remainder.Length))
                 Return codeImport.Value + type.Substring(codeImport.AliasName.Length)
             End If
         Next
@@ -127,20 +127,20 @@ Friend Class ProjectImportResolver
             kindPrefix = type.Substring(0, 2)
             type = type.Substring(2)
         End If
-        ' Keyword matches return the System name alone, without the split prefix. They are tested
+        ' Keyword matches return the System name behind the split prefix. They are tested
         ' before the '(' cut, so "Integer()" falls through to the lookups.
         Select Case type
-            Case "Object", "object" : Return "System.Object"
-            Case "Byte", "byte" : Return "System.Byte"
-            Case "Short", "short" : Return "System.Int16"
-            Case "Integer", "int" : Return "System.Int32"
-            Case "Long", "long" : Return "System.Int64"
-            Case "Single", "float" : Return "System.Single"
-            Case "Double", "double" : Return "System.Double"
-            Case "Boolean", "bool" : Return "System.Boolean"
-            Case "Char", "char" : Return "System.Char"
-            Case "Decimal", "decimal" : Return "System.Decimal"
-            Case "String", "string" : Return "System.String"
+            Case "Object", "object" : Return kindPrefix + "System.Object"
+            Case "Byte", "byte" : Return kindPrefix + "System.Byte"
+            Case "Short", "short" : Return kindPrefix + "System.Int16"
+            Case "Integer", "int" : Return kindPrefix + "System.Int32"
+            Case "Long", "long" : Return kindPrefix + "System.Int64"
+            Case "Single", "float" : Return kindPrefix + "System.Single"
+            Case "Double", "double" : Return kindPrefix + "System.Double"
+            Case "Boolean", "bool" : Return kindPrefix + "System.Boolean"
+            Case "Char", "char" : Return kindPrefix + "System.Char"
+            Case "Decimal", "decimal" : Return kindPrefix + "System.Decimal"
+            Case "String", "string" : Return kindPrefix + "System.String"
         End Select
 
         ' Everything from the first '(' on is dropped, so "List(Of T)" is looked up as "List".
@@ -156,8 +156,8 @@ Friend Class ProjectImportResolver
             'resolution using imports
             For Each ns As ImportEntry In [Imports]
                 If ns.AliasName.Length = 0 Then Continue For
-                If type.StartsWith(ns.AliasName) Then
-                    remainder = remainder.Substring(ns.AliasName.Length + 1)
+                If type = ns.AliasName OrElse type.StartsWith(ns.AliasName & ".") Then
+                    remainder = remainder.Substring(Math.Min(kindPrefix.Length + ns.AliasName.Length + 1, remainder.Length))
                     Return kindPrefix + ns.Value + type.Substring(ns.AliasName.Length)
                 End If
             Next
