@@ -570,8 +570,8 @@ Friend Class ProjectTypeCollector
         If withPrefix Then result = "P:"
         result += sourceProperty.DeclaringType.FullName + "." + sourceProperty.Name
         ' indexers
-        Dim accessor As MethodInfo = sourceProperty.GetGetMethod
-        If accessor Is Nothing Then accessor = sourceProperty.GetSetMethod
+        Dim accessor As MethodInfo = sourceProperty.GetGetMethod(True)
+        If accessor Is Nothing Then accessor = sourceProperty.GetSetMethod(True)
         result += GetParameterList(accessor)
         Return result
     End Function
@@ -1172,8 +1172,8 @@ Friend Class ProjectTypeCollector
 
         Public Sub New(ByVal prop As PropertyInfo)
             m_property = prop
-            m_getMethod = m_property.GetGetMethod
-            m_setMethod = m_property.GetSetMethod
+            m_getMethod = m_property.GetGetMethod(True)
+            m_setMethod = m_property.GetSetMethod(True)
         End Sub
         Public ReadOnly Property IsPrivate() As Boolean
             Get

@@ -94,11 +94,17 @@ Public Class CompileTests
 
     <Fact>
     Public Sub KindVisibilityAndRegexFiltersDecideWhichMembersGetPages()
-        Dim dte As EnvDTE.DTE = OpenSample()
+        Dim dte As EnvDTE.DTE = OpenSample(
+            "''' <summary>A part.</summary>" & vbCrLf &
+            "Public Class Part" & vbCrLf &
+            "    Inherits System.ComponentModel.Component" & vbCrLf &
+            "End Class" & vbCrLf)
         Try
             Dim defaults = Compile(dte, "VbLib", Sub(p) Return)
             Assert.False(defaults.Keys.Any(Function(t) t.Contains("m_radius")))
             Assert.True(defaults.ContainsKey("Circle.Area Method"))
+            ' A protected property inherited from outside the solution.
+            Assert.Contains("DesignMode", defaults("Part Class"))
 
             Dim filtered = Compile(dte, "VbLib", Sub(p)
                                                      p.comPrivate = True
