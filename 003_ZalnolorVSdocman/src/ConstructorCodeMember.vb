@@ -80,18 +80,17 @@ Friend Class ConstructorCodeMember
 
                 Dim params As String = String.Empty
                 For Each classParam As ParamInfo In classMemberMethod.GetParamCollection()
-                    ' If a step throws, text already added for that parameter stays in params, and
-                    ' the loop goes on to the next parameter.
+                    ' If a step throws, that parameter is left out, and the loop goes on to the
+                    ' next parameter.
                     Try
-                        If (params.Length > 0) Then params = params & vbCrLf
-
-                        params = params & "<param name=""" & classParam.Name & """>"
+                        Dim paramText As String = "<param name=""" & classParam.Name & """>"
 
                         ' Without parameter settings, each parameter gets an empty element, for
                         ' example <param name="x"></param>.
-                        If (Not parametersCommentSettings Is Nothing) Then params += parametersCommentSettings.GetDocumentComment(classParam, Me.CodeMember)
+                        If (Not parametersCommentSettings Is Nothing) Then paramText += parametersCommentSettings.GetDocumentComment(classParam, Me.CodeMember)
 
-                        params = params & "</param>"
+                        If (params.Length > 0) Then params = params & vbCrLf
+                        params = params & paramText & "</param>"
                     Catch
                     End Try
                 Next

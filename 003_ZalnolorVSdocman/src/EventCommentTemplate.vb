@@ -35,15 +35,15 @@ Friend Class EventCommentTemplate
         Dim member As EventMember = CType(Me.CodeMember, EventMember)
         Dim strParams As String = String.Empty
         For Each param As ParamInfo In member.GetParamCollection()
-            ' A failure on one parameter does not stop the others. Text already appended for
-            ' that parameter stays.
+            ' A failure on one parameter does not stop the others. That parameter is left
+            ' out of the text.
             Try
-                If strParams.Length > 0 Then strParams = strParams + ControlChars.CrLf
-                strParams = strParams + "<param name=" & """" & param.Name & """" & ">"
+                Dim paramText As String = "<param name=" & """" & param.Name & """" & ">"
                 If Not parametersCommentSettings Is Nothing Then
-                    strParams = strParams & parametersCommentSettings.GetDocumentComment(param, Me.CodeMember)
+                    paramText = paramText & parametersCommentSettings.GetDocumentComment(param, Me.CodeMember)
                 End If
-                strParams = strParams + "</param>"
+                If strParams.Length > 0 Then strParams = strParams + ControlChars.CrLf
+                strParams = strParams + paramText + "</param>"
             Catch
             End Try
         Next

@@ -67,13 +67,13 @@ Friend Class MethodCommentTemplate : Inherits CommentRule
                 Try
                     ' A line break goes only between entries. Parameters a and b give <param
                     ' name="a">…</param>, then CRLF, then <param name="b">…</param>.
-                    If parametersText.Length > 0 Then parametersText += vbCrLf
-                    parametersText += "<param name=" & Chr(34) & arg.Name & Chr(34) & ">"
+                    Dim paramText As String = "<param name=" & Chr(34) & arg.Name & Chr(34) & ">"
                     ' Without comment settings, each param tag is left empty.
                     If parametersCommentSettings IsNot Nothing Then
-                        parametersText += parametersCommentSettings.GetDocumentComment(arg, Me.CodeMember)
+                        paramText += parametersCommentSettings.GetDocumentComment(arg, Me.CodeMember)
                     End If
-                    parametersText += "</param>"
+                    If parametersText.Length > 0 Then parametersText += vbCrLf
+                    parametersText += paramText & "</param>"
                 Catch
 
                 End Try
