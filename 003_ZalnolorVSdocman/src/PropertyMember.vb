@@ -43,8 +43,8 @@ Friend Class PropertyMember
                 If _uniqueCrefId Is Nothing Then
                     ' On failure _uniqueCrefId stays Nothing, so the next read tries again.
                     ' The result is the metadata name followed by the cref parameter list.
-                    _uniqueCrefId = CodeTypeRefInfo.ToMetadataName2(Me.FullName, False)
-                    _uniqueCrefId &= Me.GetCrefParamList()
+                    Dim id As String = CodeTypeRefInfo.ToMetadataName2(Me.FullName, False)
+                    _uniqueCrefId = id & Me.GetCrefParamList()
                 End If
 
             Catch
@@ -424,6 +424,8 @@ Friend Class PropertyMember
                     _implements.Add(inherited)
                     Return _implements
                 End If
+            ElseIf cref = Me.FullName Then
+                cref = propName
             End If
         Else
             propName = resolvedName
