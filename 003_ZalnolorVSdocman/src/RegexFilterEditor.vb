@@ -156,13 +156,14 @@ Friend Class RegexFilterEditor
 
     Private Sub ButtonTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonTest.Click
         Try
-            Dim regexTester As New RegexTester
-            regexTester.AppliedRegex = Me.TextBoxRegex.Text
-            regexTester.ShowDialog()
-            If Not regexTester.Cancelled Then
-                ' Setting the text raises TextChanged, which stores the pattern.
-                Me.TextBoxRegex.Text = regexTester.AppliedRegex
-            End If
+            Using regexTester As New RegexTester
+                regexTester.AppliedRegex = Me.TextBoxRegex.Text
+                regexTester.ShowDialog()
+                If Not regexTester.Cancelled Then
+                    ' Setting the text raises TextChanged, which stores the pattern.
+                    Me.TextBoxRegex.Text = regexTester.AppliedRegex
+                End If
+            End Using
         Catch
         End Try
     End Sub
