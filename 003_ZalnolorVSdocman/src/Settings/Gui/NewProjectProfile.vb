@@ -113,10 +113,11 @@ Friend Class NewProjectProfile
                 End If
             End If
 
-            ' Close is inside the Try, so on any error the dialog stays open and nothing is
-            ' reported.
+            ' Close is inside the Try, so on any error the dialog stays open and the error is
+            ' shown to the user.
             Me.Close()
-        Catch
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
