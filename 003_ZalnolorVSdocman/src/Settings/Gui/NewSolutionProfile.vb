@@ -117,7 +117,8 @@ Friend Class NewSolutionProfile
             End If
 
             Me.Close()
-        Catch
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(Me, "The profile could not be created completely: " & ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
     End Sub
 
