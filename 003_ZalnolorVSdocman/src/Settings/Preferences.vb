@@ -252,7 +252,7 @@ Partial Class Preferences
     ''' </summary>
     Public Overrides Sub SetDefaultValues()
         ' Every default is set in order inside one Try. If a step throws, the later defaults are
-        ' not set and no error reaches the caller.
+        ' not set and the error is passed on to the caller.
         Try
 
             With Me
@@ -297,6 +297,7 @@ Partial Class Preferences
             End With
 
         Catch
+            Throw
         End Try
     End Sub
 
@@ -399,7 +400,7 @@ Partial Class Preferences
     ''' <summary>
     ''' Reads the whole embedded defaults file, then loads only the template entry. If the resource
     ''' is not found, the stream is Nothing and the reader throws. When called from
-    ''' SetDefaultValues, that Try stops the exception.
+    ''' SetDefaultValues, that Try passes the exception on.
     ''' </summary>
     Private Sub setDefaultAutoCommentSettings()
         Dim defaultSettings As String
