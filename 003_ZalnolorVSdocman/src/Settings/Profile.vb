@@ -395,7 +395,7 @@ Namespace Settings
         Private ReadOnly Property infoProp() As SettingsProperty
             Get
                 ' This template is built once from class-level attributes, and every discovered
-                ' property is copied from it. A class-level ReadOnlyAttribute therefore makes
+                ' property is copied from it. A class-level ReadOnly(True) therefore makes
                 ' every property read-only. A class-level SettingsSerializeAs stops properties
                 ' from being forced to String.
                 If Me._infoprop Is Nothing Then
@@ -411,7 +411,7 @@ Namespace Settings
                             Dim attr As Attribute = TryCast(Me._settingAttributes(i), Attribute)
                             If Not attr Is Nothing Then
                                 If TypeOf (attr) Is ReadOnlyAttribute Then
-                                    Me._infoprop.IsReadOnly = True
+                                    Me._infoprop.IsReadOnly = CType(attr, ReadOnlyAttribute).IsReadOnly
                                 ElseIf TypeOf (attr) Is SettingsGroupNameAttribute Then
                                     If Me._settingsContext Is Nothing Then
                                         Me._settingsContext = New SettingsContext
@@ -439,8 +439,8 @@ Namespace Settings
 
         Private Function GetNewProperty(ByVal propertyInfo As System.Reflection.PropertyInfo) As SettingsProperty
             Dim settingAttributes() As Object = propertyInfo.GetCustomAttributes(False)
-            Dim needConverter As Boolean = Me._needConverter
             Dim prop As New SettingsProperty(Me.infoProp)
+            Dim needConverter As Boolean = Me._needConverter
             prop.Name = propertyInfo.Name
             prop.PropertyType = propertyInfo.PropertyType
             Dim i As Integer
@@ -454,12 +454,12 @@ Namespace Settings
                         Continue For
                     End If
                     If TypeOf (attr) Is ReadOnlyAttribute Then
-                        prop.IsReadOnly = True
+                        prop.IsReadOnly = CType(attr, ReadOnlyAttribute).IsReadOnly
                     ElseIf TypeOf (attr) Is SettingsSerializeAsAttribute Then
                         prop.SerializeAs = CType(attr, SettingsSerializeAsAttribute).SerializeAs
                         needConverter = True
                     Else
-                        prop.Attributes.Add(attr.GetType, attr)
+                        prop.Attributes(attr.GetType) = attr
                     End If
                 End If
             Next i
