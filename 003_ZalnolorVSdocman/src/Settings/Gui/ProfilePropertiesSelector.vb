@@ -317,9 +317,11 @@ Partial Public Class ProfilePropertiesSelector
             BuildTreeNodes(group, TreeViewProperties.Nodes)
         Next group
         TreeViewProperties.ExpandAll()
-        ' Nodes(0) needs at least one top-level node to remain after hidden groups and properties
-        ' are skipped.
-        TreeViewProperties.Nodes(0).EnsureVisible()
+        ' Nodes(0) is only used when at least one top-level node remains after hidden groups and
+        ' properties are skipped.
+        If TreeViewProperties.Nodes.Count > 0 Then
+            TreeViewProperties.Nodes(0).EnsureVisible()
+        End If
         TreeViewProperties.EndUpdate()
     End Sub
 
