@@ -53,6 +53,7 @@ Namespace Settings
 
             'Apply the property values to profile object
             ApplyPropertyValues(profile, propertyvalues, overwriteNotFoundProperties)
+            Return True
         End Function
 
         ''' <summary>
@@ -76,6 +77,7 @@ Namespace Settings
 
             'Let the derived provider handle the serialization format
             SetPropertyValues(ctx, profile.PropertyValues)
+            Return True
         End Function
 
 
