@@ -70,7 +70,7 @@ Friend MustInherit Class SettingsBase
                 ' A missing registry value returns Nothing, which makes Path.Combine throw. The
                 ' Catch moves the search on to the next candidate.
                 file = SettingsBase.GetVs70InstallDir
-                file = Path.Combine(file, "Common7\IDE\HxComp.exe")
+                file = Path.Combine(file, "HxComp.exe")
                 If System.IO.File.Exists(file) Then
                     compilerPath = file
                     Return compilerPath
@@ -79,7 +79,7 @@ Friend MustInherit Class SettingsBase
             End Try
             Try
                 file = SettingsBase.GetVs71InstallDir
-                file = Path.Combine(file, "Common7\IDE\HxComp.exe")
+                file = Path.Combine(file, "HxComp.exe")
                 If System.IO.File.Exists(file) Then
                     compilerPath = file
                     Return compilerPath
@@ -88,7 +88,7 @@ Friend MustInherit Class SettingsBase
             End Try
             Try
                 file = SettingsBase.GetVs80InstallDir
-                file = Path.Combine(file, "Common7\IDE\HxComp.exe")
+                file = Path.Combine(file, "HxComp.exe")
                 If System.IO.File.Exists(file) Then
                     compilerPath = file
                 End If
@@ -112,6 +112,7 @@ Friend MustInherit Class SettingsBase
                     ' A missing value defaults to "", so the candidate becomes "hhc.exe", which
                     ' File.Exists resolves against the current directory.
                     file = CType(key.GetValue("InstallDir", ""), String)
+                    key.Close()
                     file = Path.Combine(file, "hhc.exe")
                     If System.IO.File.Exists(file) Then
                         Return file
@@ -123,6 +124,7 @@ Friend MustInherit Class SettingsBase
                 key = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\hhw.exe")
                 If (Not key Is Nothing) Then
                     file = CType(key.GetValue("Path", ""), String)
+                    key.Close()
                     file = Path.Combine(file, "hhc.exe")
                     If System.IO.File.Exists(file) Then
                         Return file
@@ -159,6 +161,7 @@ Friend MustInherit Class SettingsBase
             ' falls through to the next location.
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\VisualStudio\VSIP\8.0")
             Dim installDir As String = CType(key.GetValue("InstallDir", ""), String)
+            key.Close()
             installDir = System.IO.Path.Combine(installDir, "VisualStudioIntegration\Archive\HelpIntegration\")
             If System.IO.Directory.Exists(installDir) Then
                 Return installDir
@@ -184,6 +187,7 @@ Friend MustInherit Class SettingsBase
         Try
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\VisualStudio\7.0")
             installDir = CType(key.GetValue("InstallDir", Nothing), String)
+            key.Close()
         Catch
         End Try
         Return installDir
@@ -195,6 +199,7 @@ Friend MustInherit Class SettingsBase
         Try
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\VisualStudio\7.1")
             installDir = CType(key.GetValue("InstallDir", Nothing), String)
+            key.Close()
         Catch
         End Try
         Return installDir
@@ -206,6 +211,7 @@ Friend MustInherit Class SettingsBase
         Try
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\VisualStudio\8.0")
             installDir = CType(key.GetValue("InstallDir", Nothing), String)
+            key.Close()
         Catch
         End Try
         Return installDir
