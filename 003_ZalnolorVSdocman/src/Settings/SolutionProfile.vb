@@ -181,7 +181,7 @@ Namespace Settings
                         End If
 
                         For Each pname As String In Me.ProjectInfoList.Keys
-                            If Not Me.ProjectInfoList(pname).Equals(otherP.ProjectInfoList(pname)) Then
+                            If Not otherP.ProjectInfoList.ContainsKey(pname) OrElse Not Me.ProjectInfoList(pname).Equals(otherP.ProjectInfoList(pname)) Then
                                 Return False
                             End If
                         Next
