@@ -187,12 +187,13 @@ Namespace Settings
         Private Sub WriteProfile(ByVal provider As IProfileProvider, ByVal profile As SolutionProfile)
             Try
                 ' The project list is refreshed against the current solution before writing.
-                ' Errors are ignored, so SaveProfile never reports a failure. The saved profile
+                ' Errors are passed on, so SaveProfile reports a failure. The saved profile
                 ' also becomes the active one.
                 profile.RefreshProjects(Solution)
                 provider.Write(profile)
                 provider.WriteMetadata("activeProfile", profile.ProfileName)
             Catch
+                Throw
             End Try
         End Sub
 
