@@ -135,7 +135,7 @@ Namespace Settings
 
         Public Sub New(ByVal project As Project, ByVal enabledWarning As Boolean)
             ' getConfigFilePath returns Nothing when no path can be built. The instance then has
-            ' no document, and later saves fail inside saveConfigDoc's Catch.
+            ' no document, and later saves fail; WriteMetadata then returns False.
             Me.New(project, getConfigFilePath(project), enabledWarning)
         End Sub
 
@@ -449,10 +449,11 @@ Namespace Settings
                     CurrentDte.SourceControl.CheckOutItem(path)
                 End If
 
-                ' Any exception, from the checkout or the save, is swallowed here.
+                ' Any exception, from the checkout or the save, is passed on to the caller.
                 xmlDocument.Save(path)
 
             Catch
+                Throw
             End Try
 
         End Sub
@@ -589,7 +590,7 @@ Namespace Settings
                 removeProfileNode(profileName)
                 ' Whichever profile is deleted, the active profile becomes the default, and this
                 ' write saves the file again.
-                Me.WriteMetadata("activeProfile", DefaultProfileName)
+                Return Me.WriteMetadata("activeProfile", DefaultProfileName)
             Catch
             End Try
         End Function
