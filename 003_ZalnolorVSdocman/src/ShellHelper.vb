@@ -110,7 +110,7 @@ Friend Class ShellHelper
 
         Try
             ' Start the process.
-            Dim proc As New Process()
+            Using proc As New Process()
             With proc.StartInfo
                 ' Shell execution must be off for the output and error redirection below to work.
                 .UseShellExecute = False
@@ -140,6 +140,7 @@ Friend Class ShellHelper
             proc.BeginErrorReadLine()
 
             proc.WaitForExit()
+            End Using
 
             Return True
         Catch ex As Exception
