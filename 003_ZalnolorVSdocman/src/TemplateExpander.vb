@@ -569,9 +569,9 @@ Partial Friend Class TemplateExpander
             ' Control if macro (a word between 2 dollars)
             position = text.IndexOf("$"c, position)
 
-            ' Position goes back to 0 when no dollar remains; ExpandMacros relies on the empty
-            ' name to jump to the end instead.
-            If position < 0 Then
+            ' Position goes back to 0 when no dollar remains or only a last lone one; ExpandMacros
+            ' relies on the empty name to jump to the end instead.
+            If position < 0 OrElse position = text.Length - 1 Then
                 position = 0
                 Return String.Empty
             End If

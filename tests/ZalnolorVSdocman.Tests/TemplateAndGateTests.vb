@@ -61,6 +61,9 @@ Public Class TemplateAndGateTests
         Assert.Equal("[]", template.GetValue("LIST"))
         template.SetValue("BROKEN", "[$DOLIST$ $NO-SUCH-LIST$" & vbCr & "item]")
         Assert.Equal("[ $NO-SUCH-LIST$" & vbCr & "item]", template.GetValue("BROKEN"))
+        ' A last lone dollar is text.
+        template.SetValue("PRICE", "costs 5$")
+        Assert.Equal("costs 5$", template.GetValue("PRICE"))
     End Sub
 
     <Fact>
