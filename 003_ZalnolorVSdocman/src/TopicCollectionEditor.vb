@@ -235,8 +235,11 @@ Friend Class TopicCollectionEditor
             End If
 
             ' The target is unchanged since the last DragOver, so the effect already chosen for it
-            ' stands.
+            ' stands unless the target refuses the drop, as the first DragOver may land here.
             If tree.SelectedNode Is targetNode Then
+                If Not Me.CanDropOn(DirectCast(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode), targetNode) Then
+                    e.Effect = DragDropEffects.None
+                End If
                 Return
             End If
 
@@ -244,8 +247,8 @@ Friend Class TopicCollectionEditor
             ' node is saved and shown. DragDrop later reads SelectedNode as the drop target.
             tree.SelectedNode = targetNode
             draggedNode = DirectCast(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
-            ' Refuses a drop onto the dragged node or any of its descendants, since that would
-            ' move a node under itself. A Nothing target is allowed and means a new root.
+            ' Refuses a drop onto a placeholder, which must stay a leaf, or onto the dragged node
+            ' or any of its descendants. A Nothing target is allowed and means a new root.
             If Not Me.CanDropOn(draggedNode, targetNode) Then
                 e.Effect = DragDropEffects.None
             Else
@@ -293,10 +296,14 @@ Friend Class TopicCollectionEditor
     End Sub
 
     ''' <summary>
-    ''' Walks from the target up to the root looking for the dragged node. Example: with A
-    ''' containing B, dragging A onto B returns False.
+    ''' Refuses a placeholder target, then walks from the target up to the root looking for
+    ''' the dragged node. Example: with A containing B, dragging A onto B returns False.
     ''' </summary>
     Private Function CanDropOn(ByVal draggedNode As TreeNode, ByVal targetNode As TreeNode) As Boolean
+        ' Placeholders must stay leaves.
+        If targetNode IsNot Nothing AndAlso DirectCast(targetNode.Tag, Topic2).IsNamespacePlaceholder Then
+            Return False
+        End If
         While targetNode IsNot Nothing
             If targetNode Is draggedNode Then
                 Return False
@@ -708,10 +715,17 @@ Friend Class TopicCollectionEditor
 
     Private Sub TextBoxId_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxId.TextChanged
         Try
+            Me.SaveSelectedTopic()
+        Catch
+        End Try
+    End Sub
+
+    Private Sub TextBoxId_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxId.Leave
+        Try
             Dim enteredId As String = Me.TextBoxId.Text
             Dim uniqueId As String = Me.GetUniqueId(enteredId, DirectCast(Me.TreeView1.SelectedNode.Tag, Topic2))
-            ' Writing the corrected ID back re-enters this handler. The second pass finds the ID
-            ' unique and stops. This also replaces the entry with the MakeValidId form.
+            ' Writing the corrected ID back fires TextChanged, which saves it. This also replaces
+            ' the entry with the MakeValidId form.
             If enteredId <> uniqueId Then
                 Me.TextBoxId.Text = uniqueId
             End If
