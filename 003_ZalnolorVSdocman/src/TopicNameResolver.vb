@@ -71,7 +71,11 @@ Friend Class TopicNameResolver
         ' "frlrfNsListClassTopic".
         Dim backtickIndex As Integer = cref.IndexOf("`"c)
         If (backtickIndex >= 0) Then
-          cref = cref.Substring(0, backtickIndex)
+          If cref.StartsWith("T:") Then
+            cref = cref.Substring(0, backtickIndex)
+          Else
+            cref = System.Text.RegularExpressions.Regex.Replace(cref, "`+\d+", "")
+          End If
         End If
         Dim kind As Char = cref.Chars(0)
         If cref.StartsWith("Overload:") Then
@@ -112,12 +116,13 @@ Friend Class TopicNameResolver
         Dim folder As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         folder = IO.Path.Combine(folder, "MsdnWebLinks\")
         Dim path As String = IO.Path.Combine(folder, "MsdnLinks.txt")
-        Dim reader As IO.StreamReader = IO.File.OpenText(path)
-        Do While (reader.Peek > -1)
-          Dim parts() As String = reader.ReadLine.Split(New Char() {"="c})
-          msdnLinks.Item(parts(0)) = parts(1)
-        Loop
-        reader.Close()
+        Using reader As IO.StreamReader = IO.File.OpenText(path)
+          Do While (reader.Peek > -1)
+            Dim parts() As String = reader.ReadLine.Split(New Char() {"="c})
+            msdnLinks.Item(parts(0)) = parts(1)
+          Loop
+          reader.Close()
+        End Using
       Catch ex As Exception
       End Try
     End If
