@@ -124,12 +124,10 @@ Friend Class FileCodeModelCollection
     End Function
 
     ''' <summary>
-    ''' Always returns False, so the result does not tell whether the key existed. A missing key is
-    ''' no error.
+    ''' Returns True when the key existed. A missing key is no error.
     ''' </summary>
     Public Function Remove(ByVal key As String) As Boolean
-        Me._items.Remove(key)
-        Return False
+        Return Me._items.Remove(key)
     End Function
 
 #End Region

@@ -77,11 +77,10 @@ Friend Class ImportCollection
     End Function
 
     ''' <summary>
-    ''' Always returns False, whether or not the key was present.
+    ''' Returns True when the key was present and removed.
     ''' </summary>
     Public Shadows Function Remove(ByVal key As String) As Boolean
-        Me._items.Remove(key)
-        Return False
+        Return Me._items.Remove(key)
     End Function
 
 #End Region

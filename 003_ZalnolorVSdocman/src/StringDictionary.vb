@@ -107,9 +107,7 @@ Public Class StringDictionary
 
 		' On an instance that has never been added to, this targets the shared empty
 		' dictionary and changes nothing.
-		_dictionary.Remove(key)
-		' Always False, whether or not the key existed.
-		Return False
+		Return _dictionary.Remove(key)
 
 	End Function
 

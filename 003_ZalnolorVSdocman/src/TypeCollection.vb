@@ -46,8 +46,7 @@ Friend Class TypeCollection
     End Function
 
     Public Function RemoveByName(ByVal key As String) As Boolean
-        _types.Remove(key)
-        Return False
+        Return _types.Remove(key)
     End Function
 
     Public Overrides Function ToString() As String
