@@ -691,7 +691,7 @@ Friend Class TypeReference
         If kind = TriState.[False] AndAlso arityPos > dotPos Then
             sb.Insert(arityPos, "`"c)
         End If
-        Return sb.ToString
+        Return sb.ToString & id.Substring(namePart.Length)
     End Function
 
     ''' <summary>
