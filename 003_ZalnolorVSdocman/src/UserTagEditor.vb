@@ -68,11 +68,12 @@ Friend Class UserTagEditor
     Private Sub TextBoxTagName_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxTagName.Leave
         Try
             ' A blank name restores the previous one. Any other name is sanitized, and a name made
-            ' only of disallowed characters, such as "!!", becomes empty.
+            ' only of disallowed characters, such as "!!", also restores the previous one.
             If TextBoxTagName.Text.Trim().Length = 0 Then
                 TextBoxTagName.Text = _tag.Name
             Else
                 TextBoxTagName.Text = GetValidXmlName(TextBoxTagName.Text)
+                If TextBoxTagName.Text.Length = 0 Then TextBoxTagName.Text = _tag.Name
             End If
             _tag.Name = TextBoxTagName.Text
         Catch
@@ -82,15 +83,15 @@ Friend Class UserTagEditor
     ''' Removes all invalid characters from XML element name.
     ''' </summary>
     Private Function GetValidXmlName(ByVal value As String) As String
-        ' For example, "  my tag!" becomes "my-tag". Char.IsLetterOrDigit accepts any Unicode
-        ' letter or digit, including a leading digit.
+        ' For example, "  my tag!" becomes "my-tag". Any Unicode letter or digit is accepted,
+        ' but digits and hyphens are dropped until the first letter or underscore.
         Dim result As String = String.Empty
         'spaces are replaced with hyphens
         value = value.Trim().Replace(" ", "-")
 
         For Each ch As Char In value
             'allowed characters
-            If (Char.IsLetterOrDigit(ch) OrElse ch = "_"c OrElse ch = "-"c) Then
+            If (Char.IsLetter(ch) OrElse ch = "_"c OrElse (result.Length > 0 AndAlso (Char.IsDigit(ch) OrElse ch = "-"c))) Then
                 result += ch
             End If
         Next
