@@ -193,8 +193,12 @@ Partial Friend Class VSdocmanMainForm
                 ' keeps whatever FileDialog last used, because this dialog instance is shared with
                 ' the HxComp browse.
                 If HhcExeBox.Text.Length > 0 Then
-                    .InitialDirectory = Path.GetDirectoryName(HhcExeBox.Text)
-                    .FileName = Path.GetFileName(HhcExeBox.Text)
+                    Try
+                        .InitialDirectory = Path.GetDirectoryName(HhcExeBox.Text)
+                        .FileName = Path.GetFileName(HhcExeBox.Text)
+                    Catch
+                        ' The entered text is not a usable path; open the dialog without it.
+                    End Try
                 End If
                 Dim _result As DialogResult = .ShowDialog
                 ' Not binds to the comparison only. The path is taken only when the dialog was not
@@ -241,8 +245,12 @@ Partial Friend Class VSdocmanMainForm
                 .Title = "Find HxComp.exe"
                 .Filter = "HxComp.exe|HxComp.exe"
                 If HxCompBox.Text.Length > 0 Then
-                    .InitialDirectory = Path.GetDirectoryName(HxCompBox.Text)
-                    .FileName = Path.GetFileName(HxCompBox.Text)
+                    Try
+                        .InitialDirectory = Path.GetDirectoryName(HxCompBox.Text)
+                        .FileName = Path.GetFileName(HxCompBox.Text)
+                    Catch
+                        ' The entered text is not a usable path; open the dialog without it.
+                    End Try
                 End If
                 Dim _result As DialogResult = .ShowDialog
                 ' Cancel or an empty name returns without touching HxCompBox.
