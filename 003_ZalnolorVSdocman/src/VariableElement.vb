@@ -443,14 +443,14 @@ Friend Class VariableElement
                 Me.propertyCandidateState = TriState.[False]
             Else
                 result = True
-                ' Only a matching CLR wrapper property makes this a property candidate.
-                ' Finding only Set/Get accessors still returns True, but the state stays
-                ' False.
-                Me.propertyCandidateState = TriState.Unknown
                 ' The link back lets the property's documentation reach this field. If the
                 ' found member is not a PropertyDocumenter, the cast throws and the call
                 ' returns False.
                 DirectCast(propElement, PropertyDocumenter).DependencyProperty = Me
+                ' Only a matching CLR wrapper property makes this a property candidate.
+                ' Finding only Set/Get accessors still returns True, but the state stays
+                ' False.
+                Me.propertyCandidateState = TriState.Unknown
             End If
             ' Attached-property accessors follow the SetX/GetX pattern. For "WidthProperty" in
             ' parent P the key is "P.SetWidth".
