@@ -118,7 +118,7 @@ Partial Friend Class VariableElement2
     Try
       If (Me.m_OneLineDeclaration Is Nothing) Then
         ' Enum items are rebuilt as "[Attr(args)] Name=Value" using the evaluated InitExpression,
-        ' e.g. [System.Obsolete("x")] Red=1.
+        ' e.g. [System.Obsolete("x")] Red=1; an item without a value gives just its name.
         If Not Me.IsEnumItem Then
           m_OneLineDeclaration = MyBase.GetOneLineDeclaration()
         Else
@@ -139,7 +139,9 @@ Partial Friend Class VariableElement2
               End Try
             Next
           End If
-          m_OneLineDeclaration = m_OneLineDeclaration & Name & "=" & InitExpression
+          m_OneLineDeclaration = m_OneLineDeclaration & Name
+          Dim initExpr As String = InitExpression
+          If Not String.IsNullOrEmpty(initExpr) Then m_OneLineDeclaration = m_OneLineDeclaration & "=" & initExpr
         End If
       End If
       sb = m_OneLineDeclaration
