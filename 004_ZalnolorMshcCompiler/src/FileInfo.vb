@@ -85,7 +85,7 @@ Friend Class FileInfoList
    '/// <param name="baseDirectory">Base directory.</param>
    Friend Sub ReadFromFile(ByVal filename As String, ByVal baseDirectory As String)
       Clear()
-      Dim sr As IO.StreamReader = IO.File.OpenText(filename)
+      Using sr As IO.StreamReader = IO.File.OpenText(filename)
       Dim nextLine As String
       Do While sr.EndOfStream = False
          nextLine = sr.ReadLine()
@@ -96,7 +96,7 @@ Friend Class FileInfoList
             addFile(nextLine, baseDirectory)
          End If
       Loop
-      sr.Close()
+      End Using
    End Sub
 
    Private Sub addFile(ByVal fileSystemPath As String, _
@@ -104,12 +104,14 @@ Friend Class FileInfoList
       Dim fi As New FileInfo(fileSystemPath, baseDirectory)
       ' The file-name part may contain wildcards; "html\*.htm" expands to every matching file
       ' in that folder only, not in its subfolders.
+      Dim dirPart As String = IO.Path.GetDirectoryName(fi.FileSystemFullPath)
       Dim files As String() = _
-         IO.Directory.GetFiles(IO.Path.GetDirectoryName(fi.FileSystemFullPath), _
+         IO.Directory.GetFiles(If(dirPart.Length = 0, ".", dirPart), _
                                IO.Path.GetFileName(fi.FileSystemFullPath))
       For Each onePath As String In files
+         Dim entryPath As String = If(dirPart.Length = 0, IO.Path.GetFileName(onePath), onePath)
          ' Each match gets its own FileInfo so that its own PathInZip is computed.
-         Me.Item(onePath) = New FileInfo(onePath, baseDirectory)
+         Me.Item(entryPath) = New FileInfo(entryPath, baseDirectory)
       Next
    End Sub
 

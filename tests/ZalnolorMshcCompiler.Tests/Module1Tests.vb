@@ -36,6 +36,21 @@ Public Class Module1Tests
          Assert.Equal("page a", entries("html/a.htm"))
          Assert.Equal("picture", entries("img/pic.png"))
       End Using
+
+      ' Without a base directory a bare file name is taken from the current folder.
+      Dim bareList = Path.Combine(root, "bare.txt")
+      Dim bareMshc = Path.Combine(root, "bare.mshc")
+      File.WriteAllLines(bareList, {"a.htm"})
+      Dim saved = Environment.CurrentDirectory
+      Environment.CurrentDirectory = Path.Combine(baseDir, "html")
+      Try
+         Assert.Equal(0, Run("/fileList", bareList, bareMshc).Code)
+      Finally
+         Environment.CurrentDirectory = saved
+      End Try
+      Using archive = ZipFile.OpenRead(bareMshc)
+         Assert.Equal({"a.htm"}, archive.Entries.Select(Function(e) e.FullName))
+      End Using
       Directory.Delete(root, True)
    End Sub
 
