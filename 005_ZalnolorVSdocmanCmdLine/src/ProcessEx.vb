@@ -56,18 +56,24 @@ Class ProcessEx
         Dim processList As New List(Of Process)
 
         ' Returns all descendants depth first, each child followed by its own descendants.
-        Dim searcher As New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE ParentProcessId=" & Convert.ToString(parentProcessId))
-        Dim managementObjectCollection As ManagementObjectCollection = searcher.[Get]()
+        Using searcher As New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE ParentProcessId=" & Convert.ToString(parentProcessId))
+        Using managementObjectCollection As ManagementObjectCollection = searcher.[Get]()
         If managementObjectCollection.Count > 0 Then
             For Each managementObject As ManagementObject In managementObjectCollection
                 Dim procId As UInteger = DirectCast(managementObject("ProcessId"), UInteger)
                 ' Add the process to the processList
-                Dim proc As Process = Process.GetProcessById(CInt(procId))
-                processList.Add(proc)
+                Try
+                    Dim proc As Process = Process.GetProcessById(CInt(procId))
+                    processList.Add(proc)
+                Catch ex As ArgumentException
+                    ' The process has already exited; skip it.
+                End Try
                 ' Look for any process spawned by that process
                 processList.AddRange(GetAllProcessesSpawnedBy(procId))
             Next
         End If
+        End Using
+        End Using
 
         Return processList
     End Function
