@@ -119,8 +119,9 @@ Friend Class PropertyCodeElement
             Try
                 If _returnType Is Nothing Then
                     ' Without a Get accessor, the type is taken from the Set accessor's
-                    ' parameter at index 2, the third entry. If both accessors are missing or
-                    ' the list is shorter, the access throws and Nothing is returned.
+                    ' parameter at index 2, the second entry, as the list counts from 1. If both
+                    ' accessors are missing or the list is shorter, the access throws and Nothing
+                    ' is returned.
                     ' _returnType then stays Nothing, so the lookup is retried on the next
                     ' read.
                     If DependencyProperty.GetAccessor Is Nothing Then
