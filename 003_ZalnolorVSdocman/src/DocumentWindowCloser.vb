@@ -120,7 +120,7 @@ Friend Class DocumentWindowCloser
         If found Then
           sp = Me.GetService(projItem.DTE, GetType(SVsSolution))
           Dim ivsSolution As IVsSolution = DirectCast(sp, IVsSolution)
-          Dim dwSaveOptions As UInteger = 30UI
+          Dim dwSaveOptions As UInteger = CUInt(__VSSLNSAVEOPTIONS.SLNSAVEOPT_NoSave)
           Dim closeResult As Integer = ivsSolution.CloseSolutionElement(dwSaveOptions, pIVsHierarchy, rgelt(0))
           ' The document data pointer returned by GetDocumentInfo holds a reference, which is
           ' released here.
