@@ -34,7 +34,7 @@ Friend Class CppDeclarationBuilder
 #Region "Interface methods"
 
     Friend Function GetDeclaration() As String Implements ITextSource.GetDeclaration
-        Dim str As String = String.Empty
+        Dim declaration As String = String.Empty
         ' The global AutoRefresh setting is switched off while the text is built and set back to
         ' its saved value before returning.
         Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
@@ -44,62 +44,62 @@ Friend Class CppDeclarationBuilder
         ' yields an empty string.
         Select Case True
             Case TypeOf Me._member Is OperatorMember
-                str = Me.GetOperatorSyntax()
+                declaration = Me.GetOperatorSyntax()
             Case TypeOf Me._member Is OperatorMethod
-                str = Me.GetOperatorSyntax()
+                declaration = Me.GetOperatorSyntax()
             Case TypeOf Me._member Is MethodMember
-                str = Me.GetMethodSyntax()
+                declaration = Me.GetMethodSyntax()
             Case TypeOf Me._member Is PropertyElement
-                str = Me.GetPropertyElementSyntax()
+                declaration = Me.GetPropertyElementSyntax()
             Case TypeOf Me._member Is PropertyDocumenter
-                str = Me.GetPropertySyntax()
+                declaration = Me.GetPropertySyntax()
             Case TypeOf Me._member Is EventMember
-                str = Me.GetEventSyntax()
+                declaration = Me.GetEventSyntax()
             Case TypeOf Me._member Is DelegateMember
-                str = Me.GetDelegateSyntax()
+                declaration = Me.GetDelegateSyntax()
             Case TypeOf Me._member Is MethodDocumentation
-                str = Me.GetDeclareSyntax()
+                declaration = Me.GetDeclareSyntax()
             Case TypeOf Me._member Is FieldDocElement
-                str = Me.GetConstantSyntax()
+                declaration = Me.GetConstantSyntax()
             Case TypeOf Me._member Is VariableElement
-                str = Me.GetFieldSyntax()
+                declaration = Me.GetFieldSyntax()
             Case TypeOf Me._member Is EnumDocElement
-                str = String.Empty
+                declaration = String.Empty
             Case TypeOf Me._member Is StructureDocElement
-                str = Me.GetStructureSyntax()
+                declaration = Me.GetStructureSyntax()
             Case TypeOf Me._member Is ClassElement
-                str = Me.GetClassSyntax()
+                declaration = Me.GetClassSyntax()
             Case TypeOf Me._member Is InterfaceElement
-                str = Me.GetInterfaceSyntax()
+                declaration = Me.GetInterfaceSyntax()
             Case TypeOf Me._member Is NamespaceDocElement
-                str = String.Empty
+                declaration = String.Empty
         End Select
         HelpSettings.AutoRefresh = savedAutoRefresh
-        Return str
+        Return declaration
     End Function
 
     Friend Function GetTitleText() As String Implements ITextSource.GetTitleText
-        Dim str As String = String.Empty
+        Dim title As String = String.Empty
         Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
         ' Only operators, methods, properties and events have a title form. Every other member
         ' kind gets an empty title.
         Select Case True
             Case TypeOf Me._member Is OperatorMember
-                str = Me.GetOperatorShortSyntax()
+                title = Me.GetOperatorShortSyntax()
             Case TypeOf Me._member Is OperatorMethod
-                str = Me.GetOperatorShortSyntax()
+                title = Me.GetOperatorShortSyntax()
             Case TypeOf Me._member Is MethodMember
-                str = Me.GetMethodShortSyntax()
+                title = Me.GetMethodShortSyntax()
             Case TypeOf Me._member Is PropertyDocumenter
-                str = Me.GetPropertyShortSyntax()
+                title = Me.GetPropertyShortSyntax()
             Case TypeOf Me._member Is EventMember
-                str = Me.GetEventShortSyntax()
+                title = Me.GetEventShortSyntax()
             Case Else
-                str = String.Empty
+                title = String.Empty
         End Select
         HelpSettings.AutoRefresh = savedAutoRefresh
-        Return str
+        Return title
     End Function
 
 #End Region
@@ -167,7 +167,7 @@ Friend Class CppDeclarationBuilder
                 Return "null"
             End If
             Return value
-        Catch exception1 As Exception
+        Catch ex As Exception
             Return value
         End Try
     End Function
@@ -275,11 +275,11 @@ Friend Class CppDeclarationBuilder
                     Dim builder As New StringBuilder
                     For Each attrib As AttributeInfo In attributes
                         'Remove 'Attribute' ending from attribute name.
-                        Dim s As String = attrib.Name
-                        If s.EndsWith("Attribute") Then
+                        Dim attributeName As String = attrib.Name
+                        If attributeName.EndsWith("Attribute") Then
                             ' 9 is the length of "Attribute", so "ObsoleteAttribute" becomes
                             ' "Obsolete". A name that is exactly "Attribute" becomes empty.
-                            s = s.Substring(0, s.Length - 9)
+                            attributeName = attributeName.Substring(0, attributeName.Length - 9)
                         End If
 
                         builder.Append("[")
@@ -287,7 +287,7 @@ Friend Class CppDeclarationBuilder
                             builder.Append(attrib.Target)
                             builder.Append(": ")
                         End If
-                        builder.Append(s)
+                        builder.Append(attributeName)
                         builder.Append("(")
                         builder.Append(attrib.Value.Replace("$", "$$"))
                         builder.Append(")]")
@@ -495,27 +495,27 @@ Friend Class CppDeclarationBuilder
         builder.Append(" {")
         builder.Append("$EOL$")
         ' A line break is placed between the accessors only when a getter was actually printed.
-        Dim flag As Boolean = False
+        Dim getterPrinted As Boolean = False
         ' The parameter text is passed ByRef so it is built only once. The getter fills it in, and
         ' the setter reuses it. If there is no getter, it stays Nothing and the setter builds it
         ' itself.
-        Dim str2 As String = Me.GetPropertyGetter(propertyMember, paraModifierGet)
-        If (str2.Length > 0) Then
-            builder.Append(str2)
+        Dim getterText As String = Me.GetPropertyGetter(propertyMember, paraModifierGet)
+        If (getterText.Length > 0) Then
+            builder.Append(getterText)
             If propertyMember.IsNotOverridable Then
                 builder.Append(" sealed ")
             End If
             If propertyMember.IsMustOverride Then
                 builder.Append(" abstract")
             End If
-            flag = True
+            getterPrinted = True
         End If
-        Dim str3 As String = Me.GetPropertySetter(propertyMember, paraModifierGet)
-        If (str3.Length > 0) Then
-            If flag Then
+        Dim setterText As String = Me.GetPropertySetter(propertyMember, paraModifierGet)
+        If (setterText.Length > 0) Then
+            If getterPrinted Then
                 builder.Append("$EOL$")
             End If
-            builder.Append(str3)
+            builder.Append(setterText)
             If propertyMember.IsNotOverridable Then
                 builder.Append(" sealed ")
             End If
@@ -539,14 +539,14 @@ Friend Class CppDeclarationBuilder
         Dim builder As New StringBuilder
         builder.Append(" ")
         If propertyMember.GetterAccess <> propertyMember.Accessibility Then
-            Dim flag As Boolean = False
+            Dim isInterfaceMember As Boolean = False
             Try
                 If (Me._member.ParentKind = vsCMElement.vsCMElementInterface) Then
-                    flag = True
+                    isInterfaceMember = True
                 End If
             Catch
             End Try
-            If (Not flag AndAlso Not Me.IsAccessDocumented(propertyMember.GetterAccess)) Then
+            If (Not isInterfaceMember AndAlso Not Me.IsAccessDocumented(propertyMember.GetterAccess)) Then
                 Return String.Empty
             End If
             builder.Append(Me.GetAccessorAccessModifier(propertyMember.GetterAccess))
@@ -573,14 +573,14 @@ Friend Class CppDeclarationBuilder
         Dim builder As New StringBuilder
         builder.Append(" ")
         If propertyMember.SetterAccess <> propertyMember.Accessibility Then
-            Dim flag As Boolean = False
+            Dim isInterfaceMember As Boolean = False
             Try
                 If (Me._member.ParentKind = vsCMElement.vsCMElementInterface) Then
-                    flag = True
+                    isInterfaceMember = True
                 End If
             Catch
             End Try
-            If (Not flag AndAlso Not Me.IsAccessDocumented(propertyMember.SetterAccess)) Then
+            If (Not isInterfaceMember AndAlso Not Me.IsAccessDocumented(propertyMember.SetterAccess)) Then
                 Return String.Empty
             End If
             builder.Append(Me.GetAccessorAccessModifier(propertyMember.SetterAccess))
@@ -997,27 +997,27 @@ Friend Class CppDeclarationBuilder
     Private Function GetParameters() As String
         If (Me._member.GetParamCollection.Count > 0) Then
             Dim builder As New StringBuilder
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each param As ParamInfo In Me._member.GetParamCollection
-                If Not flag Then
+                If Not isFirst Then
                     builder.Append(",")
                 End If
-                flag = False
+                isFirst = False
                 builder.Append("$EOL$")
                 builder.Append("   ")
-                Dim str As String = Me.FormatAttributes(param.Attributes)
-                If (str.Length > 0) Then
-                    builder.Append(str)
+                Dim attributesText As String = Me.FormatAttributes(param.Attributes)
+                If (attributesText.Length > 0) Then
+                    builder.Append(attributesText)
                     builder.Append("   ")
                 End If
                 If param.IsParamArray Then
                     builder.Append("...")
                 End If
-                Dim str2 As String = Me.GetTypeName(param.TypeRef)
+                Dim typeName As String = Me.GetTypeName(param.TypeRef)
                 If param.IsParamArray Then
-                    str2 = Me.WrapInArray(str2, "()")
+                    typeName = Me.WrapInArray(typeName, "()")
                 End If
-                builder.Append(str2)
+                builder.Append(typeName)
                 If Not param.IsByVal Then
                     builder.Append("&"c)
                 End If
@@ -1037,27 +1037,27 @@ Friend Class CppDeclarationBuilder
     ''' </summary>
     Private Function GetParameterTypes() As String
         If (Me._member.GetParamCollection.Count > 0) Then
-            Dim builder1 As New StringBuilder
-            Dim flag As Boolean = True
+            Dim builder As New StringBuilder
+            Dim isFirst As Boolean = True
             For Each param As ParamInfo In Me._member.GetParamCollection
-                If Not flag Then
-                    builder1.Append(", ")
+                If Not isFirst Then
+                    builder.Append(", ")
                 End If
-                flag = False
+                isFirst = False
                 If param.IsParamArray Then
-                    builder1.Append("...")
+                    builder.Append("...")
                 End If
 
-                Dim str As String = ConvertVbTypeName(param.TypeRef.ShortName)
+                Dim typeName As String = ConvertVbTypeName(param.TypeRef.ShortName)
                 If param.IsParamArray Then
-                    str = WrapInArray(str, "()")
+                    typeName = WrapInArray(typeName, "()")
                 End If
-                builder1.Append(str)
+                builder.Append(typeName)
                 If Not param.IsByVal Then
-                    builder1.Append("&"c)
+                    builder.Append("&"c)
                 End If
             Next
-            Return builder1.ToString
+            Return builder.ToString
         End If
         Return String.Empty
     End Function
@@ -1127,12 +1127,12 @@ Friend Class CppDeclarationBuilder
         builder.Append(Me._member.PureName)
         If (structureElement.ImplementedInterfaces.Count > 0) Then
             builder.Append(" : ")
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each interfaceType As TypeReference In structureElement.ImplementedInterfaces
-                If Not flag Then
+                If Not isFirst Then
                     builder.Append(",$EOL$   ")
                 End If
-                flag = False
+                isFirst = False
                 builder.Append("public ")
                 builder.Append(Me.GetTypeName(interfaceType))
             Next
@@ -1204,12 +1204,12 @@ Friend Class CppDeclarationBuilder
 
         If (interfaceElement.GetInherits.Count > 0) Then
             builder.Append(" : ")
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each baseInterface As TypeReference In interfaceElement.GetInherits
-                If Not flag Then
+                If Not isFirst Then
                     builder.Append(",$EOL$   ")
                 End If
-                flag = False
+                isFirst = False
                 builder.Append("public ")
                 builder.Append(Me.GetTypeName(baseInterface))
             Next
@@ -1242,12 +1242,12 @@ Friend Class CppDeclarationBuilder
         If typeRef.IsGeneric Then
             builder.Append("<")
 
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each typeArgument As TypeReference In typeRef.TypeArguments
-                If Not flag Then
+                If Not isFirst Then
                     builder.Append(", ")
                 End If
-                flag = False
+                isFirst = False
                 builder.Append(Me.GetTypeName(typeArgument))
             Next
             builder.Append(">")
@@ -1278,26 +1278,26 @@ Friend Class CppDeclarationBuilder
             Dim builder As New StringBuilder("array< ")
             ' With no ")" the index is -1, so the first group is empty and the rank comes out as
             ' 1. A null suffix throws on Trim and the catch returns the type name unwrapped.
-            Dim num2 As Integer = arraySuffix.IndexOf(")"c)
-            Dim str As String = arraySuffix.Substring(0, (num2 + 1))
+            Dim closeIndex As Integer = arraySuffix.IndexOf(")"c)
+            Dim firstGroup As String = arraySuffix.Substring(0, (closeIndex + 1))
 
-            Dim str2 As String
-            If ((num2 <> -1) And (num2 < (arraySuffix.Length - 1))) Then
-                str2 = arraySuffix.Substring((num2 + 1))
+            Dim innerSuffix As String
+            If ((closeIndex <> -1) And (closeIndex < (arraySuffix.Length - 1))) Then
+                innerSuffix = arraySuffix.Substring((closeIndex + 1))
             Else
-                str2 = String.Empty
+                innerSuffix = String.Empty
             End If
-            Dim num As Integer = str.Length
-            num -= str.Replace(",", "").Length
-            num += 1
-            builder.Append(Me.WrapInArray(typeName, str2))
-            If (num > 1) Then
+            Dim rank As Integer = firstGroup.Length
+            rank -= firstGroup.Replace(",", "").Length
+            rank += 1
+            builder.Append(Me.WrapInArray(typeName, innerSuffix))
+            If (rank > 1) Then
                 builder.Append(", ")
-                builder.Append(num.ToString)
+                builder.Append(rank.ToString)
             End If
             builder.Append(" >^")
             Return builder.ToString
-        Catch exception1 As Exception
+        Catch ex As Exception
             Return typeName
         End Try
     End Function
@@ -1327,18 +1327,18 @@ Friend Class CppDeclarationBuilder
                     builder.Append("where ")
                     builder.Append(typeParam.Name)
                     builder.Append(" : ")
-                    Dim flag As Boolean = True
+                    Dim isFirst As Boolean = True
                     For Each constraint As ParamInfo In typeParam.Constraints
-                        If Not flag Then
+                        If Not isFirst Then
                             builder.Append(", ")
                         End If
-                        flag = False
-                        Dim str As String = constraint.Name
-                        If (str = "Class") Then
+                        isFirst = False
+                        Dim constraintName As String = constraint.Name
+                        If (constraintName = "Class") Then
                             builder.Append("ref class")
-                        ElseIf (str = "Structure") Then
+                        ElseIf (constraintName = "Structure") Then
                             builder.Append("value class")
-                        ElseIf (str = "New") Then
+                        ElseIf (constraintName = "New") Then
                             builder.Append("gcnew()")
                         Else
                             builder.Append(Me.GetTypeName(constraint.TypeRef))
@@ -1356,13 +1356,13 @@ Friend Class CppDeclarationBuilder
     ''' </summary>
     Private Function GetGenericParameters() As String
         If Me._member.IsGeneric Then
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             Dim builder As New StringBuilder("generic<")
             For Each typeParam As ITypeParameter In Me._member.GetTypeParamCollection
-                If Not flag Then
+                If Not isFirst Then
                     builder.Append(", ")
                 End If
-                flag = False
+                isFirst = False
                 builder.Append("typename ")
                 builder.Append(typeParam.Name)
             Next
