@@ -375,17 +375,17 @@ Friend Class JScriptDeclarationWriter
         If prop.GetParamCollection().Count > 0 Then
             Return "$TEXT-JSCRIPT-CANNOT-DEFINE-PROPERTY-WITH-PARAMETERS$"
         End If
-        Dim flag As Boolean = False
+        Dim getterPrinted As Boolean = False
         Dim getter As String = GetPropertyGetter(prop, True)
         ' Either accessor can come back empty: when it is absent, or when its own access level
         ' is excluded by the profile.
         If getter.Length > 0 Then
             stringBuilder.Append(getter)
-            flag = True
+            getterPrinted = True
         End If
         Dim setter As String = GetPropertySetter(prop, True)
         If setter.Length > 0 Then
-            If flag Then
+            If getterPrinted Then
                 stringBuilder.Append("$EOL$")
             End If
             stringBuilder.Append(setter)
@@ -579,15 +579,15 @@ Friend Class JScriptDeclarationWriter
         If prop.GetParamCollection().Count > 0 Then
             Return "N/A"
         End If
-        Dim flag As Boolean = False
+        Dim getterPrinted As Boolean = False
         Dim getter As String = GetPropertyGetter(prop, False)
         If getter.Length > 0 Then
             stringBuilder.Append(getter)
-            flag = True
+            getterPrinted = True
         End If
         Dim setter As String = GetPropertySetter(prop, False)
         If setter.Length > 0 Then
-            If flag Then
+            If getterPrinted Then
                 stringBuilder.Append("$EOL$")
             End If
             stringBuilder.Append(setter)
@@ -687,14 +687,14 @@ Friend Class JScriptDeclarationWriter
     Private Function GetParameters() As String
         If member.GetParamCollection().Count > 0 Then
             Dim stringBuilder As StringBuilder = New StringBuilder()
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each param As ParamInfo In member.GetParamCollection()
-                If Not flag Then
+                If Not isFirst Then
                     ' The comma goes right after the previous type, before the next
                     ' parameter's line break.
                     stringBuilder.Append(",")
                 End If
-                flag = False
+                isFirst = False
                 Dim attributes As String = GetAttributes(param.Attributes)
                 If attributes.Length > 0 Then
                     stringBuilder.Append(attributes)
@@ -730,12 +730,12 @@ Friend Class JScriptDeclarationWriter
     Private Function GetParameterTypes() As String
         If member.GetParamCollection().Count > 0 Then
             Dim stringBuilder As StringBuilder = New StringBuilder()
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each param As ParamInfo In member.GetParamCollection()
-                If Not flag Then
+                If Not isFirst Then
                     stringBuilder.Append(", ")
                 End If
-                flag = False
+                isFirst = False
                 If param.IsParamArray Then
                     stringBuilder.Append("... ")
                 End If
@@ -830,14 +830,14 @@ Friend Class JScriptDeclarationWriter
             End If
             If classElement.ImplementedInterfaces.Count > 0 Then
                 stringBuilder.Append("$EOL$   implements ")
-                Dim flag As Boolean = True
+                Dim isFirst As Boolean = True
                 For Each interfaceType As TypeReference In classElement.ImplementedInterfaces
-                    If Not flag Then
+                    If Not isFirst Then
                         ' The 14 spaces equal the width of "   implements " (3 + 11), so each
                         ' further interface lines up under the first.
                         stringBuilder.Append(",$EOL$              ")
                     End If
-                    flag = False
+                    isFirst = False
                     stringBuilder.Append(GetTypeLink(interfaceType))
                 Next
             End If
@@ -856,12 +856,12 @@ Friend Class JScriptDeclarationWriter
         ' as for classes.
         If interfaceElement.GetInherits().Count > 0 Then
             stringBuilder.Append("$EOL$   implements ")
-            Dim flag As Boolean = True
+            Dim isFirst As Boolean = True
             For Each baseType As TypeReference In interfaceElement.GetInherits()
-                If Not flag Then
+                If Not isFirst Then
                     stringBuilder.Append(",$EOL$              ")
                 End If
-                flag = False
+                isFirst = False
                 stringBuilder.Append(GetTypeLink(baseType))
             Next
         End If
