@@ -322,7 +322,7 @@ Friend Class DeclarationWriter
         ' Link auto-refresh is switched off while the declaration is built and restored
         ' afterwards. FormatTypeReference saves and restores the flag the same way, so nested
         ' calls leave the outer value in place.
-        Dim tmp As Boolean = HelpSettings.AutoRefresh
+        Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
 
         ' The first matching case wins. RenderOperator casts operators to MethodMember, so the
@@ -378,7 +378,7 @@ Friend Class DeclarationWriter
                 Exit Select
         End Select
 
-        HelpSettings.AutoRefresh = tmp
+        HelpSettings.AutoRefresh = savedAutoRefresh
 
         Return codeSyntax
     End Function
@@ -390,7 +390,7 @@ Friend Class DeclarationWriter
     Friend Function GetTitleText() As String Implements ITextSource.GetTitleText
         Dim shortName As String = String.Empty
 
-        Dim tmp As Boolean = HelpSettings.AutoRefresh
+        Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         HelpSettings.AutoRefresh = False
 
         Select Case True
@@ -416,7 +416,7 @@ Friend Class DeclarationWriter
                 shortName = String.Empty
         End Select
 
-        HelpSettings.AutoRefresh = tmp
+        HelpSettings.AutoRefresh = savedAutoRefresh
 
         Return shortName
     End Function
@@ -1294,7 +1294,7 @@ Friend Class DeclarationWriter
     Friend Function FormatTypeReference(ByVal typeRef As TypeReference) As String
         ' Comment editor links for single member: if it is enabled for one code element,
         ' we have to disable it for another ones.
-        Dim tmp As Boolean = HelpSettings.AutoRefresh
+        Dim savedAutoRefresh As Boolean = HelpSettings.AutoRefresh
         ' This saves the current value rather than assuming True. Recursive calls for type
         ' arguments then give back whatever their caller had set.
         HelpSettings.AutoRefresh = False
@@ -1339,7 +1339,7 @@ Friend Class DeclarationWriter
         End If
 
         ' Restore "link create" status
-        HelpSettings.AutoRefresh = tmp
+        HelpSettings.AutoRefresh = savedAutoRefresh
 
         Return ret.ToString()
     End Function
@@ -1371,16 +1371,16 @@ Friend Class DeclarationWriter
                             ret.Append(", ")
                         End If
                         first = False
-                        Dim tmp As Boolean = True
+                        Dim expectedMatch As Boolean = True
                         ' Each comparison is True only when the constraint name matches exactly.
                         ' The VB keywords Class, Structure and New become the C# constraints
                         ' class, struct and new(); any other constraint is rendered as a linked
                         ' type.
-                        If tmp = constraint.Name.Equals("Class") Then
+                        If expectedMatch = constraint.Name.Equals("Class") Then
                             ret.Append("class")
-                        ElseIf tmp = constraint.Name.Equals("Structure") Then
+                        ElseIf expectedMatch = constraint.Name.Equals("Structure") Then
                             ret.Append("struct")
-                        ElseIf tmp = constraint.Name.Equals("New") Then
+                        ElseIf expectedMatch = constraint.Name.Equals("New") Then
                             ret.Append("new()")
                         Else
                             ret.Append(Me.FormatTypeReference(constraint.TypeRef))
