@@ -628,7 +628,7 @@ Friend Class CppDeclarationWriter
         If Me._codeMember.GetParamCollection().Count > 0 Then
             Dim builder As New System.Text.StringBuilder
             Dim isFirst As Boolean = True
-            For Each param1 As ParamInfo In Me._codeMember.GetParamCollection()
+            For Each param As ParamInfo In Me._codeMember.GetParamCollection()
                 ' The comma comes before the line break, so each parameter sits on its own line,
                 ' indented by three spaces, and the list ends with "$EOL$".
                 If Not isFirst Then builder.Append(",")
@@ -638,26 +638,26 @@ Friend Class CppDeclarationWriter
 
                 ' Parameter attributes end with "$EOL$", so the indent is written again after them
                 ' before the type.
-                Dim s As String = Me.FormatAttributes(param1.Attributes)
-                If s.Length > 0 Then
-                    builder.Append(s)
+                Dim attributesText As String = Me.FormatAttributes(param.Attributes)
+                If attributesText.Length > 0 Then
+                    builder.Append(attributesText)
                     builder.Append("   ")
                 End If
 
-                If param1.IsParamArray Then builder.Append("[ParamArray] ")
-                builder.Append(Me.GetTypeString(param1.TypeRef))
-                If param1.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+                If param.IsParamArray Then builder.Append("[ParamArray] ")
+                builder.Append(Me.GetTypeString(param.TypeRef))
+                If param.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                     builder.Append(" __gc*")
                 End If
                 ' A parameter that is not ByVal is written as a reference with "&".
-                If Not param1.IsByVal Then builder.Append("&")
+                If Not param.IsByVal Then builder.Append("&")
 
                 ' The parameter name is enclosed in the "$i$" and "$ii$" markers.
                 builder.Append(" $i$")
-                builder.Append(param1.Name)
+                builder.Append(param.Name)
                 builder.Append("$ii$")
-                If Not param1.IsParamArray Then
-                    builder.Append(FormatManagedArraySuffix((param1.TypeRef.ArraySuffix)))
+                If Not param.IsParamArray Then
+                    builder.Append(FormatManagedArraySuffix((param.TypeRef.ArraySuffix)))
                 Else
                     ' A ParamArray always gets " __gc[]" in place of its own array suffix.
                     builder.Append(" __gc[]")
@@ -674,22 +674,22 @@ Friend Class CppDeclarationWriter
         If Me._codeMember.GetParamCollection().Count > 0 Then
             Dim builder As New System.Text.StringBuilder
             Dim isFirst As Boolean = True
-            For Each param1 As ParamInfo In Me._codeMember.GetParamCollection()
+            For Each param As ParamInfo In Me._codeMember.GetParamCollection()
 
                 ' The title form keeps all parameters on one line, without names, links or
                 ' markers, and uses "*" in place of " __gc*".
                 If Not isFirst Then builder.Append(", ")
                 isFirst = False
-                If param1.IsParamArray Then builder.Append("[ParamArray] ")
-                builder.Append(ToCppTypeName(param1.TypeRef.ShortName))
-                If param1.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
+                If param.IsParamArray Then builder.Append("[ParamArray] ")
+                builder.Append(ToCppTypeName(param.TypeRef.ShortName))
+                If param.TypeRef.ReferenceKind <> Zalnolor.VSdocman.TriState.False Then
                     builder.Append("*")
                 End If
-                If Not param1.IsByVal Then builder.Append("&")
-                If param1.IsParamArray Then
+                If Not param.IsByVal Then builder.Append("&")
+                If param.IsParamArray Then
                     builder.Append("[]")
                 Else
-                    builder.Append(FormatArrayBrackets(param1.TypeRef.ArraySuffix))
+                    builder.Append(FormatArrayBrackets(param.TypeRef.ArraySuffix))
                 End If
             Next
             Return builder.ToString
