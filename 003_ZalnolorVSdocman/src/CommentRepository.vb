@@ -1592,29 +1592,29 @@ Friend Class CommentRepository
         Try
             enumerator = codeElements.GetEnumerator()
             While enumerator.MoveNext
-                Dim obj As EnvDTE.CodeElement
-                obj = DirectCast(enumerator.Current, EnvDTE.CodeElement)
+                Dim element As EnvDTE.CodeElement
+                element = DirectCast(enumerator.Current, EnvDTE.CodeElement)
                 Dim Key As String
                 Try
-                    Select Case obj.Kind
+                    Select Case element.Kind
                         Case EnvDTE.vsCMElement.vsCMElementFunction
                             ' Functions and properties are keyed by their prototype string, other
                             ' elements by full name. An element whose key cannot be read is
                             ' skipped together with its children. A later element with the same
                             ' key overwrites the earlier one.
-                            Key = DirectCast(obj, EnvDTE.CodeFunction).Prototype(64)
+                            Key = DirectCast(element, EnvDTE.CodeFunction).Prototype(64)
                         Case EnvDTE.vsCMElement.vsCMElementProperty
-                            Key = DirectCast(obj, EnvDTE.CodeProperty).Prototype(64)
+                            Key = DirectCast(element, EnvDTE.CodeProperty).Prototype(64)
                         Case Else
-                            Key = obj.FullName
+                            Key = element.FullName
                     End Select
                 Catch
                     Key = String.Empty
                 End Try
                 If Key.Length > 0 Then
-                    elementsByKey(Key) = obj
-                    If obj.IsCodeType Then
-                        LoopAllNestedCodeElements(DirectCast(obj, EnvDTE.CodeType).Members, elementsByKey)
+                    elementsByKey(Key) = element
+                    If element.IsCodeType Then
+                        LoopAllNestedCodeElements(DirectCast(element, EnvDTE.CodeType).Members, elementsByKey)
                     End If
                 End If
             End While
@@ -1751,18 +1751,18 @@ Friend Class CommentRepository
         Dim existingStructure As CodeMember2 = Nothing
         Dim existingClass As CodeMember2 = Nothing
         Try
-            Dim obj As CodeMember2 = CodeMember2.CreateFor(parentElement, codeElement, Me, ProjectProfile, True)
+            Dim member As CodeMember2 = CodeMember2.CreateFor(parentElement, codeElement, Me, ProjectProfile, True)
             ' The counter advances even for elements that are filtered out later, so sort orders
             ' have gaps but keep source order.
-            obj.SortOrder = CStr(_sortIndex)
+            member.SortOrder = CStr(_sortIndex)
             _sortIndex += 1
 
-            If obj IsNot Nothing Then
-                If Not TypeOf obj Is NamespaceDocElement Then
+            If member IsNot Nothing Then
+                If Not TypeOf member Is NamespaceDocElement Then
                     ' Namespaces skip this filter. Any access level not listed, and any level the
                     ' profile excludes, returns before the children step below, so the members of
                     ' a skipped type are never visited.
-                    Select Case obj.Accessibility
+                    Select Case member.Accessibility
                         Case EnvDTE.vsCMAccess.vsCMAccessPublic
                             If Not ProjectProfile.comPublic Then Return
                         Case EnvDTE.vsCMAccess.vsCMAccessPrivate
@@ -1783,134 +1783,134 @@ Friend Class CommentRepository
                 Dim isAccepted As Boolean = False
                 Dim uniqueCrefId As String
                 Select Case True
-                    Case TypeOf obj Is ClassElement
-                        If obj.MemberElement.Kind = EnvDTE.vsCMElement.vsCMElementModule Then
+                    Case TypeOf member Is ClassElement
+                        If member.MemberElement.Kind = EnvDTE.vsCMElement.vsCMElementModule Then
                             If ProjectProfile.comStdModule Then
-                                obj.CommentLines = obj.ParseExistingComment()
-                                If ShouldAddCommentedCodeElement(obj) Then
+                                member.CommentLines = member.ParseExistingComment()
+                                If ShouldAddCommentedCodeElement(member) Then
                                     collection = _modules
                                     isAccepted = True
                                 End If
                             End If
                         ElseIf ProjectProfile.comObject Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
-                                uniqueCrefId = obj.UniqueCrefId
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
+                                uniqueCrefId = member.UniqueCrefId
                                 ' Partial classes arrive once per file under the same cref id. The
                                 ' first comment found is kept. A later part only supplies a
                                 ' comment when the stored part has none, and duplicates are only
                                 ' logged.
-                                If _modules.TryGetByCrefId(uniqueCrefId, existingClass) AndAlso obj.HasComment Then
+                                If _modules.TryGetByCrefId(uniqueCrefId, existingClass) AndAlso member.HasComment Then
                                     If Not existingClass.HasComment Then
-                                        existingClass.CommentLines = obj.CommentLines
-                                        existingClass.CommentFormat = obj.CommentFormat
+                                        existingClass.CommentLines = member.CommentLines
+                                        existingClass.CommentFormat = member.CommentFormat
                                         existingClass.HasComment = True
                                     Else
-                                        HelpSettings.Logger.WriteProfile("Partial class " & obj.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingClass.ContainingItem.Name & ".", obj)
+                                        HelpSettings.Logger.WriteProfile("Partial class " & member.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingClass.ContainingItem.Name & ".", member)
                                     End If
                                 End If
                                 collection = _modules
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is FieldDocElement
+                    Case TypeOf member Is FieldDocElement
                         ' "And" binds tighter than "OrElse". A field is taken when constants are
                         ' documented, or when it is an enum item and enumerations are documented.
                         ' Enum items therefore end up in _constants too.
-                        If ProjectProfile.comConstant OrElse obj.IsEnumItem And ProjectProfile.comEnumeration Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                        If ProjectProfile.comConstant OrElse member.IsEnumItem And ProjectProfile.comEnumeration Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _constants
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is MethodDocumentation
+                    Case TypeOf member Is MethodDocumentation
                         If ProjectProfile.comDeclare Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _declares
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is DelegateMember
+                    Case TypeOf member Is DelegateMember
                         If ProjectProfile.comDelegate Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _delegates
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is EnumDocElement
+                    Case TypeOf member Is EnumDocElement
                         If ProjectProfile.comEnumeration Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _enumerations
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is EventMember
+                    Case TypeOf member Is EventMember
                         If ProjectProfile.comEvent Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _events
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is InterfaceElement
+                    Case TypeOf member Is InterfaceElement
                         If ProjectProfile.comInterface Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _interfaces
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is MethodMember
+                    Case TypeOf member Is MethodMember
                         If ProjectProfile.comMethod Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If Not ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If Not ShouldAddCommentedCodeElement(member) Then
                                 ' Records undocumented methods by FullName so that
                                 ' ShouldAdd(DocReference, CodeMember2) hides inherited external
                                 ' members with the same name instead of showing them in place of
                                 ' this one.
-                                _excludedMembers.AddWithCrefId(obj, obj.FullName)
+                                _excludedMembers.AddWithCrefId(member, member.FullName)
                             Else
                                 collection = _methods
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is PropertyDocumenter
+                    Case TypeOf member Is PropertyDocumenter
                         If ProjectProfile.comProperty Then
                             ' Edit points are copied before the comment is parsed, so the parser
                             ' sees the range passed by the caller rather than the element's own.
                             If startPoint IsNot Nothing Then
-                                obj.StartPoint = startPoint.CreateEditPoint()
-                                obj.StartPoint.MoveToAbsoluteOffset(startPoint.AbsoluteCharOffset)
+                                member.StartPoint = startPoint.CreateEditPoint()
+                                member.StartPoint.MoveToAbsoluteOffset(startPoint.AbsoluteCharOffset)
                             End If
                             If endPoint IsNot Nothing Then
-                                obj.EndPoint = endPoint.CreateEditPoint()
-                                obj.EndPoint.MoveToAbsoluteOffset(endPoint.AbsoluteCharOffset)
+                                member.EndPoint = endPoint.CreateEditPoint()
+                                member.EndPoint.MoveToAbsoluteOffset(endPoint.AbsoluteCharOffset)
                             End If
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _properties
                                 isAccepted = True
                             Else
                                 ' Same as for methods: the FullName key lets the inherited-member
                                 ' lookups skip an external property that this excluded one hides.
-                                _excludedMembers.AddWithCrefId(obj, obj.FullName)
+                                _excludedMembers.AddWithCrefId(member, member.FullName)
                             End If
                         End If
-                    Case TypeOf obj Is StructureDocElement
+                    Case TypeOf member Is StructureDocElement
                         If ProjectProfile.comStructure Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
-                                uniqueCrefId = obj.UniqueCrefId
-                                If _structures.TryGetByCrefId(uniqueCrefId, existingStructure) AndAlso obj.HasComment Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
+                                uniqueCrefId = member.UniqueCrefId
+                                If _structures.TryGetByCrefId(uniqueCrefId, existingStructure) AndAlso member.HasComment Then
                                     If existingStructure.HasComment Then
-                                        HelpSettings.Logger.WriteProfile("Partial structure " & obj.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingStructure.ContainingItem.Name & ".", obj)
+                                        HelpSettings.Logger.WriteProfile("Partial structure " & member.UniqueCrefId & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingStructure.ContainingItem.Name & ".", member)
                                     Else
-                                        existingStructure.CommentLines = obj.CommentLines
-                                        existingStructure.CommentFormat = obj.CommentFormat
+                                        existingStructure.CommentLines = member.CommentLines
+                                        existingStructure.CommentFormat = member.CommentFormat
                                         existingStructure.HasComment = True
                                     End If
                                 End If
@@ -1918,41 +1918,41 @@ Friend Class CommentRepository
                                 isAccepted = True
                             End If
                         End If
-                    Case TypeOf obj Is NamespaceDocElement
-                        obj.CommentLines = obj.ParseExistingComment()
-                        If ShouldAddCommentedCodeElement(obj) Then
-                            uniqueCrefId = obj.UniqueCrefId
-                            If _namespaces.TryGetByCrefId(uniqueCrefId, existingNamespace) AndAlso obj.HasComment Then
+                    Case TypeOf member Is NamespaceDocElement
+                        member.CommentLines = member.ParseExistingComment()
+                        If ShouldAddCommentedCodeElement(member) Then
+                            uniqueCrefId = member.UniqueCrefId
+                            If _namespaces.TryGetByCrefId(uniqueCrefId, existingNamespace) AndAlso member.HasComment Then
                                 If existingNamespace.HasComment Then
-                                    HelpSettings.Logger.WriteProfile("Namespace " & obj.FullName & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingNamespace.ContainingItem.Name & ".", obj)
+                                    HelpSettings.Logger.WriteProfile("Namespace " & member.FullName & " has duplicate comment in " & codeElement.ProjectItem.Name & ". Using comment from " & existingNamespace.ContainingItem.Name & ".", member)
                                 Else
-                                    existingNamespace.CommentLines = obj.CommentLines
-                                    existingNamespace.CommentFormat = obj.CommentFormat
+                                    existingNamespace.CommentLines = member.CommentLines
+                                    existingNamespace.CommentFormat = member.CommentFormat
                                     existingNamespace.HasComment = True
                                 End If
                             End If
                             collection = _namespaces
                             isAccepted = True
                         End If
-                    Case TypeOf obj Is VariableElement
+                    Case TypeOf member Is VariableElement
                         If ProjectProfile.comVariable Then
-                            obj.CommentLines = obj.ParseExistingComment()
-                            If ShouldAddCommentedCodeElement(obj) Then
+                            member.CommentLines = member.ParseExistingComment()
+                            If ShouldAddCommentedCodeElement(member) Then
                                 collection = _variables
                                 isAccepted = True
                             End If
                         End If
                 End Select
                 If isAccepted Then
-                    obj.ComputeProperties()
-                    If _typeFilter.Matches(obj) Then
-                        uniqueCrefId = obj.UniqueCrefId
-                        collection.AddWithCrefId(obj, uniqueCrefId)
-                        AllItems.AddWithCrefId(obj, uniqueCrefId)
+                    member.ComputeProperties()
+                    If _typeFilter.Matches(member) Then
+                        uniqueCrefId = member.UniqueCrefId
+                        collection.AddWithCrefId(member, uniqueCrefId)
+                        AllItems.AddWithCrefId(member, uniqueCrefId)
                         ' Extension methods are also listed in _extensionMethods, which
                         ' GetExtensionMethodMembers scans to attach them to the types they extend.
-                        If collection Is _methods AndAlso DirectCast(obj, MethodMember).IsExtensionMethod Then
-                            _extensionMethods.AddWithCrefId(obj, uniqueCrefId)
+                        If collection Is _methods AndAlso DirectCast(member, MethodMember).IsExtensionMethod Then
+                            _extensionMethods.AddWithCrefId(member, uniqueCrefId)
                         End If
                     End If
                 End If
@@ -2174,8 +2174,8 @@ Friend Class CommentRepository
 
                 Dim codeModelObject As EnvDTE.FileCodeModel = DteProjectHelper.GetFileCodeModel(projectItem)
                 If codeModelObject IsNot Nothing Then
-                    For Each vSCodeElement1 As EnvDTE.CodeElement In codeModelObject.CodeElements
-                        For Each element As CodeMember2 In GetCommentStasherCodeElements(vSCodeElement1, vSCodeElement1)
+                    For Each codeElement As EnvDTE.CodeElement In codeModelObject.CodeElements
+                        For Each element As CodeMember2 In GetCommentStasherCodeElements(codeElement, codeElement)
                             codeElementsToDocument.TryAdd(element, element.UniqueCrefId)
                         Next
                     Next
