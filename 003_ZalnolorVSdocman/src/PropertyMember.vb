@@ -66,14 +66,14 @@ Friend Class PropertyMember
                     _indexer = String.Empty
                     att = Me.FindAttribute("System.Runtime.CompilerServices.IndexerNameAttribute")
                     If Not att Is Nothing Then
-                        Dim str As String = att.Value
-                        If str.Length Then
+                        Dim attributeValue As String = att.Value
+                        If attributeValue.Length Then
                             ' This drops the first and last characters, the quotes around the
                             ' attribute argument, so a value of six characters keeps the
                             ' middle four. A one-character value throws and ends in the Catch,
                             ' giving an empty name.
-                            str = str.Substring(1, str.Length - 2)
-                            _indexer = str
+                            attributeValue = attributeValue.Substring(1, attributeValue.Length - 2)
+                            _indexer = attributeValue
                         Else
                             _indexer = String.Empty
                         End If
@@ -313,10 +313,10 @@ Friend Class PropertyMember
                     ' or below stops the loop when no closing bracket is found.
                     Do While _declarationWithoutParams.StartsWith("[")
                         ' Odstran atributy.
-                        Dim idx2 As Integer = StringHelper.IndexOfOutsideQuotes(_declarationWithoutParams, "]", 1)
-                        If idx2 <= 0 Then Exit Do
+                        Dim closeIndex As Integer = StringHelper.IndexOfOutsideQuotes(_declarationWithoutParams, "]", 1)
+                        If closeIndex <= 0 Then Exit Do
 
-                        _declarationWithoutParams = Mid(_declarationWithoutParams, idx2 + 1).TrimStart
+                        _declarationWithoutParams = Mid(_declarationWithoutParams, closeIndex + 1).TrimStart
                     Loop
 
                     ' Cut at first '(' in order to remove the parameter list.
@@ -483,30 +483,30 @@ Friend Class PropertyMember
             params.Add(ce)
         Next
 
-        Dim str As String
+        Dim paramList As String
         ' A property without parameters gets no parentheses at all. Otherwise the list is
         ' comma-separated with no spaces and uses [] for arrays, e.g.
         ' "(System.Int32,System.String[])".
         If params.Count = 0 Then
-            str = String.Empty
+            paramList = String.Empty
         Else
-            str = "("
+            paramList = "("
             For Each ce In params
                 Dim param As CodeParameter = CType(ce, CodeParameter)
-                If isParam Then str &= ","
-                str &= Me.GetTypeRefFullName(param.Type, Me)   ' vraci napr. System.String[]
+                If isParam Then paramList &= ","
+                paramList &= Me.GetTypeRefFullName(param.Type, Me)   ' vraci napr. System.String[]
 
                 ' Pokud je pole vicerozmerne, pouziva VB COM nepochopitelne syntaxi, napr. String(,).
                 ' To pokud mozno co nejlogictejsi zmenit na String[,].
-                str &= CodeMember2.GetParamTypeText(param, "[", "]")
+                paramList &= CodeMember2.GetParamTypeText(param, "[", "]")
 
                 isParam = True
             Next
 
-            str &= ")"
+            paramList &= ")"
         End If
 
-        Return str
+        Return paramList
     End Function
 
     Protected Friend Overrides Function GetParamListShort() As String
@@ -531,28 +531,28 @@ Friend Class PropertyMember
             params.Add(ce)
         Next
 
-        Dim str As String
+        Dim paramList As String
         ' This is the display form: ", " between types and VB-style () array brackets, e.g.
         ' "(Integer, String())". It is empty when there are no parameters.
         If params.Count Then
-            str = "("
+            paramList = "("
             For Each ce In params
                 Dim param As CodeParameter = CType(ce, CodeParameter)
-                If isParam Then str &= ", "
+                If isParam Then paramList &= ", "
                 Dim paramType As String = Me.GetElementTypeName(param.Type)
-                str &= paramType
+                paramList &= paramType
 
                 ' Pokud je pole vicerozmerne, pouziva VB COM nepochopitelne syntaxi, napr. String(,).
                 ' To pokud mozno co nejlogictejsi zmenit na String(,).
-                str &= CodeMember2.GetParamTypeText(param, "(", ")")
+                paramList &= CodeMember2.GetParamTypeText(param, "(", ")")
                 isParam = True
             Next
-            str &= ")"
+            paramList &= ")"
         Else
-            str = String.Empty
+            paramList = String.Empty
         End If
 
-        Return str
+        Return paramList
     End Function
 
     Protected Friend Overrides Function GetParamCollection() As MemberEntryCollection
