@@ -633,9 +633,9 @@ Friend Class PropertyDocumenter
     Protected Friend Overrides Sub ComputeProperties()
         ' Reading these members fills their cached fields; the values themselves are discarded.
         MyBase.ComputeProperties()
-        Dim flag As Boolean
-        flag = HasGetter
-        flag = HasSetter
+        Dim hasAccessor As Boolean
+        hasAccessor = HasGetter
+        hasAccessor = HasSetter
         Dim access As EnvDTE.vsCMAccess
         access = GetterAccess
         access = SetterAccess
