@@ -71,9 +71,9 @@ Friend Class StructureDocElement
                                 Dim interfaceString As String = line.Substring("Implements ".Length)
                                 Dim interfaceItems As String() = TypeReference.SplitTypeList(interfaceString)
                                 For Each interfaceItem As String In interfaceItems
-                                    Dim interface2 As New TypeReference(interfaceItem, Me, Me.Repository)
-                                    If Me.IsImplemented(interface2, codeInterfaces) Then
-                                        interfaces.Add(interface2)
+                                    Dim interfaceRef As New TypeReference(interfaceItem, Me, Me.Repository)
+                                    If Me.IsImplemented(interfaceRef, codeInterfaces) Then
+                                        interfaces.Add(interfaceRef)
                                     End If
                                 Next
                             End If
@@ -242,12 +242,12 @@ Friend Class StructureDocElement
     End Function
 
     Private Function IsInheritsOrImplementsLine(ByVal text As String) As Boolean
-        Dim flag As Boolean = False
+        Dim isMatch As Boolean = False
         text = StringHelper.TrimLeadingBlanks(text)
         ' An empty or blank line counts as a match, so the scan can pass blank lines between the
         ' declaration and its Implements lines.
-        If text.StartsWith("Inherits ") Or text.StartsWith("Inherits" & vbTab) Or text.StartsWith("Implements ") Or text.StartsWith("Implements" & vbTab) Or text.Length = 0 Then flag = True
-        Return flag
+        If text.StartsWith("Inherits ") Or text.StartsWith("Inherits" & vbTab) Or text.StartsWith("Implements ") Or text.StartsWith("Implements" & vbTab) Or text.Length = 0 Then isMatch = True
+        Return isMatch
     End Function
     Friend Overrides Function GetThreadSafety(ByVal project As IProjectDocumentation) As GenerationOptions
         Return project.GetThreadSafety()
