@@ -124,11 +124,11 @@ Friend Class EnumDocElement
             For Each itmx As DocReference In list
                 Try
                     Dim itm As CodeMember2 = itmx.Target
-                    Dim str As String = itm.ReadSummary(Nothing)
+                    Dim summary As String = itm.ReadSummary(Nothing)
                     ' An empty summary becomes a single space so the label is never empty. An
                     ' entry that fails keeps its previous label, and the rest are still processed.
-                    If str.Length = 0 Then str = " "
-                    itmx.Label = str
+                    If summary.Length = 0 Then summary = " "
+                    itmx.Label = summary
                 Catch
                 End Try
             Next
