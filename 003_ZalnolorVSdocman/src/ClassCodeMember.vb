@@ -18,8 +18,8 @@ Friend Class ClassCodeMember
     ''' This type adds no state, so copying the base rule is a complete clone.
     ''' </summary>
     Friend Overrides Function Clone() As CommentRule
-        Dim obj As New ClassCodeMember()
-        MyBase.CopyTo(obj)
-        Return obj
+        Dim copy As New ClassCodeMember()
+        MyBase.CopyTo(copy)
+        Return copy
     End Function
 End Class
