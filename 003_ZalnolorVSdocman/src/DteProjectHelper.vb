@@ -514,20 +514,20 @@ Public Class DteProjectHelper
     ''' Returns solution full path or an empty string
     ''' </summary>
     Friend Shared Function GetSolutionPath(ByVal solution As EnvDTE.Solution) As String
-        Dim str As String = String.Empty
+        Dim solutionPath As String = String.Empty
         Try
-            str = solution.FullName
+            solutionPath = solution.FullName
             ' When FullName is empty, the solution's Path property is tried.
-            If String.IsNullOrEmpty(str) Then
-                str = CStr(solution.Properties.Item("Path").Value)
-                If str Is Nothing Then
-                    str = String.Empty
+            If String.IsNullOrEmpty(solutionPath) Then
+                solutionPath = CStr(solution.Properties.Item("Path").Value)
+                If solutionPath Is Nothing Then
+                    solutionPath = String.Empty
                 End If
             End If
         Catch
-            str = String.Empty
+            solutionPath = String.Empty
         End Try
-        Return str
+        Return solutionPath
     End Function
 
     ''' <summary>
