@@ -194,13 +194,13 @@ Friend Class ReferenceSelectDlg
                 ' empty doc comment id.
                 rootSymbol.Kind = SymbolKind.KindNone
                 If rootSymbol.Children.Count > 0 Then
-                    Dim treeNode1 As TreeNode = Me.TreeView1.Nodes.Add(currentProjectLabel)
-                    treeNode1.Tag = rootSymbol
+                    Dim currentProjectNode As TreeNode = Me.TreeView1.Nodes.Add(currentProjectLabel)
+                    currentProjectNode.Tag = rootSymbol
                     ' Index 14 is the closed-root image. AfterExpand swaps it to 15 and
                     ' AfterCollapse swaps it back.
-                    treeNode1.ImageIndex = 14
-                    treeNode1.SelectedImageIndex = treeNode1.ImageIndex
-                    Me.AddChildNodes(treeNode1)
+                    currentProjectNode.ImageIndex = 14
+                    currentProjectNode.SelectedImageIndex = currentProjectNode.ImageIndex
+                    Me.AddChildNodes(currentProjectNode)
                 End If
             End If
 
@@ -784,15 +784,15 @@ Friend Class ReferenceSelectDlg
     ''' "C:\Docs\out\img\a.htm" against "C:\Docs\out" gives "img\a.htm".
     ''' </summary>
     Private Function MakeRelativePath(ByVal filePath As String, ByVal basePath As String) As String
-        Dim uri1 As Uri
+        Dim fileUri As Uri
         Dim result As String = Nothing
         Try
-            uri1 = New Uri(filePath)
+            fileUri = New Uri(filePath)
             If Not (basePath.EndsWith("\")) Then
                 basePath = basePath + "\"
             End If
-            Dim uri2 As Uri = New Uri(basePath)
-            result = uri2.MakeRelativeUri(uri1).ToString
+            Dim baseUri As Uri = New Uri(basePath)
+            result = baseUri.MakeRelativeUri(fileUri).ToString
             ' basePath always contains a backslash here. So separators are always turned back
             ' to backslashes, and escapes such as "%20" are always decoded.
             If (basePath.Contains("\")) Then
@@ -1779,9 +1779,9 @@ Friend Class ReferenceSelectDlg
             End If
 
             If Not Me.ParameterList.Equals(parameters) Then
-                Dim count1 As Integer = (Me.ParameterList.Length - Me.ParameterList.Replace(",", "").Length)
-                Dim count2 As Integer = (parameters.Length - parameters.Replace(",", "").Length)
-                If (count1 = count2) Then
+                Dim symbolCommaCount As Integer = (Me.ParameterList.Length - Me.ParameterList.Replace(",", "").Length)
+                Dim referenceCommaCount As Integer = (parameters.Length - parameters.Replace(",", "").Length)
+                If (symbolCommaCount = referenceCommaCount) Then
                     parameters = Me.NormalizeParameters(parameters)
 
                     If Not Me.sourceElement Is Nothing Then
@@ -1828,14 +1828,14 @@ Friend Class ReferenceSelectDlg
         End Function
 
         Private Function NormalizeParameters(ByVal parameters As String) As String
-            Dim builder1 As New System.Text.StringBuilder(parameters)
+            Dim builder As New System.Text.StringBuilder(parameters)
 
-            builder1.Replace("[]", "()")
-            builder1.Replace("@", "")
-            builder1.Replace(" ", "")
-            builder1.Replace(",", ", ")
+            builder.Replace("[]", "()")
+            builder.Replace("@", "")
+            builder.Replace(" ", "")
+            builder.Replace(",", ", ")
 
-            Return builder1.ToString()
+            Return builder.ToString()
         End Function
 
     End Class
@@ -1852,12 +1852,12 @@ Friend Class ReferenceSelectDlg
         ''' under Custom Topics compare equal, so text does not reorder them.
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
-            Dim node1 As TreeNode = DirectCast(x, TreeNode)
-            Dim node2 As TreeNode = DirectCast(y, TreeNode)
+            Dim xNode As TreeNode = DirectCast(x, TreeNode)
+            Dim yNode As TreeNode = DirectCast(y, TreeNode)
 
-            If node1.Parent IsNot Nothing Then
-                If GetRootText(node1) <> customTopicsLabel Then
-                    Return String.Compare(node1.Text, node2.Text)
+            If xNode.Parent IsNot Nothing Then
+                If GetRootText(xNode) <> customTopicsLabel Then
+                    Return String.Compare(xNode.Text, yNode.Text)
                 End If
             End If
             Return 0
