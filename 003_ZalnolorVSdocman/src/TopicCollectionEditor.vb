@@ -603,20 +603,20 @@ Friend Class TopicCollectionEditor
         Next
         baseId = Topic2.StripTopicName(baseId)
         Dim candidate As String = baseId
-        Dim num As Integer = 2
-        ' Every change to candidate restarts the scan over all topics. num only grows, so the loop
+        Dim nextSuffix As Integer = 2
+        ' Every change to candidate restarts the scan over all topics. nextSuffix only grows, so the loop
         ' ends once a free suffix is found.
         While True
-            Dim flag As Boolean = False
+            Dim idTaken As Boolean = False
             For Each topic In allTopics
                 If topic IsNot ownTopic AndAlso topic.Id.Substring(2).ToLower.Equals(candidate.ToLower) Then
-                    flag = True
-                    candidate = baseId & "_" & num.ToString
-                    num += 1
+                    idTaken = True
+                    candidate = baseId & "_" & nextSuffix.ToString
+                    nextSuffix += 1
                     Exit For
                 End If
             Next
-            If Not flag Then
+            If Not idTaken Then
                 Return candidate
             End If
         End While
