@@ -54,7 +54,7 @@ Friend Class FileSaver
     ''' call fails, since no dialog is shown then, or for an unexpected dialog answer.
     ''' </summary>
     Friend Shared Function WriteFile(ByVal fileName As String, ByVal container As String, Optional ByVal isRetryAfterError As Boolean = False) As Integer
-        Dim flag As Boolean = True
+        Dim keepTrying As Boolean = True
         Dim result As Integer = 2
         ' Order matters. CRLF becomes CR first, then every CR becomes CRLF, so "a\r\nb\rc"
         ' ends as "a\r\nb\r\nc". Reversing the steps would give "\r\n\n". A bare LF is left
@@ -62,8 +62,8 @@ Friend Class FileSaver
         container = container.Replace(vbCrLf, vbCr)
         container = container.Replace(vbCr, vbCrLf)
         ' Repeats only while the error handler answers retry.
-        While flag
-            flag = False
+        While keepTrying
+            keepTrying = False
             Try
                 Dim writer As StreamWriter
                 Dim mode As FileEncodingMode = CurrentEncodingMode
@@ -83,15 +83,15 @@ Friend Class FileSaver
                 End Try
                 result = 0
             Catch e As Exception
-                Dim j As Integer
+                Dim answer As Integer
                 If isRetryAfterError Then
-                    j = 3
+                    answer = 3
                 Else
-                    j = HandleFileError(fileName, e, "saving")
+                    answer = HandleFileError(fileName, e, "saving")
                 End If
-                Select Case j
+                Select Case answer
                     Case 0
-                        flag = True
+                        keepTrying = True
                     Case 1
                         result = 1
                         Exit While
@@ -113,13 +113,13 @@ Friend Class FileSaver
     ''' </summary>
     Friend Shared Function AppendToFile(ByVal fileName As String, ByVal container As String, _
     Optional ByVal isRetryAfterError As Boolean = False) As Integer
-        Dim flag As Boolean = True
+        Dim keepTrying As Boolean = True
         Dim result As Integer = 2
         ' Same CRLF normalization as WriteFile; the order of the two replacements matters.
         container = container.Replace(vbCrLf, vbCr)
         container = container.Replace(vbCr, vbCrLf)
-        While flag
-            flag = False
+        While keepTrying
+            keepTrying = False
             Try
                 Dim writer As StreamWriter
                 Dim mode As FileEncodingMode = CurrentEncodingMode
@@ -137,15 +137,15 @@ Friend Class FileSaver
                 End Try
                 result = 0
             Catch e As Exception
-                Dim j As Integer
+                Dim answer As Integer
                 If isRetryAfterError Then
-                    j = 3
+                    answer = 3
                 Else
-                    j = HandleFileError(fileName, e, "saving")
+                    answer = HandleFileError(fileName, e, "saving")
                 End If
-                Select Case j
+                Select Case answer
                     Case 0
-                        flag = True
+                        keepTrying = True
                     Case 1
                         result = 1
                         Exit While
