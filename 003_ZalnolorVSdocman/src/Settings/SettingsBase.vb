@@ -13,12 +13,12 @@ Friend MustInherit Class SettingsBase
         Try
             ' Only items under source control that are not yet checked out are checked out, so the
             ' overwrite below can succeed.
-            Dim flag As Boolean = (dte.SourceControl.IsItemUnderSCC(targetFile) AndAlso Not dte.SourceControl.IsItemCheckedOut(targetFile))
-            If flag Then
+            Dim needsCheckout As Boolean = (dte.SourceControl.IsItemUnderSCC(targetFile) AndAlso Not dte.SourceControl.IsItemCheckedOut(targetFile))
+            If needsCheckout Then
                 dte.SourceControl.CheckOutItem(targetFile)
             End If
             File.Copy(sourceFile, targetFile, True)
-        Catch exception1 As UnauthorizedAccessException
+        Catch ex As UnauthorizedAccessException
             ' Only access denial shows the warning. Any other failure is ignored silently.
             ShowSettingsWarning(targetFile, dte, showWarning)
             Exit Try
@@ -32,8 +32,8 @@ Friend MustInherit Class SettingsBase
         Try
             ' The dialog is suppressed while HelpSettings.ForceRebuild is set, and also when the
             ' caller passes showWarning as False.
-            Dim flag As Boolean = Not HelpSettings.ForceRebuild
-            If flag Then
+            Dim warningAllowed As Boolean = Not HelpSettings.ForceRebuild
+            If warningAllowed Then
                 If showWarning Then
                     Dim warningDialog As New Gui.SettingsWarning(dte, settingsFile)
                     warningDialog.ShowDialog()
