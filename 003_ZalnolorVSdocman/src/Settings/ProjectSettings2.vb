@@ -144,8 +144,8 @@ Friend Class ProjectSettings2
             .templatePath = .ResolvedTemplateFolder & "\" & .templatePath
             ' Example: folder "C:\T" and stored "a.vbdt" give "C:\T\a.vbdt". If that file is
             ' missing, the default template is used and the folder is reset to its macro form.
-            Dim flag As Boolean = System.IO.File.Exists(.templatePath)
-            If Not flag Then
+            Dim templateExists As Boolean = System.IO.File.Exists(.templatePath)
+            If Not templateExists Then
                 .templatePath = HelpSettings.CurrentDocPath & "\Templates\" & DefaultTemplateName
                 .templateFolder = "$(" & "VSdocmanDir" & ")" & "Templates"
             End If
