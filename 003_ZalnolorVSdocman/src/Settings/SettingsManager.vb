@@ -308,9 +308,9 @@ Namespace Settings
         ''' (format "N") and ".vsdoc". A new GUID per call keeps the files apart.
         ''' </summary>
         Private Shared Function GetTempFilePath(ByVal extension As String) As String
-            Dim str As String = "vsdocman_"
+            Dim prefix As String = "vsdocman_"
             Dim id As Guid = Guid.NewGuid()
-            Dim path As String = str & id.ToString("N") & extension
+            Dim path As String = prefix & id.ToString("N") & extension
             path = IO.Path.Combine(IO.Path.GetTempPath(), path)
             Return path
         End Function
