@@ -383,13 +383,13 @@ Partial Class Preferences
     ''' gives Black. Eight digits after "#" make ten hex digits, which overflow Integer and also
     ''' give Black.
     ''' </summary>
-    Private Shared Function HexStringToColor(str As String) As Drawing.Color
+    Private Shared Function HexStringToColor(hexText As String) As Drawing.Color
         Dim result As Drawing.Color
         Try
             Dim argb As Integer
-            str = str.Substring(1)  ' remove #
-            str = "FF" & str        ' add alpha
-            argb = Integer.Parse(str, Globalization.NumberStyles.HexNumber)
+            hexText = hexText.Substring(1)  ' remove #
+            hexText = "FF" & hexText        ' add alpha
+            argb = Integer.Parse(hexText, Globalization.NumberStyles.HexNumber)
             result = Drawing.Color.FromArgb(argb)
         Catch
             result = Drawing.Color.Black
@@ -404,11 +404,11 @@ Partial Class Preferences
     ''' </summary>
     Private Sub setDefaultAutoCommentSettings()
         Dim defaultSettings As String
-        Dim str As System.IO.Stream = EmbeddedResources.OpenResource("defaultPreferences.xml")
-        Dim reader As New System.IO.StreamReader(str)
+        Dim stream As System.IO.Stream = EmbeddedResources.OpenResource("defaultPreferences.xml")
+        Dim reader As New System.IO.StreamReader(stream)
         defaultSettings = reader.ReadToEnd()
         reader.Close()
-        str.Close()
+        stream.Close()
         ' load defaults to settings object
         Dim xd As New Xml.XmlDocument()
         xd.LoadXml(defaultSettings)
