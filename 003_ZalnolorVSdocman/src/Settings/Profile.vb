@@ -220,12 +220,12 @@ Namespace Settings
                 'Only property types that HAVE equals() CAN be OK.
                 If lProp.PropertyType.IsPrimitive OrElse lProp.PropertyType.IsEnum OrElse lProp.PropertyType Is GetType(String) OrElse lProp.PropertyType.IsSubclassOf(GetType(Profile)) Then
                     Dim lValue As Object = Me.Item(lProp.Name)
-                    Dim lValue2 As Object = profile.Item(lProp.Name)
+                    Dim lOtherValue As Object = profile.Item(lProp.Name)
                     ' Two Nothing values count as equal, while exactly one Nothing makes the
                     ' profiles unequal. Reading through Item creates default entries in both
                     ' profiles as a side effect.
-                    If Not lValue Is Nothing OrElse Not lValue2 Is Nothing Then
-                        If lValue Is Nothing OrElse lValue2 Is Nothing OrElse Not lValue.Equals(lValue2) Then Return False
+                    If Not lValue Is Nothing OrElse Not lOtherValue Is Nothing Then
+                        If lValue Is Nothing OrElse lOtherValue Is Nothing OrElse Not lValue.Equals(lOtherValue) Then Return False
                     End If
                 End If
             Next
