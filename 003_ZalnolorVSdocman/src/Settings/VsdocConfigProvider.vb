@@ -489,8 +489,8 @@ Namespace Settings
                             parentNode = insertProfileXml(profileName)
                         End If
 
-                        Dim parent2 As XmlNode = insertSettingsGroup(settingsGroup, parentNode)
-                        parent2.AppendChild(xmlElement)
+                        Dim groupNode As XmlNode = insertSettingsGroup(settingsGroup, parentNode)
+                        groupNode.AppendChild(xmlElement)
 
                     Catch ex As Exception
                         ' The outer Catch takes this exception too, so a failed insert writes
