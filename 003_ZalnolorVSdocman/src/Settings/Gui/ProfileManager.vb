@@ -197,7 +197,7 @@ Namespace Settings.Gui
 
         ' project context has been changed
         Private Sub ActiveProjectProfileChanged(ByVal sender As Object, _
-                                ByVal eventArgs_0 As EventArgs, ByVal oldProfileName As String) Handles ProjectListView.SelectedProfileChanged
+                                ByVal e As EventArgs, ByVal oldProfileName As String) Handles ProjectListView.SelectedProfileChanged
             ' initProjectProfilesCombo clears and refills the profile combo, which raises this
             ' event. The flag makes those programmatic changes skip the New and Remove handling.
             If m_bIsInProjectProfilesIniting Then
@@ -257,11 +257,11 @@ Namespace Settings.Gui
             m_bIsInSettingsIniting = True
             Try
                 ' get solution profile list
-                Dim listSPTmp As LineList = Settings.SolutionStore.GetProfileNames()
+                Dim solutionProfileNames As LineList = Settings.SolutionStore.GetProfileNames()
 
                 ' fill combo with solution profiles
                 Dim profiles As New ArrayList
-                For Each profile As String In listSPTmp
+                For Each profile As String In solutionProfileNames
                     If profile = "default" Then
                         Continue For
                     End If
