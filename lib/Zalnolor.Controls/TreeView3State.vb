@@ -171,11 +171,11 @@ Public Class TreeView3State
         Implements IComparer
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            Dim node1 As TreeNode = DirectCast(x, TreeNode)
-            Dim node2 As TreeNode = DirectCast(y, TreeNode)
-            Dim isFolder1 As Boolean = node1.Nodes.Count > 0
-            If isFolder1 <> (node2.Nodes.Count > 0) Then Return If(isFolder1, -1, 1)
-            Return String.Compare(node1.Text, node2.Text, StringComparison.CurrentCultureIgnoreCase)
+            Dim xNode As TreeNode = DirectCast(x, TreeNode)
+            Dim yNode As TreeNode = DirectCast(y, TreeNode)
+            Dim xIsFolder As Boolean = xNode.Nodes.Count > 0
+            If xIsFolder <> (yNode.Nodes.Count > 0) Then Return If(xIsFolder, -1, 1)
+            Return String.Compare(xNode.Text, yNode.Text, StringComparison.CurrentCultureIgnoreCase)
         End Function
     End Class
 
