@@ -51,17 +51,17 @@ Friend Class VbParameter
 			' leaves the rest as it is.
 			While "<" = Left(declaration, 1)
 				declaration = declaration.Substring(1)
-				Dim num As Integer = StringHelper.IndexOfOutsideQuotes(declaration, ">", 1)
-				If num <= 0 Then
+				Dim closePos As Integer = StringHelper.IndexOfOutsideQuotes(declaration, ">", 1)
+				If closePos <= 0 Then
 					Exit While
 				End If
-				declaration = StringHelper.TrimLeadingBlanks(Mid(declaration, num + 1))
+				declaration = StringHelper.TrimLeadingBlanks(Mid(declaration, closePos + 1))
 			End While
 			' Column just after the first '('. With no '(' InStr gives 0, so this is 1.
-			Dim num2 As Integer = InStr(1, declaration, "(", CompareMethod.Binary) + 1
-			Dim num3 As Integer = ParamInfo.GetParamListEnd(declaration) - 1
-			Dim text As String = Left(declaration, num3)
-			text = Mid(text, num2)
+			Dim startPos As Integer = InStr(1, declaration, "(", CompareMethod.Binary) + 1
+			Dim endPos As Integer = ParamInfo.GetParamListEnd(declaration) - 1
+			Dim text As String = Left(declaration, endPos)
+			text = Mid(text, startPos)
 			text = StringHelper.TrimLeadingBlanks(text)
 			' Only an "(Of ...)" list yields type parameters. Any other list returns an empty
 			' collection; parse errors return what was collected so far.
@@ -72,11 +72,11 @@ Friend Class VbParameter
 				text = text.Replace("{", """")
 				text = text.Replace("}", """")
 				While text <> ""
-					num3 = ParamInfo.FindParamEnd(text, 1)
+					endPos = ParamInfo.FindParamEnd(text, 1)
 					Dim typeParam As VbParameter = New VbParameter
-					typeParam.ParseDeclaration(Left(text, num3), member)
+					typeParam.ParseDeclaration(Left(text, endPos), member)
 					' The +2 steps past the separator after the parameter.
-					text = Mid(text, num3 + 2)
+					text = Mid(text, endPos + 2)
 					typeParams.Add(typeParam)
 				End While
 			End If
@@ -91,10 +91,10 @@ Friend Class VbParameter
 	Private Sub ParseDeclaration(ByVal declaration As String, ByVal member As CodeMember2)
 		' The match is at a 1-based position; +4 skips " As ". For example, "T As IComparable"
 		' gives 2, then 6, which yields "IComparable".
-		Dim num As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " As ", 1)
-		If Not num = 0 Then
-			num += 4
-			_constraintText = Mid(declaration, num)
+		Dim pos As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " As ", 1)
+		If Not pos = 0 Then
+			pos += 4
+			_constraintText = Mid(declaration, pos)
 			_constraintText = Trim(_constraintText)
 			If _constraintText.StartsWith(Chr(34)) Then
 				_constraintText = _constraintText.Substring(1, _constraintText.Length - 2)
@@ -104,18 +104,18 @@ Friend Class VbParameter
 		End If
 		' Constraints are parsed from the text just extracted, before the name is set.
 		_constraints = Me.ParseConstraints(Me.ConstraintText, member)
-		num = 1
+		pos = 1
 		declaration = Mid(declaration, 1)
 		declaration = LTrim(declaration)
-		num = 1
+		pos = 1
 		' The name is the text before the first space outside quotes, or the whole text if
 		' there is none. For example, "T As Class" gives "T".
-		Dim num2 As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " ", 1)
-		If num2 = 0 Then
-			_name = Mid(declaration, num)
+		Dim spacePos As Integer = StringHelper.IndexOfOutsideQuotes(declaration, " ", 1)
+		If spacePos = 0 Then
+			_name = Mid(declaration, pos)
 		Else
-			_name = Left(declaration, num2 - 1)
-			_name = Mid(_name, num)
+			_name = Left(declaration, spacePos - 1)
+			_name = Mid(_name, pos)
 		End If
 	End Sub
 
@@ -129,30 +129,30 @@ Friend Class VbParameter
 		Dim entries As New MemberEntryCollection
 
 		If constraintText.Trim.Length > 0 Then
-			Dim num As Integer = 0
-			While num < constraintText.Length
+			Dim pos As Integer = 0
+			While pos < constraintText.Length
 
-				Dim num2 As Integer = TypeReference.FindTypeArgumentEnd(constraintText, num)
+				Dim argEnd As Integer = TypeReference.FindTypeArgumentEnd(constraintText, pos)
 				' The end index is inclusive, hence the +1.
-				Dim text As String = constraintText.Substring(num, num2 - num + 1)
+				Dim text As String = constraintText.Substring(pos, argEnd - pos + 1)
 				text = text.Trim
 				If text.Length <> 0 Then
-					Dim text2 As String
+					Dim entryText As String
 					If text.Equals("Class") Or text.Equals("Structure") Or text.Equals("New") Then
-						text2 = text
+						entryText = text
 					Else
-						text2 = "x As " & text
+						entryText = "x As " & text
 					End If
-					Dim entry As New ParamInfo(text2, member)
+					Dim entry As New ParamInfo(entryText, member)
 					entries.Add(entry)
-					num = num2 + 1
-					If (num < constraintText.Length AndAlso constraintText.Chars(num) = ","c) Then
-						num += 1
+					pos = argEnd + 1
+					If (pos < constraintText.Length AndAlso constraintText.Chars(pos) = ","c) Then
+						pos += 1
 					End If
 				Else
 
 					' Advancing on an empty segment guarantees the loop makes progress.
-					num += 1
+					pos += 1
 
 				End If
 			End While
