@@ -165,8 +165,8 @@ Friend Class ParamInfo
   ''' closed.
   ''' </summary>
   Protected Shared Function GetParamListEnd(ByVal declaration As String) As Integer
-    Dim num As Integer = InStr(1, declaration, "(")
-    Return FindMatchingClose(declaration, num + 1, "("c, ")"c)
+    Dim openPos As Integer = InStr(1, declaration, "(")
+    Return FindMatchingClose(declaration, openPos + 1, "("c, ")"c)
   End Function
 
   ''' <summary>
@@ -383,19 +383,19 @@ Friend Class ParamInfo
   ''' </summary>
   Protected Shared Function FindParamEnd(ByVal text As String, ByVal startPos As Integer) As Integer
     startPos += Zalnolor.VSdocman.AttributeInfo2.GetLeadingAttributes(text).Length
-    Dim num As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, ", ", startPos)
+    Dim endPos As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, ", ", startPos)
     Dim ofIndex As Integer = Zalnolor.VSdocman.StringHelper.IndexOfOutsideQuotes(text, "(Of ", startPos)
 
-    If ofIndex > 0 And ofIndex < num Then
-      num = FindMatchingClose(text, ofIndex + 1, "("c, ")"c)
+    If ofIndex > 0 And ofIndex < endPos Then
+      endPos = FindMatchingClose(text, ofIndex + 1, "("c, ")"c)
     Else
-      If num > 0 Then
-        Return num - 1
+      If endPos > 0 Then
+        Return endPos - 1
       End If
       Return text.Length
     End If
 
-    Return num
+    Return endPos
   End Function
 
 End Class
