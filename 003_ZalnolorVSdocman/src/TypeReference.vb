@@ -93,20 +93,20 @@ Friend Class TypeReference
             ' Built once and cached. Later reads return the cached text.
             If _displayName Is Nothing Then
                 If IsGeneric Then
-                    Dim str As New System.Text.StringBuilder(ShortName)
-                    str.Append("<"c)
+                    Dim sb As New System.Text.StringBuilder(ShortName)
+                    sb.Append("<"c)
                     Dim first As Boolean = True
                     ' Each argument is rendered by its own DisplayName, so nested arguments nest
                     ' too, e.g. "Dictionary<String, List<Int32>>".
                     For Each arg In TypeArguments
                         If Not first Then
-                            str.Append(", ")
+                            sb.Append(", ")
                         End If
                         first = False
-                        str.Append(arg.DisplayName)
+                        sb.Append(arg.DisplayName)
                     Next
-                    str.Append(">"c)
-                    _displayName = str.ToString
+                    sb.Append(">"c)
+                    _displayName = sb.ToString
                 Else
                     _displayName = ShortName
                 End If
