@@ -234,7 +234,7 @@ Friend Class XmlCommentReader
     ''' <returns>The comment with expanded diagrams.</returns>
     Private Function ExpandDiagrams(ByVal text As String) As String
 
-        Dim str As String = text
+        Dim original As String = text
         Try
             Dim ret As String = String.Empty
             Dim idxFrom As Integer = 0
@@ -256,7 +256,7 @@ Friend Class XmlCommentReader
             Return ret
 
         Catch
-            Return str
+            Return original
         End Try
     End Function
 
@@ -273,17 +273,17 @@ Friend Class XmlCommentReader
         End If
 
         Dim dte As DTE = _projectProfile.Project.DTE
-        Dim str As String = Nothing
+        Dim expanded As String = Nothing
         If dte IsNot Nothing Then
             Try
                 Dim diag As Zalnolor.ClassDiagram.ClassDiagram = Zalnolor.ClassDiagram.ClassDiagramFactory.GetClassDiagram(dte, externalAssembliesPaths, DteProjectHelper.GetProjectPath(_projectProfile.Project))
                 diag.ExportAsPng(_projectProfile.ResolvedOutputPath)
-                str = "<![CDATA[ $DIAGRAM$" & "$IFNOTEMPTY$ $HTML-SUPPORTED$" & vbCrLf
+                expanded = "<![CDATA[ $DIAGRAM$" & "$IFNOTEMPTY$ $HTML-SUPPORTED$" & vbCrLf
 
-                str &= EscapeCData(diag.ExportAsHtml)
-                str &= "$ELSEIF$"
-                str &= "$IMG$" & Zalnolor.ClassDiagram.ClassDiagram.getDiagramUniqueName(externalAssembliesPaths) & ".png$GMI$"
-                str &= "$END-IFNOTEMPTY$$DIAGRAM-END$ ]]>"
+                expanded &= EscapeCData(diag.ExportAsHtml)
+                expanded &= "$ELSEIF$"
+                expanded &= "$IMG$" & Zalnolor.ClassDiagram.ClassDiagram.getDiagramUniqueName(externalAssembliesPaths) & ".png$GMI$"
+                expanded &= "$END-IFNOTEMPTY$$DIAGRAM-END$ ]]>"
                 If diag.ErrorText.Length > 0 Then HelpSettings.Logger.WriteEntry("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & diag.ErrorText, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
                 diag.Dispose()
 
@@ -291,10 +291,10 @@ Friend Class XmlCommentReader
                 HelpSettings.Logger.WriteEntry("Problems with " & projectNameWithOutExtension & " class diagram." & vbCrLf & ex.Message, externalAssembliesPaths, Integer.MinValue, Integer.MinValue)
             End Try
         Else
-            str = diagramText
+            expanded = diagramText
         End If
 
-        Return str
+        Return expanded
     End Function
 
 
@@ -308,7 +308,7 @@ Friend Class XmlCommentReader
     ' Expands the $LS$...$EL$ link macros.
     Private Function ExpandLinks(ByVal text As String) As String
 
-        Dim str As String = text
+        Dim original As String = text
         Try
             Dim ret As String = String.Empty
             Dim idxFrom As Integer = 0
@@ -334,18 +334,18 @@ Friend Class XmlCommentReader
             Return ret
 
         Catch
-            Return str
+            Return original
         End Try
 
     End Function
 
     Private Function ExpandLink(ByVal linkText As String) As String
 
-        Dim str As String = linkText.Substring(4, linkText.Length - 8)
-        Dim idx As Integer = str.IndexOf("$LE$")
+        Dim linkBody As String = linkText.Substring(4, linkText.Length - 8)
+        Dim idx As Integer = linkBody.IndexOf("$LE$")
         If idx <> -1 Then
-            Dim name As String = str.Substring(0, idx)
-            Dim content As String = str.Substring(idx + 4)
+            Dim name As String = linkBody.Substring(0, idx)
+            Dim content As String = linkBody.Substring(idx + 4)
             Return CreateLink(name, content)
         End If
 
@@ -447,16 +447,16 @@ Friend Class XmlCommentReader
 
     Private Function FindElement(ByVal reader As XmlTextReader, ByVal elementName As String) As Boolean
 
-        Dim flag As Boolean = False
+        Dim found As Boolean = False
         Try
-            flag = False
+            found = False
             While Not (reader.NodeType = XmlNodeType.Element And reader.Name = elementName)
-                If Not reader.Read Then Return flag
+                If Not reader.Read Then Return found
             End While
-            flag = True
+            found = True
         Catch
         End Try
-        Return flag
+        Return found
     End Function
 
     Private Function FindAnyElement(ByVal reader As XmlTextReader, ByVal elementNames() As String) As Integer
