@@ -543,7 +543,7 @@ Friend Class XmlCommentReader
             Dim reader As New XmlTextReader(sr)
             reader.WhitespaceHandling = WhitespaceHandling.All
             reader.Read()
-            Dim tm1 As DocReference
+            Dim reference As DocReference
             Dim s As String
             While Not reader.EOF
 
@@ -557,20 +557,20 @@ Friend Class XmlCommentReader
                         s = ReadAttribute(reader, "href")
                         If s.Length > 0 Then s = "^" & s
                     End If
-                    Dim str As String
-                    str = ReadCurrentElementText(reader)
+                    Dim label As String
+                    label = ReadCurrentElementText(reader)
 
                     If Not s.StartsWith("Y:") Then
-                        tm1 = New DocReference(Repository)
-                        If str.Length <> 0 Then tm1.Label = str
-                        tm1.CrefName = s
+                        reference = New DocReference(Repository)
+                        If label.Length <> 0 Then reference.Label = label
+                        reference.CrefName = s
                     Else
-                        tm1 = New DocReference(New Topic2(str, s.Substring(2), New LineList, False, False, _projectProfile), Repository, Me.Member)
+                        reference = New DocReference(New Topic2(label, s.Substring(2), New LineList, False, False, _projectProfile), Repository, Me.Member)
                     End If
 
                     If Not s.Length = 0 Then
                         Try
-                            clu.Add(tm1)
+                            clu.Add(reference)
                         Catch
                         End Try
                     End If
@@ -594,7 +594,7 @@ Friend Class XmlCommentReader
             reader.WhitespaceHandling = WhitespaceHandling.All
             reader.Read()
             Dim tm As DocReference
-            Dim s, str As String
+            Dim s, label As String
             While Not reader.EOF
 
                 ' <exception cref=""/>
@@ -602,9 +602,9 @@ Friend Class XmlCommentReader
 
                     tm = New DocReference(Repository)
                     s = ReadAttribute(reader, "cref")
-                    str = ReadCurrentElementText(reader)
+                    label = ReadCurrentElementText(reader)
 
-                    If Not str.Length = 0 Then tm.Label = str
+                    If Not label.Length = 0 Then tm.Label = label
                     If s.Length = 0 Then Continue While
 
                     tm.CrefName = RemoveWhitespace(s)
@@ -640,9 +640,9 @@ Friend Class XmlCommentReader
                     Dim s As String
                     s = ReadAttribute(reader, "cref")
 
-                    Dim str As String
-                    str = ReadCurrentElementText(reader)
-                    If Not str.Length = 0 Then tm.Label = str
+                    Dim label As String
+                    label = ReadCurrentElementText(reader)
+                    If Not label.Length = 0 Then tm.Label = label
                     If s.Length = 0 Then Continue While
                     tm.CrefName = RemoveWhitespace(s)
 
@@ -745,7 +745,7 @@ Friend Class XmlCommentReader
             reader.WhitespaceHandling = WhitespaceHandling.All
             reader.Read()
             Dim tm As DocReference
-            Dim stmp, str1 As String
+            Dim paramName, label As String
             While Not reader.EOF
 
                 ' <typeparam name=""></typeparam>
@@ -753,13 +753,13 @@ Friend Class XmlCommentReader
 
                     tm = New DocReference(Repository)
                     tm.UseRawText = True
-                    stmp = ReadAttribute(reader, "name")
+                    paramName = ReadAttribute(reader, "name")
 
-                    str1 = ReadCurrentElementText(reader)
-                    If Not str1.Length = 0 Then tm.Label = str1
-                    If stmp.Length = 0 Then Continue While
+                    label = ReadCurrentElementText(reader)
+                    If Not label.Length = 0 Then tm.Label = label
+                    If paramName.Length = 0 Then Continue While
 
-                    tm.ParameterName = stmp
+                    tm.ParameterName = paramName
 
                     Try
                         clu.AddWithKey(tm, tm.ParameterName)
@@ -792,13 +792,13 @@ Friend Class XmlCommentReader
                     tm.UseRawText = True
                     tm.ParameterName = param.Name
 
-                    Dim tempStr As String = String.Empty
+                    Dim documentedLabel As String = String.Empty
                     Try
-                        tempStr = clu(param.Name).Label
+                        documentedLabel = clu(param.Name).Label
                     Catch
                     End Try
 
-                    tm.Label = tempStr
+                    tm.Label = documentedLabel
                     tm.CrefName = tm.ParameterName
                     result.Add(tm)
                 Next
@@ -832,9 +832,9 @@ Friend Class XmlCommentReader
                     Dim s As String
                     s = ReadAttribute(reader, "name")
 
-                    Dim str As String
-                    str = ReadCurrentElementText(reader)
-                    If Not str.Length = 0 Then tm.Label = str
+                    Dim label As String
+                    label = ReadCurrentElementText(reader)
+                    If Not label.Length = 0 Then tm.Label = label
                     If s.Length = 0 Then Continue While
 
                     tm.ParameterName = s
@@ -864,19 +864,19 @@ Friend Class XmlCommentReader
 
                 Dim tdn As String
                 Dim tm As DocReference
-                Dim str1 As String
+                Dim documentedLabel As String
 
                 Dim tc As New DeclarationWriter(Member)
                 For Each param As ParamInfo In Member.GetParamCollection()
                     tm = New DocReference(Repository)
                     tm.ParameterName = param.Name
-                    str1 = String.Empty
+                    documentedLabel = String.Empty
                     Try
-                        str1 = clu(param.Name).Label
+                        documentedLabel = clu(param.Name).Label
                     Catch
                     End Try
-                    If str1.Length > 0 Then
-                        tm.Label = str1
+                    If documentedLabel.Length > 0 Then
+                        tm.Label = documentedLabel
                     End If
 
                     tdn = tc.FormatTypeReference(param.TypeRef)
