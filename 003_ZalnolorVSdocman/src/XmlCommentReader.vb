@@ -699,22 +699,22 @@ Friend Class XmlCommentReader
     End Function
 
     Public Function GetExample() As String Implements IProjectDocumentation.GetExample
-        Dim str As String = String.Empty
+        Dim example As String = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
             Dim reader As New XmlTextReader(sr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "example", True)
+            example = ReadElementText(reader, "example", True)
 
         Catch
         End Try
-        Return str
+        Return example
 
 
     End Function
 
     Public Function GetOverloadsExample() As String Implements IProjectDocumentation.GetOverloadsExample
-        Dim str As String = String.Empty
+        Dim example As String = String.Empty
         Try
             Dim sr As New System.IO.StringReader(XmlComment)
             Dim reader As New XmlTextReader(sr)
@@ -727,13 +727,13 @@ Friend Class XmlCommentReader
                 sr = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
                 reader = New XmlTextReader(sr)
                 reader.WhitespaceHandling = WhitespaceHandling.All
-                str = ReadElementText(reader, "example", True)
+                example = ReadElementText(reader, "example", True)
             End If
-            Return str
+            Return example
 
         Catch
         End Try
-        Return str
+        Return example
 
     End Function
 
@@ -999,17 +999,17 @@ Friend Class XmlCommentReader
     End Function
 
     Public Function GetSummary() As String Implements IProjectDocumentation.GetSummary
-        Dim str As String = String.Empty
+        Dim summary As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "summary", True)
+            summary = ReadElementText(reader, "summary", True)
         Catch
         End Try
-        Return str
+        Return summary
     End Function
 
     Public Function GetOverloadsSummary() As String Implements IProjectDocumentation.GetOverloadsSummary
@@ -1017,16 +1017,16 @@ Friend Class XmlCommentReader
 
 
         Try
-            Dim tr1 As New IO.StringReader(XmlComment)
-            Dim reader As New XmlTextReader(tr1)
+            Dim stringReader As New IO.StringReader(XmlComment)
+            Dim reader As New XmlTextReader(stringReader)
             reader.WhitespaceHandling = WhitespaceHandling.All
 
             Dim nodeContent As String = ReadElementInnerXml(reader, "overloads", True)
             If nodeContent.Length > 0 Then
                 reader.Close()
-                tr1.Close()
-                tr1 = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
-                reader = New XmlTextReader(tr1)
+                stringReader.Close()
+                stringReader = New System.IO.StringReader("<overload>" & nodeContent & "</overload>")
+                reader = New XmlTextReader(stringReader)
                 reader.WhitespaceHandling = WhitespaceHandling.All
                 result = ReadElementText(reader, "summary", True)
 
@@ -1048,18 +1048,18 @@ Friend Class XmlCommentReader
     End Function
 
     Friend Function GetRemarks() As String Implements IProjectDocumentation.GetRemarks
-        Dim str As String = String.Empty
+        Dim remarks As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "remarks", True)
+            remarks = ReadElementText(reader, "remarks", True)
 
         Catch
         End Try
-        Return str
+        Return remarks
     End Function
 
 
@@ -1088,7 +1088,7 @@ Friend Class XmlCommentReader
     End Function
 
     Friend Function GetReturns() As String Implements IProjectDocumentation.GetReturns
-        Dim str As String = String.Empty
+        Dim returns As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
@@ -1096,68 +1096,68 @@ Friend Class XmlCommentReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "returns", True)
+            returns = ReadElementText(reader, "returns", True)
         Catch
         End Try
-        Return str
+        Return returns
     End Function
 
     Friend Function GetValue() As String Implements IProjectDocumentation.GetValue
-        Dim str As String = String.Empty
+        Dim valueText As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "value", True)
+            valueText = ReadElementText(reader, "value", True)
         Catch
         End Try
-        Return str
+        Return valueText
     End Function
 
 
     Friend Function GetAuthor() As String Implements IProjectDocumentation.GetAuthor
         Dim tr As IO.StringReader
         Dim reader As XmlTextReader
-        Dim str As String = String.Empty
+        Dim author As String = String.Empty
         Try
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "author", True)
+            author = ReadElementText(reader, "author", True)
         Catch
         End Try
-        Return str
+        Return author
     End Function
 
 
     Friend Function GetRevision() As String Implements IProjectDocumentation.GetRevision
-        Dim str As String = String.Empty
+        Dim revision As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "revision", True)
+            revision = ReadElementText(reader, "revision", True)
         Catch
         End Try
-        Return str
+        Return revision
     End Function
 
     Friend Function GetVersion() As String Implements IProjectDocumentation.GetVersion
-        Dim str As String = String.Empty
+        Dim version As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "version", True)
+            version = ReadElementText(reader, "version", True)
         Catch
         End Try
-        Return str
+        Return version
     End Function
 
 
@@ -1203,7 +1203,7 @@ Friend Class XmlCommentReader
 
 
     Friend Function GetIncludeSource() As String Implements IProjectDocumentation.GetIncludeSource
-        Dim str As String = String.Empty
+        Dim includeSource As String = String.Empty
 
         ' <includesource>html_text</includesource>
         Try
@@ -1212,27 +1212,27 @@ Friend Class XmlCommentReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "includesource", True)
-            str = Trim(str)
+            includeSource = ReadElementText(reader, "includesource", True)
+            includeSource = Trim(includeSource)
         Catch
         End Try
-        Return str
+        Return includeSource
     End Function
 
     ' <compilewhen>html_text</compilewhen>
     Friend Function GetCompileWhen() As String Implements IProjectDocumentation.GetCompileWhen
-        Dim str As String = String.Empty
+        Dim compileWhen As String = String.Empty
         Try
             Dim tr As IO.StringReader
             Dim reader As XmlTextReader
             tr = New System.IO.StringReader(XmlComment)
             reader = New XmlTextReader(tr)
             reader.WhitespaceHandling = WhitespaceHandling.All
-            str = ReadElementText(reader, "compilewhen", True)
-            str = Trim(str)
+            compileWhen = ReadElementText(reader, "compilewhen", True)
+            compileWhen = Trim(compileWhen)
         Catch
         End Try
-        Return str
+        Return compileWhen
     End Function
 
     Friend Function GetThreadSafety() As GenerationOptions Implements IProjectDocumentation.GetThreadSafety
@@ -1261,7 +1261,7 @@ Friend Class XmlCommentReader
     End Function
 
     Friend Function GetUnknownTopLevelTags() As String Implements IProjectDocumentation.GetUnknownTopLevelTags
-        Dim str As String = String.Empty
+        Dim unknownTags As String = String.Empty
         Try
             Dim document As New Xml.XmlDocument
             document.PreserveWhitespace = True
@@ -1273,15 +1273,15 @@ Friend Class XmlCommentReader
             For Each node As XmlNode In document.DocumentElement.ChildNodes
                 If node.NodeType <> XmlNodeType.Element Then Continue For
                 If Me.IsKnownTag(node.Name) Then Continue For  ' Skip all known tags
-                If str.Trim.Length > 0 Then
-                    str &= ChrW(13)
+                If unknownTags.Trim.Length > 0 Then
+                    unknownTags &= ChrW(13)
                 End If
-                str &= node.OuterXml
+                unknownTags &= node.OuterXml
             Next
         Catch
         End Try
 
-        Return str.Replace(vbCrLf, ChrW(13))   ' Convert to editor's newline sequence
+        Return unknownTags.Replace(vbCrLf, ChrW(13))   ' Convert to editor's newline sequence
     End Function
 
     Private Function IsKnownTag(ByVal tagName As String) As Boolean
