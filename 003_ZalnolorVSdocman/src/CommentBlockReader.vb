@@ -71,10 +71,10 @@ Friend Class CommentBlockReader
         End If
 
         ' Determine the start editPoint of the editing range.
-        Dim editPoint1 As EditPoint = member.StartPoint
-        Dim nextLine As Integer = editPoint1.Line
-        nextLine = CodeMember2.FindStatementStartLine(editPoint1, nextLine, member)
-        editPoint1.MoveToLineAndOffset(nextLine, 1)
+        Dim point As EditPoint = member.StartPoint
+        Dim nextLine As Integer = point.Line
+        nextLine = CodeMember2.FindStatementStartLine(point, nextLine, member)
+        point.MoveToLineAndOffset(nextLine, 1)
 
         If nextLine <= 1 Then
             ' No DocComment => return empty list
@@ -86,11 +86,11 @@ Friend Class CommentBlockReader
         ' 0 and no line is collected.
         nextLine -= 1
         For nextLine = nextLine To 1 Step -1
-            lineText = GetLineText(nextLine, editPoint1)
+            lineText = GetLineText(nextLine, point)
             lineText = Trim(lineText)
             lineText = StringHelper.TrimLeadingBlanks(lineText)
             If lineText.Length <> 0 Then Exit For
-            editPoint1.LineUp(1)
+            point.LineUp(1)
         Next
 
         ' maxLine is the last non-blank line above the member, which is the bottom of the
@@ -98,7 +98,7 @@ Friend Class CommentBlockReader
         Dim maxLine As Integer = nextLine
         Dim style As OutputFormat = OutputFormat.Default
         For nextLine = nextLine To 1 Step -1
-            lineText = GetLineText(nextLine, editPoint1)
+            lineText = GetLineText(nextLine, point)
             lineText = Trim(lineText)
             lineText = StringHelper.TrimLeadingBlanks(lineText)
             If lineText.StartsWith(member.SingleLineCommentPrefix) Then
@@ -134,7 +134,7 @@ Friend Class CommentBlockReader
 
         If nextLine <= maxLine Then
             For nextLine = nextLine To maxLine
-                docComments.Add(StringHelper.TrimLeadingBlanks(Trim(GetLineText(nextLine, editPoint1))))
+                docComments.Add(StringHelper.TrimLeadingBlanks(Trim(GetLineText(nextLine, point))))
             Next
             LastCommentStyle = style
         End If
@@ -163,10 +163,10 @@ Friend Class CommentBlockReader
         If prefs.commentStyleRecognize = OutputFormat.Default Then Return Nothing
 
         ' Determine the start point of current CodeMember.
-        Dim editPoint1 As EditPoint = member.StartPoint
-        Dim nextLine As Integer = editPoint1.Line
-        nextLine = CodeMember2.FindStatementStartLine(editPoint1, nextLine, member)
-        editPoint1.MoveToLineAndOffset(nextLine, 1)
+        Dim point As EditPoint = member.StartPoint
+        Dim nextLine As Integer = point.Line
+        nextLine = CodeMember2.FindStatementStartLine(point, nextLine, member)
+        point.MoveToLineAndOffset(nextLine, 1)
 
         If nextLine <= 1 Then
             ' No DocComment => return nothing
@@ -176,17 +176,17 @@ Friend Class CommentBlockReader
         Dim lineText As String
         nextLine -= 1
         For nextLine = nextLine To 1 Step -1
-            lineText = GetLineText(nextLine, editPoint1)
+            lineText = GetLineText(nextLine, point)
             lineText = Trim(lineText)
             lineText = StringHelper.TrimLeadingBlanks(lineText)
             If lineText.Length <> 0 Then Exit For
-            editPoint1.LineUp(1)
+            point.LineUp(1)
         Next
 
         Dim maxLine As Integer = nextLine
         Dim style As OutputFormat = OutputFormat.Default
         For nextLine = nextLine To 1 Step -1
-            lineText = GetLineText(nextLine, editPoint1)
+            lineText = GetLineText(nextLine, point)
             lineText = Trim(lineText)
             lineText = StringHelper.TrimLeadingBlanks(lineText)
             If lineText.StartsWith(member.SingleLineCommentPrefix) Then
@@ -217,9 +217,9 @@ Friend Class CommentBlockReader
 
         If nextLine <= maxLine Then
 
-            Dim start As EditPoint = editPoint1.CreateEditPoint()
+            Dim start As EditPoint = point.CreateEditPoint()
             start.MoveToLineAndOffset(nextLine, 1)
-            Dim ending As EditPoint = editPoint1.CreateEditPoint()
+            Dim ending As EditPoint = point.CreateEditPoint()
             ending.MoveToLineAndOffset(maxLine, 1)
             ' Moving past the line break removes the whole lines instead of leaving an empty
             ' one.
