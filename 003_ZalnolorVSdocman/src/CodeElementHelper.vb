@@ -35,21 +35,21 @@ Friend Class CodeElementHelper
 
     'This function is a helper that get a user friendly string for the code element that is passed
     Public Shared Function DescribeCodeElement(ByVal element As EnvDTE.CodeElement) As String
-        Dim str As String = GetCodeElementSignature(element)
-        Return String.Format("{0} ({1} at line {2})", str, element.Kind.ToString, CStr(element.StartPoint.Line))
+        Dim signature As String = GetCodeElementSignature(element)
+        Return String.Format("{0} ({1} at line {2})", signature, element.Kind.ToString, CStr(element.StartPoint.Line))
     End Function
 
     'This function is a helper that get a code element real name (fully qualified name + prototype for methods & properties)
     Public Shared Function GetCodeElementSignature(ByVal element As EnvDTE.CodeElement) As String
-        Dim str As String
+        Dim signature As String
         Try
             ' The name falls back from FullName to Name to an empty string.
-            str = element.FullName
+            signature = element.FullName
         Catch
             Try
-                str = element.Name
+                signature = element.Name
             Catch
-                str = String.Empty
+                signature = String.Empty
             End Try
         End Try
         Try
@@ -64,10 +64,10 @@ Friend Class CodeElementHelper
                 Case EnvDTE.vsCMElement.vsCMElementProperty
                     prototype = CType(element, EnvDTE80.CodeProperty2).Prototype(8)
             End Select
-            str += (prototype)
+            signature += (prototype)
         Catch
         End Try
-        Return str
+        Return signature
     End Function
 
     'This is a helper function that get the Code Element on the point, if any
