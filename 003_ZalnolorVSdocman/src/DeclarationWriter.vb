@@ -1371,16 +1371,15 @@ Friend Class DeclarationWriter
                             ret.Append(", ")
                         End If
                         first = False
-                        Dim expectedMatch As Boolean = True
                         ' Each comparison is True only when the constraint name matches exactly.
                         ' The VB keywords Class, Structure and New become the C# constraints
                         ' class, struct and new(); any other constraint is rendered as a linked
                         ' type.
-                        If expectedMatch = constraint.Name.Equals("Class") Then
+                        If constraint.Name.Equals("Class") Then
                             ret.Append("class")
-                        ElseIf expectedMatch = constraint.Name.Equals("Structure") Then
+                        ElseIf constraint.Name.Equals("Structure") Then
                             ret.Append("struct")
-                        ElseIf expectedMatch = constraint.Name.Equals("New") Then
+                        ElseIf constraint.Name.Equals("New") Then
                             ret.Append("new()")
                         Else
                             ret.Append(Me.FormatTypeReference(constraint.TypeRef))
