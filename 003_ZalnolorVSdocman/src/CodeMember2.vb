@@ -447,16 +447,16 @@ Friend MustInherit Class CodeMember2
                         ' attribute.Value is the raw argument text. For example, "Use Bar",
                         ' True has its comma at 1-based position 10; Substring(0, 9) keeps
                         ' "Use Bar" with its quotes, and the outer quotes are then removed.
-                        Dim str As String = attribute.Value
-                        If str.Length <> 0 Then
+                        Dim argumentText As String = attribute.Value
+                        If argumentText.Length <> 0 Then
                             ' IndexOfOutsideQuotes returns a 1-based position, with 0 meaning
                             ' not found. That is why the cut length is index - 1.
-                            Dim index As Integer = StringHelper.IndexOfOutsideQuotes(str, ",", 1)
+                            Dim index As Integer = StringHelper.IndexOfOutsideQuotes(argumentText, ",", 1)
                             If index <> 0 Then
-                                str = str.Substring(0, index - 1)
+                                argumentText = argumentText.Substring(0, index - 1)
                             End If
-                            str = str.Substring(1, (str.Length - 2))
-                            Me._obsoleteMessage = str
+                            argumentText = argumentText.Substring(1, (argumentText.Length - 2))
+                            Me._obsoleteMessage = argumentText
                         Else
                             ' An Obsolete attribute without arguments stores a single space,
                             ' so the member still reads as obsolete but has no message text.
@@ -481,12 +481,12 @@ Friend MustInherit Class CodeMember2
                     Me._descriptionText = String.Empty
                     Dim attribute As AttributeInfo = Me.FindAttribute("System.ComponentModel.DescriptionAttribute")
                     If Not attribute Is Nothing Then
-                        Dim str As String = attribute.Value
+                        Dim description As String = attribute.Value
                         ' The first and last characters are dropped as the string-literal
                         ' quotes, so "Gets X" with its quotes becomes Gets X. If this fails,
                         ' the empty string set above is kept and cached.
-                        str = str.Substring(1, (str.Length - 2))
-                        Me._descriptionText = str
+                        description = description.Substring(1, (description.Length - 2))
+                        Me._descriptionText = description
                     End If
                 End If
                 Return Me._descriptionText
@@ -599,14 +599,14 @@ Friend MustInherit Class CodeMember2
 
     Protected Friend Overridable ReadOnly Property FullName() As String
         Get
-            Dim str As String
+            Dim fullNameValue As String
             If Me._fullName Is Nothing Then
                 Me._fullName = Me.MemberElement.FullName
                 Me._fullName = Me._fullName.Replace("[", String.Empty)
                 Me._fullName = Me._fullName.Replace("]", String.Empty)
             End If
-            str = Me._fullName
-            Return str
+            fullNameValue = Me._fullName
+            Return fullNameValue
         End Get
     End Property
 
@@ -633,7 +633,7 @@ Friend MustInherit Class CodeMember2
     Friend ReadOnly Property SymbolKind() As String
         Get
             If (Me._symbolKind Is Nothing) Then
-                Dim str As String = String.Empty
+                Dim kind As String = String.Empty
                 Try
                     ' Select Case True takes the first TypeOf test that matches. Because of
                     ' this, the order of the cases decides the kind when one listed type
@@ -641,33 +641,33 @@ Friend MustInherit Class CodeMember2
                     ' string.
                     Select Case True
                         Case TypeOf Me Is MethodMember
-                            str = "Smethod"
+                            kind = "Smethod"
                         Case TypeOf Me Is PropertyDocumenter
-                            str = "Sproperty"
+                            kind = "Sproperty"
                         Case TypeOf Me Is MethodDocumentation
-                            str = "Sdeclare"
+                            kind = "Sdeclare"
                         Case TypeOf Me Is DelegateMember
-                            str = "Sdelegate"
+                            kind = "Sdelegate"
                         Case TypeOf Me Is EventMember
-                            str = "Sevent"
+                            kind = "Sevent"
                         Case TypeOf Me Is ClassElement
-                            str = "Sclass"
+                            kind = "Sclass"
                         Case TypeOf Me Is FieldDocElement
-                            str = "Sconstant"
+                            kind = "Sconstant"
                         Case TypeOf Me Is EnumDocElement
-                            str = "Senumeration"
+                            kind = "Senumeration"
                         Case TypeOf Me Is InterfaceElement
-                            str = "Sinterface"
+                            kind = "Sinterface"
                         Case TypeOf Me Is NamespaceDocElement
-                            str = "Snamespace"
+                            kind = "Snamespace"
                         Case TypeOf Me Is StructureDocElement
-                            str = "Sstructure"
+                            kind = "Sstructure"
                         Case TypeOf Me Is VariableElement
-                            str = "Svariable"
+                            kind = "Svariable"
                     End Select
                 Catch exception As Exception
                 End Try
-                Me._symbolKind = str
+                Me._symbolKind = kind
             End If
             Return Me._symbolKind
         End Get
@@ -734,19 +734,19 @@ Friend MustInherit Class CodeMember2
 
     Protected Friend Overridable ReadOnly Property EncodedLink() As String
         Get
-            Dim str As String = Nothing
+            Dim link As String = Nothing
             Try
                 ' A failure leaves _encodedLink as Nothing, so the topic file name is computed
                 ' again on the next read.
                 If Me._encodedLink Is Nothing Then
-                    str = TopicNameResolver.GetTopicFileNameByConvention(Me)
-                    Me._encodedLink = str
+                    link = TopicNameResolver.GetTopicFileNameByConvention(Me)
+                    Me._encodedLink = link
                 Else
-                    str = Me._encodedLink
+                    link = Me._encodedLink
                 End If
             Catch exception As Exception
             End Try
-            Return str
+            Return link
         End Get
     End Property
 
@@ -803,8 +803,8 @@ Friend MustInherit Class CodeMember2
                         ' InStrRev is 1-based. For example, "NS.Sub.Foo" has its last dot at
                         ' 7, and Left(…, 6) gives "NS.Sub". A name without a dot makes Left
                         ' fail, which leaves the parent name empty.
-                        Dim num As Integer = InStrRev(Me.FullName, ".")
-                        Me._parentFullName = Left(Me.FullName, (num - 1))
+                        Dim lastDot As Integer = InStrRev(Me.FullName, ".")
+                        Me._parentFullName = Left(Me.FullName, (lastDot - 1))
                     Catch exception As Exception
                     End Try
                 End If
@@ -965,8 +965,8 @@ Friend MustInherit Class CodeMember2
                         Else
                             Me._namespaceName = String.Empty
                         End If
-                    Catch exception2 As ArgumentException
-                    Catch exception3 As Exception
+                    Catch argEx As ArgumentException
+                    Catch ex As Exception
                     End Try
                 End If
             End If
