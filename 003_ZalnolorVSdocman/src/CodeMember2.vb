@@ -1018,29 +1018,29 @@ Friend MustInherit Class CodeMember2
     ''' the first call.
     '''</summary>
     Friend Function ReadSummary(Optional ByVal reader As IProjectDocumentation = Nothing) As String
-        Dim str As String
+        Dim summary As String
         Try
             ' The first successful read is cached in CachedSummary. A caller-supplied reader
             ' is used as given, and a failed read returns an empty string without caching.
             If Not Me.CachedSummary Is Nothing Then
-                str = Me.CachedSummary
+                summary = Me.CachedSummary
             Else
-                str = String.Empty
+                summary = String.Empty
                 If reader Is Nothing Then
                     reader = Me.CreateCommentReader
                 End If
                 ' GetSummary is the reader call that supplies the summary text. A Nothing
                 ' result is stored as an empty string, so the value is cached either way.
-                str = reader.GetSummary
-                If str Is Nothing Then
-                    str = String.Empty
+                summary = reader.GetSummary
+                If summary Is Nothing Then
+                    summary = String.Empty
                 End If
-                Me.CachedSummary = str
+                Me.CachedSummary = summary
             End If
         Catch exception As Exception
-            str = String.Empty
+            summary = String.Empty
         End Try
-        Return str
+        Return summary
     End Function
 
     Friend Function GetTypeParamLinks(Optional ByVal reader As IProjectDocumentation = Nothing) As EntryCollection
@@ -1158,13 +1158,13 @@ Friend MustInherit Class CodeMember2
         ' The insertion point is a copy of the start point moved to column 1 of the first line
         ' of the statement, so attributes and continued lines above the declaration are
         ' included.
-        Dim startPoint1 As EditPoint = Me.StartPoint.CreateEditPoint
-        startPoint1.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
-        startPoint1.MoveToLineAndOffset(FindStatementStartLine(startPoint1, startPoint1.Line, Me), 1)
+        Dim statementStart As EditPoint = Me.StartPoint.CreateEditPoint
+        statementStart.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
+        statementStart.MoveToLineAndOffset(FindStatementStartLine(statementStart, statementStart.Line, Me), 1)
         ' If the statement line starts with indentation, WordRight moves past it so the new
         ' text goes in front of the first token.
-        If Char.IsWhiteSpace(startPoint1.GetText(1), 0) Then
-            startPoint1.WordRight()
+        If Char.IsWhiteSpace(statementStart.GetText(1), 0) Then
+            statementStart.WordRight()
         End If
         ' When a Description attribute already exists nothing is inserted; the code below only
         ' moves the caret into it.
@@ -1195,7 +1195,7 @@ Friend MustInherit Class CodeMember2
                 If Me.Attributes.Count = 0 Then attribute &= "> _" & vbCrLf & "vbdocmanIndentX@#$"
                 ' Insert into the start point of the method
                 Dim lastAttributeEndPoint As EditPoint = Me.StartPoint.CreateEditPoint
-                lastAttributeEndPoint = startPoint1.CreateEditPoint
+                lastAttributeEndPoint = statementStart.CreateEditPoint
                 If Me.Attributes.Count > 0 Then
                     ' Attribute cannot be in the same line after another attribute.
                     ' We must find the end of our attribute.
@@ -1222,14 +1222,14 @@ Friend MustInherit Class CodeMember2
                 ' StartPoint is reset from the edit point used for the insert, so later edits
                 ' on this member start from the shifted position.
                 Me.StartPoint = lastAttributeEndPoint
-                Dim lastAttributeEndPoint2 As EditPoint = startPoint1.CreateEditPoint
+                Dim formatEnd As EditPoint = statementStart.CreateEditPoint
 
                 ' The format range runs from the statement start down addedLines + 1 lines,
                 ' covering the inserted text and the declaration line.
-                lastAttributeEndPoint2.MoveToAbsoluteOffset(startPoint1.AbsoluteCharOffset)
-                lastAttributeEndPoint2.MoveToLineAndOffset(lastAttributeEndPoint2.Line + addedLines + 1, 1)
+                formatEnd.MoveToAbsoluteOffset(statementStart.AbsoluteCharOffset)
+                formatEnd.MoveToLineAndOffset(formatEnd.Line + addedLines + 1, 1)
 
-                startPoint1.SmartFormat(lastAttributeEndPoint2)
+                statementStart.SmartFormat(formatEnd)
             Catch
             End Try
             Try
@@ -1242,7 +1242,7 @@ Friend MustInherit Class CodeMember2
                 ' The caret is placed right after Description(" by finding that text from the
                 ' statement start. If it is not found, the first "(" is used instead. If the
                 ' next character is a quote, the caret steps past it.
-                Dim descriptionPoint As EditPoint = startPoint1.CreateEditPoint
+                Dim descriptionPoint As EditPoint = statementStart.CreateEditPoint
                 Dim descriptionPointEnd As EditPoint = descriptionPoint.CreateEditPoint
                 Dim tags As TextRanges = Nothing
                 If Not descriptionPoint.FindPattern("Description(", vsFindOptions.vsFindOptionsMatchCase, descriptionPointEnd, tags) Then
@@ -1271,11 +1271,11 @@ Friend MustInherit Class CodeMember2
     Friend Sub InsertDescriptionCs(ByVal desc As String, Optional ByVal selectText As Boolean = True)
         Dim attribute As String = String.Empty
         Dim addedLines As Integer = 0
-        Dim startPoint1 As EditPoint = Me.StartPoint.CreateEditPoint
-        startPoint1.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
-        startPoint1.MoveToLineAndOffset(FindStatementStartLine(startPoint1, startPoint1.Line, Me), 1)
-        If Char.IsWhiteSpace(startPoint1.GetText(1), 0) Then
-            startPoint1.WordRight()
+        Dim statementStart As EditPoint = Me.StartPoint.CreateEditPoint
+        statementStart.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
+        statementStart.MoveToLineAndOffset(FindStatementStartLine(statementStart, statementStart.Line, Me), 1)
+        If Char.IsWhiteSpace(statementStart.GetText(1), 0) Then
+            statementStart.WordRight()
         End If
         If Me.FindAttribute("System.ComponentModel.DescriptionAttribute") Is Nothing Then
             Try
@@ -1291,21 +1291,21 @@ Friend MustInherit Class CodeMember2
                 attribute &= vbCrLf & "vbdocmanIndentX@#$"
 
                 Dim lastAttributeEndPoint As EditPoint = Me.StartPoint.CreateEditPoint
-                lastAttributeEndPoint = startPoint1.CreateEditPoint
+                lastAttributeEndPoint = statementStart.CreateEditPoint
                 Dim declLine As String = CodeMember2.GetLineText(lastAttributeEndPoint.Line, lastAttributeEndPoint)
                 Dim indent As String = StringHelper.TrimLeadingBlanks(declLine)
                 Dim indentPrefix As String = declLine.Substring(0, declLine.Length - indent.Length)
                 attribute = attribute.Replace("vbdocmanIndentX@#$", indentPrefix)
                 lastAttributeEndPoint.Insert(attribute)
                 Me.StartPoint = lastAttributeEndPoint
-                Dim lastAttributeEndPoint2 As EditPoint = startPoint1.CreateEditPoint
+                Dim formatEnd As EditPoint = statementStart.CreateEditPoint
 
-                lastAttributeEndPoint2.MoveToAbsoluteOffset(startPoint1.AbsoluteCharOffset)
+                formatEnd.MoveToAbsoluteOffset(statementStart.AbsoluteCharOffset)
                 ' The format range covers the inserted attribute line and the declaration
                 ' line.
-                lastAttributeEndPoint2.MoveToLineAndOffset(lastAttributeEndPoint2.Line + addedLines + 1, 1)
+                formatEnd.MoveToLineAndOffset(formatEnd.Line + addedLines + 1, 1)
 
-                startPoint1.SmartFormat(lastAttributeEndPoint2)
+                statementStart.SmartFormat(formatEnd)
             Catch
             End Try
             Try
@@ -1315,7 +1315,7 @@ Friend MustInherit Class CodeMember2
         End If
         Try
             If selectText Then
-                Dim descriptionPoint As EditPoint = startPoint1.CreateEditPoint
+                Dim descriptionPoint As EditPoint = statementStart.CreateEditPoint
                 Dim descriptionPointEnd As EditPoint = descriptionPoint.CreateEditPoint
                 Dim tags As TextRanges = Nothing
                 If Not descriptionPoint.FindPattern("Description(", vsFindOptions.vsFindOptionsMatchCase, descriptionPointEnd, tags) Then
@@ -1410,26 +1410,26 @@ Friend MustInherit Class CodeMember2
                       strXmlComment.Substring(cursorPos + CommentSettings2.CursorPlaceholder.Length).Replace(CommentSettings2.CursorPlaceholder, String.Empty)
                 End If
                 ' Insert into the start point of the member
-                Dim startPoint1 As EditPoint = Me.StartPoint.CreateEditPoint
-                startPoint1.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
+                Dim statementStart As EditPoint = Me.StartPoint.CreateEditPoint
+                statementStart.MoveToAbsoluteOffset(Me.StartPoint.AbsoluteCharOffset)
                 ' The comment goes in at column 1 of the first line of the statement, so it
                 ' lands above any attributes and continued lines.
-                startPoint1.MoveToLineAndOffset(FindStatementStartLine(startPoint1, startPoint1.Line, Me), 1)
+                statementStart.MoveToLineAndOffset(FindStatementStartLine(statementStart, statementStart.Line, Me), 1)
                 Dim insertionPoint As EditPoint = Me.StartPoint.CreateEditPoint
-                insertionPoint = startPoint1.CreateEditPoint
+                insertionPoint = statementStart.CreateEditPoint
                 insertionPoint.Insert(strXmlComment)
                 ' StartPoint is reset after the insert so that later edits on this member use
                 ' the shifted position.
                 Me.StartPoint = insertionPoint
-                Dim insertionPointEnd As EditPoint = startPoint1.CreateEditPoint
-                insertionPointEnd.MoveToAbsoluteOffset(startPoint1.AbsoluteCharOffset)
+                Dim insertionPointEnd As EditPoint = statementStart.CreateEditPoint
+                insertionPointEnd.MoveToAbsoluteOffset(statementStart.AbsoluteCharOffset)
                 insertionPointEnd.MoveToLineAndOffset(insertionPointEnd.Line + lineCount, 1)
                 ' SmartFormat re-indents the inserted lines to the surrounding code.
-                startPoint1.SmartFormat(insertionPointEnd)
+                statementStart.SmartFormat(insertionPointEnd)
                 If placeCursor Then
                     ' The caret goes to the first @CURSSSOR@ marker, and the marker text is
                     ' deleted.
-                    Me.MoveCursorToMarker(startPoint1, strXmlComment)
+                    Me.MoveCursorToMarker(statementStart, strXmlComment)
                 End If
             End If
         Catch
@@ -1448,20 +1448,20 @@ Friend MustInherit Class CodeMember2
     '''<param name="insertedText"></param>
     Private Sub MoveCursorToMarker(ByVal point As EditPoint, ByVal insertedText As String)
         Try
-            Dim startPoint1 As EditPoint = point.CreateEditPoint
-            startPoint1.MoveToAbsoluteOffset(point.AbsoluteCharOffset)
+            Dim cursorPoint As EditPoint = point.CreateEditPoint
+            cursorPoint.MoveToAbsoluteOffset(point.AbsoluteCharOffset)
             Dim markerEnd As EditPoint = Nothing
             ' Only the first marker found after the point is deleted. Without a marker, the
             ' caret is placed at the point itself.
             If insertedText.Contains(CommentSettings2.CursorPlaceholder) Then
                 Dim tags As TextRanges = Nothing
-                If startPoint1.FindPattern(CommentSettings2.CursorPlaceholder, vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags) Then
-                    startPoint1.Delete(markerEnd)
+                If cursorPoint.FindPattern(CommentSettings2.CursorPlaceholder, vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags) Then
+                    cursorPoint.Delete(markerEnd)
                 End If
             End If
-            startPoint1.TryToShow(vsPaneShowHow.vsPaneShowAsIs)
-            Dim selection As TextSelection = CType(startPoint1.DTE.ActiveDocument.Selection, TextSelection)
-            selection.MoveToLineAndOffset(startPoint1.Line, startPoint1.LineCharOffset, False)
+            cursorPoint.TryToShow(vsPaneShowHow.vsPaneShowAsIs)
+            Dim selection As TextSelection = CType(cursorPoint.DTE.ActiveDocument.Selection, TextSelection)
+            selection.MoveToLineAndOffset(cursorPoint.Line, cursorPoint.LineCharOffset, False)
         Catch
         End Try
     End Sub
@@ -1527,15 +1527,15 @@ Friend MustInherit Class CodeMember2
             Me.DteDocComment = "@COMMENT STARRRRT@"
             Me.DteDocComment = "@COMMENT STARRRRT@"
             ' Find the position where the comment starts by searching for the marker.
-            Dim ep1 As EditPoint = Me.StartPoint.CreateEditPoint
-            ep1.StartOfDocument()
+            Dim markerPoint As EditPoint = Me.StartPoint.CreateEditPoint
+            markerPoint.StartOfDocument()
             Dim commentStartPos As Integer
             Dim markerEnd As EditPoint = Nothing
             Dim tags As TextRanges = Nothing
-            ' FindPattern leaves ep1 at the start of the match, so ep1 then gives the absolute
+            ' FindPattern leaves markerPoint at the start of the match, so markerPoint then gives the absolute
             ' offset where the comment block begins.
-            ep1.FindPattern("@COMMENT STARRRRT@", vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags)
-            commentStartPos = ep1.AbsoluteCharOffset
+            markerPoint.FindPattern("@COMMENT STARRRRT@", vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags)
+            commentStartPos = markerPoint.AbsoluteCharOffset
             ' Insert the documentation block
             Me.DteDocComment = comment
             ' With placeCursor False, the selection is rebuilt from the anchor and active
@@ -1551,8 +1551,8 @@ Friend MustInherit Class CodeMember2
             End If
             ' The caret search starts at the recorded comment start, so the first @CURSSSOR@
             ' inside the new block is the one that is found.
-            ep1.MoveToAbsoluteOffset(commentStartPos)
-            Me.MoveCursorToMarker(ep1, comment)
+            markerPoint.MoveToAbsoluteOffset(commentStartPos)
+            Me.MoveCursorToMarker(markerPoint, comment)
         Catch
         End Try
     End Sub
@@ -1605,15 +1605,15 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function GenerateXMLdoc() As String
-        Dim str As String
+        Dim memberXml As String
         Try
             ' A member with an empty name produces no <member> entry at all.
             If Me.Name.Length = 0 Then
-                str = String.Empty
-                Return str
+                memberXml = String.Empty
+                Return memberXml
             End If
 
-            str = String.Empty
+            memberXml = String.Empty
             Dim builder As Text.StringBuilder
             Dim reader As IProjectDocumentation = Me.CreateCommentReader
             ' For Chm the reader is enabled. Values read through an enabled reader are not
@@ -1728,11 +1728,11 @@ Friend MustInherit Class CodeMember2
             Next
             builder.Append("    </member>")
             builder.Append(vbCr)
-            str = builder.ToString
+            memberXml = builder.ToString
         Catch
-            str = String.Empty
+            memberXml = String.Empty
         End Try
-        Return str
+        Return memberXml
     End Function
 
     '''<summary>
@@ -1745,10 +1745,10 @@ Friend MustInherit Class CodeMember2
             ' the list with the links added so far. The list passed in is changed in place.
             AppendInterestingLinks = list
             For Each link As DocReference In GetInterestingLinks()
-                Dim str As String = "<seealso cref="""
-                str &= link.CrefName
-                str &= """/>"
-                list.Add(str)
+                Dim seeAlsoLine As String = "<seealso cref="""
+                seeAlsoLine &= link.CrefName
+                seeAlsoLine &= """/>"
+                list.Add(seeAlsoLine)
             Next
             AppendInterestingLinks = list
         Catch : End Try
