@@ -1808,7 +1808,7 @@ Friend MustInherit Class CodeMember2
     '''<param name="candidates"></param>
     Friend Shared Function FindMemberByName(ByVal memberName As String, ByVal candidates As CodeMemberCollection) As CodeMember2
         Dim found As CodeMember2 = Nothing
-        Dim str As String
+        Dim suffix As String
         Try
             ' An exact key lookup is tried first. A missing key, or any other indexer failure,
             ' is ignored and the suffix search below is used.
@@ -1818,9 +1818,9 @@ Friend MustInherit Class CodeMember2
         ' The suffix search needs a dot before the name. For example, "Foo.Bar" matches
         ' "NS.Foo.Bar" but not "NS.XFoo.Bar". The first match in collection order wins.
         If (found Is Nothing) Then
-            str = ("." & memberName)
+            suffix = ("." & memberName)
             For Each member As CodeMember2 In candidates
-                If (member.FullName.EndsWith(str) = True) Then
+                If (member.FullName.EndsWith(suffix) = True) Then
                     found = member
                     Exit For
                 End If
@@ -1831,7 +1831,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Function ResolveFullName(ByVal memberName As String) As String
         Dim member As CodeMember2
-        Dim str As String = Nothing
+        Dim resolvedName As String = Nothing
         Try
             ' The project's element collection is built once and reused until
             ' GetInterestingLinks clears it. A name that is not found gives Nothing.
@@ -1840,11 +1840,11 @@ Friend MustInherit Class CodeMember2
             End If
             member = FindMemberByName(memberName, Me.Repository._cachedRepository)
             If member Is Nothing = False Then
-                str = member.FullName
+                resolvedName = member.FullName
             End If
         Catch exception As Exception
         End Try
-        Return str
+        Return resolvedName
     End Function
 
     Protected Friend Overridable Function GetImplements() As EntryCollection
@@ -1907,15 +1907,15 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Friend Shared Function JoinLines(ByVal text As String, ByVal delimiter As String, ByVal version As String) As String
-        Dim str As String = Nothing
+        Dim joinedText As String = Nothing
         Dim withSpace As Boolean
         Try
             ' Returns one string in which continued lines are joined and the remaining lines
             ' are separated by the delimiter again. Empty input is returned unchanged.
             If text.Length = 0 Then
-                str = text
+                joinedText = text
             Else
-                str = String.Empty
+                joinedText = String.Empty
                 Dim lines As String() = Split(text, delimiter)
                 Dim index As Integer
                 Dim line As String
@@ -1932,16 +1932,16 @@ Friend MustInherit Class CodeMember2
                     ' gives "Dim a As Integer" and "x = 1" on two lines.
                     If Not IsLineContinued(line, nextLine, version, withSpace) Then
                         If joining Then
-                            str = (str & line)
+                            joinedText = (joinedText & line)
                             joining = False
                         Else
                             ' A line that is neither continued nor the end of a continuation
                             ' keeps its indentation. Lines inside a joined statement are
                             ' trimmed.
-                            str = (str & lines(index))
+                            joinedText = (joinedText & lines(index))
                         End If
                         If (index < UBound(lines)) Then
-                            str = (str & delimiter)
+                            joinedText = (joinedText & delimiter)
                         End If
                     Else
                         If Not line.EndsWith(" _") Then
@@ -1950,10 +1950,10 @@ Friend MustInherit Class CodeMember2
                             line = line.Substring(0, (line.Length - 1))
                         End If
                         If Not joining Then
-                            str = (str & line)
+                            joinedText = (joinedText & line)
                             joining = True
                         Else
-                            str = (str & line)
+                            joinedText = (joinedText & line)
                         End If
                     End If
                 Next
@@ -1961,7 +1961,7 @@ Friend MustInherit Class CodeMember2
         Catch exception As Exception
         End Try
 
-        Return str
+        Return joinedText
     End Function
 
     '''<summary>
@@ -2090,28 +2090,28 @@ Friend MustInherit Class CodeMember2
     ''' Text for diagnostics. If building it fails, only the full name is returned.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim str As String = Nothing
+        Dim report As String = Nothing
         Try
-            str = ("CodeMember: " & Me.UniqueCrefId & vbCrLf)
-            str = (str & "  Type=" & TypeName(Me))
-            str = (str & "  Accessibility=" & Me.AccessToText(Me.Accessibility) & vbCrLf)
-            str = (str & "  Default Accessibility=" & Me.AccessToText(Me.GetDefaultAccessibility) & vbCrLf)
-            str = (str & "  Is nested=" & CStr(Me.IsNested) & vbCrLf)
-            str = (str & "  Comment type=" & CStr(CInt(Me.CommentFormat)) & vbCrLf)
-            str = (str & "  Parsed comment=" & vbCrLf)
+            report = ("CodeMember: " & Me.UniqueCrefId & vbCrLf)
+            report = (report & "  Type=" & TypeName(Me))
+            report = (report & "  Accessibility=" & Me.AccessToText(Me.Accessibility) & vbCrLf)
+            report = (report & "  Default Accessibility=" & Me.AccessToText(Me.GetDefaultAccessibility) & vbCrLf)
+            report = (report & "  Is nested=" & CStr(Me.IsNested) & vbCrLf)
+            report = (report & "  Comment type=" & CStr(CInt(Me.CommentFormat)) & vbCrLf)
+            report = (report & "  Parsed comment=" & vbCrLf)
             Try
                 For Each sVisibleLine As String In Me.ParseExistingComment
-                    str = (str & "    " & sVisibleLine & vbCrLf)
+                    report = (report & "    " & sVisibleLine & vbCrLf)
                 Next
             Catch
             End Try
         Catch
             Try
-                str = "CodeMember: " & Me.FullName
+                report = "CodeMember: " & Me.FullName
             Catch
             End Try
         End Try
-        Return str
+        Return report
     End Function
 
     '''<summary>
@@ -2188,8 +2188,8 @@ Friend MustInherit Class CodeMember2
                         method.MemberElement = child
                         method.ParentElement = parent
                         If Not IsVbElement(child) Then
-                            Dim function2 As CodeFunction2 = CType(child, CodeFunction2)
-                            If function2.IsShared AndAlso method.DeclarationWithoutParams.IndexOf("extern ") >= 0 Then
+                            Dim childFunction As CodeFunction2 = CType(child, CodeFunction2)
+                            If childFunction.IsShared AndAlso method.DeclarationWithoutParams.IndexOf("extern ") >= 0 Then
                                 created = New FunctionElement(commentRepository, projProfile)
                             End If
                         End If
@@ -2343,7 +2343,7 @@ Friend MustInherit Class CodeMember2
             End Try
             tempRepository.IsEnabled = True
             tempRepository.Release()
-        Catch exception_1 As Exception
+        Catch ex As Exception
         End Try
         Return memberFromPoint
     End Function
@@ -2436,7 +2436,7 @@ Friend MustInherit Class CodeMember2
 
     Friend Function GetElementTypeName(ByVal typeRef As CodeTypeRef) As String
         Dim innerType As CodeTypeRef
-        Dim str As String
+        Dim elementTypeName As String
         If (typeRef.TypeKind = vsCMTypeRef.vsCMTypeRefArray) Then
             innerType = typeRef
             Try
@@ -2447,15 +2447,15 @@ Friend MustInherit Class CodeMember2
                 Loop
             Catch
             End Try
-            str = innerType.AsString
+            elementTypeName = innerType.AsString
         Else
-            str = typeRef.AsString
+            elementTypeName = typeRef.AsString
         End If
-        Dim index As Integer = str.IndexOf(" "c)
+        Dim index As Integer = elementTypeName.IndexOf(" "c)
         If (index >= 0) Then
-            str = str.Substring((index + 1))
+            elementTypeName = elementTypeName.Substring((index + 1))
         End If
-        Return str
+        Return elementTypeName
     End Function
 
     Friend Function FindAttribute(ByVal attributeName As String) As AttributeInfo
@@ -2503,19 +2503,19 @@ Friend MustInherit Class CodeMember2
     ''' string representation.
     '''</summary>
     Friend Shared Function GetParamTypeText(ByVal parameter As CodeParameter, Optional ByVal openBracket As String = "(", Optional ByVal closeBracket As String = ")") As String
-        Dim str As String = Nothing
+        Dim arraySuffix As String = Nothing
         Try
-            str = String.Empty
+            arraySuffix = String.Empty
             ' The array suffix is built by the VB or C# helper, depending on the language of
             ' the parameter's parent.
             If IsVbElement(parameter.Parent) Then
-                str = TypeReference.BuildArraySuffix(parameter.Type, openBracket, closeBracket)
+                arraySuffix = TypeReference.BuildArraySuffix(parameter.Type, openBracket, closeBracket)
             Else
-                str = CodeTypeRefInfo.BuildArraySuffix2(parameter.Type, openBracket, closeBracket)
+                arraySuffix = CodeTypeRefInfo.BuildArraySuffix2(parameter.Type, openBracket, closeBracket)
             End If
         Catch
         End Try
-        Return str
+        Return arraySuffix
     End Function
 
     ''' <summary>
@@ -2537,16 +2537,16 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Protected Friend Overridable Function ExistsOverloaded() As Boolean
-        Dim flag As Boolean = False
+        Dim hasOverload As Boolean = False
         Dim strFullName As String = Me.FullName
         ' True when any other member in the repository has exactly the same FullName.
         For Each member As CodeMember2 In Me.Repository.AllItems
             If (member.FullName.Equals(strFullName) = True AndAlso member IsNot Me) Then
-                flag = True
+                hasOverload = True
                 Exit For
             End If
         Next
-        Return flag
+        Return hasOverload
     End Function
 
     '''<summary>
@@ -2559,11 +2559,11 @@ Friend MustInherit Class CodeMember2
             ' Only the name part before "(" is lowercased, and the parameter list keeps its
             ' case. For example, "DoWork(String)" becomes "dowork(String)" and "Count" becomes
             ' "count".
-            Dim num As Integer = key.IndexOf("("c)
-            If (num < 0) Then
+            Dim parenIndex As Integer = key.IndexOf("("c)
+            If (parenIndex < 0) Then
                 key = key.ToLower
             Else
-                key = (key.Substring(0, num).ToLower & key.Substring(num))
+                key = (key.Substring(0, parenIndex).ToLower & key.Substring(parenIndex))
             End If
             ' OverloadLinks is only filled when it has already been created. InterestingLinks
             ' always receives the link.
