@@ -2677,55 +2677,55 @@ Friend MustInherit Class CodeMember2
     End Function
 
     Friend Function GetAssemblyLabel() As String
-        Dim str As String = String.Empty
+        Dim label As String = String.Empty
         Try
             ' Produces "AssemblyName (in OutputFileName)", for example "MyLib (in MyLib.dll)".
             ' It is empty when the assembly name cannot be read, and "MyLib (in )" when only
             ' the output file name is missing.
-            str = Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("AssemblyName").Value.ToString
+            label = Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("AssemblyName").Value.ToString
         Catch
         End Try
-        If (str.Length = 0) Then
+        If (label.Length = 0) Then
             Return String.Empty
         End If
-        str = (str & " (in ")
+        label = (label & " (in ")
         Try
-            str = (str & Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("OutputFileName").Value.ToString)
+            label = (label & Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("OutputFileName").Value.ToString)
         Catch
         End Try
-        str = (str & ")")
-        Return str
+        label = (label & ")")
+        Return label
     End Function
 
     '''<summary>
     ''' Returns assembly version without Build and Revision numbers.
     '''</summary>
     Friend Function GetAssemblyVersion() As String
-        Dim str As String = String.Empty
+        Dim version As String = String.Empty
         Try
-            str = Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("AssemblyVersion").Value.ToString
+            version = Me.ContainingItem.ProjectItems.ContainingProject.Properties.Item("AssemblyVersion").Value.ToString
             ' The "*" is cut together with the dot before it. For example, "1.2.*" has "*" at
             ' index 4, and Substring(0, 3) gives "1.2".
-            Dim num As Integer = str.IndexOf("*"c)
-            If (num >= 0) Then
-                str = str.Substring(0, (num - 1))
+            Dim starIndex As Integer = version.IndexOf("*"c)
+            If (starIndex >= 0) Then
+                version = version.Substring(0, (starIndex - 1))
             End If
         Catch
         End Try
-        Return str
+        Return version
     End Function
 
     Private Function GetSourceCodeIfNeeded(ByVal text As String) As String
-        Dim str As String = String.Empty
+        Dim sourceCode As String = String.Empty
         ' Setting 1 always includes the source code, and setting 2 includes it only when text
         ' is non-empty. Any other value gives an empty string.
         Select Case Me.ProjectSettings.insertSourceGlobal
             Case 1
-                str = Me.GetSourceCode
+                sourceCode = Me.GetSourceCode
             Case 2
-                If (Len(text) <> 0) Then str = Me.GetSourceCode
+                If (Len(text) <> 0) Then sourceCode = Me.GetSourceCode
         End Select
-        Return str
+        Return sourceCode
     End Function
 
     '''<summary>
@@ -2733,28 +2733,28 @@ Friend MustInherit Class CodeMember2
     ''' Interface elements return only signature.
     '''</summary>
     Protected Friend Overridable Function GetSourceCode() As String
-        Dim sourceCode1 As String = Nothing
+        Dim sourceCode As String = Nothing
         Try
             ' The source code is cached after the first successful read. A failure returns
             ' Nothing and the next call reads again.
             If Not Me._sourceCodeCache Is Nothing Then
-                sourceCode1 = Me._sourceCodeCache
+                sourceCode = Me._sourceCodeCache
             Else
                 ' get code element start and end EditPoint
-                Dim startPoint1 As EditPoint = Me.StartPoint
-                Dim endPoint1 As EditPoint = Me.EndPoint
+                Dim elementStart As EditPoint = Me.StartPoint
+                Dim elementEnd As EditPoint = Me.EndPoint
 
                 ' EndPoint returns a copy, so moving it here leaves the stored end point
                 ' unchanged. GetLines excludes its end line, so moving one line down includes
                 ' the element's last line.
-                endPoint1.LineDown(1)
-                sourceCode1 = startPoint1.GetLines(startPoint1.Line, endPoint1.Line)
-                sourceCode1 = Me.RemoveCommonIndent(sourceCode1)
-                Me._sourceCodeCache = sourceCode1
+                elementEnd.LineDown(1)
+                sourceCode = elementStart.GetLines(elementStart.Line, elementEnd.Line)
+                sourceCode = Me.RemoveCommonIndent(sourceCode)
+                Me._sourceCodeCache = sourceCode
             End If
         Catch
         End Try
-        Return sourceCode1
+        Return sourceCode
     End Function
 
     Private Function RemoveCommonIndent(ByVal sourceCode As String) As String
@@ -2806,10 +2806,10 @@ Friend MustInherit Class CodeMember2
     '''</summary>
     '''<param name="text">Text to remove the elements from</param>
     Friend Function StripMarkers(ByVal text As String) As String
-        Dim str As String = Me._markerRegex.Replace(text, "")
+        Dim stripped As String = Me._markerRegex.Replace(text, "")
         ' $EOL$ markers become real line breaks only after the other markers are gone.
-        str = str.Replace("$EOL$", vbCrLf)
-        Return str
+        stripped = stripped.Replace("$EOL$", vbCrLf)
+        Return stripped
     End Function
 
     '''<summary>
@@ -3009,7 +3009,7 @@ Friend MustInherit Class CodeMember2
     ''' stands in the source code, without a trailing comment.
     ''' </summary>
     Protected Friend Overridable Function GetOneLineDeclaration() As String
-        Dim str As String = String.Empty
+        Dim declaration As String = String.Empty
         Try
             ' StartPoint is a copy, so ReadStatementText can move it without shifting the
             ' stored start point. Only VB text has its trailing comment removed.
@@ -3017,20 +3017,20 @@ Friend MustInherit Class CodeMember2
                 Dim point As EditPoint
                 If Not Me.IsVisualBasic Then
                     point = Me.StartPoint
-                    str = CodeMember2.ReadStatementText(point, Me)
-                    Me._oneLineDeclaration = str
+                    declaration = CodeMember2.ReadStatementText(point, Me)
+                    Me._oneLineDeclaration = declaration
                 Else
                     point = Me.StartPoint
-                    str = CodeMember2.ReadStatementText(point, Me)
-                    str = Me.TrimTrailingComment(str)
-                    Me._oneLineDeclaration = str
+                    declaration = CodeMember2.ReadStatementText(point, Me)
+                    declaration = Me.TrimTrailingComment(declaration)
+                    Me._oneLineDeclaration = declaration
                 End If
             Else
-                str = Me._oneLineDeclaration
+                declaration = Me._oneLineDeclaration
             End If
         Catch
         End Try
-        Return str
+        Return declaration
     End Function
 
     '''<summary>
@@ -3041,15 +3041,15 @@ Friend MustInherit Class CodeMember2
         ' The comment prefix is ' for VB and // otherwise, and the returned position is
         ' 1-based. For example, "x = 1 ' set" has ' at 7, and Left(…, 6) plus RTrim gives "x =
         ' 1".
-        Dim num As Integer = StringHelper.IndexOfOutsideQuotes(codeLine, Me.SingleLineCommentPrefix, 1)
-        Dim str As String
-        If (num <= 0) Then
-            str = codeLine
+        Dim commentPos As Integer = StringHelper.IndexOfOutsideQuotes(codeLine, Me.SingleLineCommentPrefix, 1)
+        Dim trimmed As String
+        If (commentPos <= 0) Then
+            trimmed = codeLine
         Else
-            str = Left(codeLine, (num - 1))
+            trimmed = Left(codeLine, (commentPos - 1))
         End If
-        str = RTrim(str)
-        Return str
+        trimmed = RTrim(trimmed)
+        Return trimmed
     End Function
 
     '''<summary>
@@ -3057,7 +3057,7 @@ Friend MustInherit Class CodeMember2
     '''</summary>
     '''<param name="declaration">The text to format</param>
     Friend Shared Function WrapVbSignature(ByVal declaration As String) As String
-        Dim str As String = String.Empty
+        Dim attributeBlock As String = String.Empty
         declaration = StringHelper.TrimLeadingBlanks(declaration)
         Dim pos As Integer
         Dim limit As Integer
@@ -3066,10 +3066,10 @@ Friend MustInherit Class CodeMember2
         ' A leading <…> attribute block is split off and later put on its own line, ending
         ' with " _".
         If declaration.StartsWith("<") Then
-            Dim num As Integer = StringHelper.IndexOfOutsideQuotes(declaration, ">", 1)
-            If (num > 0) Then
-                str = Left(declaration, num)
-                declaration = Mid(declaration, (num + 1))
+            Dim attributeEnd As Integer = StringHelper.IndexOfOutsideQuotes(declaration, ">", 1)
+            If (attributeEnd > 0) Then
+                attributeBlock = Left(declaration, attributeEnd)
+                declaration = Mid(declaration, (attributeEnd + 1))
                 declaration = StringHelper.TrimLeadingBlanks(declaration)
             End If
         End If
@@ -3097,8 +3097,8 @@ Friend MustInherit Class CodeMember2
         End If
         ' Every ", " becomes a line break with a continuation and a three-space indent.
         declaration = declaration.Replace(", ", ", _" & vbCr & "   ")
-        If (str.Length <> 0) Then
-            declaration = (str & " _" & vbCr & declaration)
+        If (attributeBlock.Length <> 0) Then
+            declaration = (attributeBlock & " _" & vbCr & declaration)
         End If
         Return declaration
     End Function
@@ -3121,7 +3121,7 @@ Friend MustInherit Class CodeMember2
             Return range.Text
         End If
         Dim lineNum As Integer
-        Dim str As String = String.Empty
+        Dim statement As String = String.Empty
         Dim line As String
         Dim nextLine As String
         Dim lastLine As Integer = point.Parent.EndPoint.Line
@@ -3140,21 +3140,21 @@ Friend MustInherit Class CodeMember2
             ' underscore, and implicit continuations add one space, except after "(" or "{"
             ' and before ")" or "}". For example, "Function F(" and "x As Integer)" give
             ' "Function F(x As Integer)".
-            str = (str & StringHelper.TrimLeadingBlanks(line))
+            statement = (statement & StringHelper.TrimLeadingBlanks(line))
             point.LineDown(1)
             If (IsLineContinued(line, nextLine, member.DteApp.Version, withSpace) = False) Then
-                Return str
+                Return statement
             End If
             If (line.EndsWith(" _") = False) Then
                 If withSpace Then
-                    str = (str & " ")
+                    statement = (statement & " ")
                 End If
             Else
-                str = str.Substring(0, (str.Length - 1))
+                statement = statement.Substring(0, (statement.Length - 1))
             End If
             lineNum = (lineNum + 1)
         Loop
-        Return str
+        Return statement
     End Function
 
     '''<summary>
@@ -3251,31 +3251,31 @@ Friend MustInherit Class CodeMember2
     ''' code to start searching</param>
     Friend Shared Function FindStatementEnd(ByVal point As EditPoint) As EditPoint
         Dim withSpace As Boolean
-        Dim endPoint1 As EditPoint
+        Dim statementEnd As EditPoint
         Dim lastLine As Integer
         Dim range As SourceRange
         ' VB statements end at the end of the first line that does not continue. Other
         ' languages use EditPointHelper.ReadCommentText.
         If IsVbDocument(point) Then
-            endPoint1 = point.CreateEditPoint
-            endPoint1.MoveToAbsoluteOffset(point.AbsoluteCharOffset)
+            statementEnd = point.CreateEditPoint
+            statementEnd.MoveToAbsoluteOffset(point.AbsoluteCharOffset)
             lastLine = point.Parent.EndPoint.Line
-            Do While (endPoint1.AtEndOfDocument = False)
-                Dim lineNum As Integer = endPoint1.Line
+            Do While (statementEnd.AtEndOfDocument = False)
+                Dim lineNum As Integer = statementEnd.Line
                 Dim nextLine As String
-                Dim line As String = CodeMember2.GetLineText(lineNum, endPoint1)
+                Dim line As String = CodeMember2.GetLineText(lineNum, statementEnd)
                 nextLine = String.Empty
                 If (lineNum < lastLine) Then
-                    nextLine = CodeMember2.GetLineText((lineNum + 1), endPoint1)
+                    nextLine = CodeMember2.GetLineText((lineNum + 1), statementEnd)
                 End If
-                If (IsLineContinued(line, nextLine, endPoint1.DTE.Version, withSpace) = False) Then
+                If (IsLineContinued(line, nextLine, statementEnd.DTE.Version, withSpace) = False) Then
                     ' found first line that's not continued
-                    endPoint1.EndOfLine()
-                    Return endPoint1
+                    statementEnd.EndOfLine()
+                    Return statementEnd
                 End If
-                endPoint1.LineDown(1)
+                statementEnd.LineDown(1)
             Loop
-            Return endPoint1
+            Return statementEnd
         End If
         range = New SourceRange
         range.StartPoint = point
@@ -3307,17 +3307,17 @@ Friend MustInherit Class CodeMember2
     '''<param name="line">The target line number</param>
     '''<param name="point">The starting point for searching</param>
     Protected Shared Function GetLineText(ByVal line As Integer, ByVal point As EditPoint) As String
-        Dim str As String = Nothing
+        Dim lineText As String = Nothing
         Try
-            str = String.Empty
+            lineText = String.Empty
             ' GetLines excludes the end line, so line to line + 1 returns exactly one line. A
             ' trailing CR, if present, is dropped, and any failure gives an empty string.
-            str = point.GetLines(line, (line + 1))
-            If (str.EndsWith(vbCr) = True) Then
-                str = Left(str, (Len(str) - 1))
+            lineText = point.GetLines(line, (line + 1))
+            If (lineText.EndsWith(vbCr) = True) Then
+                lineText = Left(lineText, (Len(lineText) - 1))
             End If
         Catch
         End Try
-        Return str
+        Return lineText
     End Function
 End Class
