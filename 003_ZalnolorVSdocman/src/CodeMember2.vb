@@ -1532,8 +1532,8 @@ Friend MustInherit Class CodeMember2
             Dim commentStartPos As Integer
             Dim markerEnd As EditPoint = Nothing
             Dim tags As TextRanges = Nothing
-            ' FindPattern leaves markerPoint at the start of the match, so markerPoint then gives the absolute
-            ' offset where the comment block begins.
+            ' FindPattern leaves markerPoint at the start of the match, so markerPoint then gives
+            ' the absolute offset where the comment block begins.
             markerPoint.FindPattern("@COMMENT STARRRRT@", vsFindOptions.vsFindOptionsMatchCase, markerEnd, tags)
             commentStartPos = markerPoint.AbsoluteCharOffset
             ' Insert the documentation block
