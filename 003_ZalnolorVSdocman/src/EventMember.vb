@@ -428,7 +428,7 @@ Friend Class EventMember
     ''' the parameters are parsed from the declaration text.
     ''' </summary>
     Protected Friend Overrides Function GetCrefParamList() As String
-        Dim stringBuilder1 As New StringBuilder
+        Dim builder As New StringBuilder
         Try
             If Me.CodeEventElement.Type.CodeType Is Nothing Then
                 Try
@@ -436,11 +436,11 @@ Friend Class EventMember
                     Dim addComma As Boolean = False
                     paramList = ParamInfo.ParseParameters(Me.GetOneLineDeclaration(), Me)
                     If Not paramList.Count = 0 Then
-                        stringBuilder1.Append("(")
+                        builder.Append("(")
 
                         For Each param As ParamInfo In paramList
                             If addComma Then
-                                stringBuilder1.Append(",")
+                                builder.Append(",")
                             End If
                             Dim s = param.TypeRef.FullNameWithSuffix
                             ' Array suffixes become doc-ID brackets with a zero lower bound per
@@ -451,11 +451,11 @@ Friend Class EventMember
                             s = s.Replace(")", "]")
                             s = Replace(s, ",", "0:,", 1, 1)
                             s = s.Replace(",", ",0:")
-                            stringBuilder1.Append(s)
+                            builder.Append(s)
 
                             addComma = True
                         Next
-                        stringBuilder1.Append(")")
+                        builder.Append(")")
                     Else
                         Return String.Empty
                     End If
@@ -466,28 +466,28 @@ Friend Class EventMember
             End If
             Dim appendComma As Boolean = False
             If CType(Me.CodeEventElement.Type.CodeType, CodeDelegate2).Parameters.Count <> 0 Then
-                stringBuilder1.Append("(")
-                For Each codeElement1 As CodeElement In CType(Me.CodeEventElement.Type.CodeType, CodeDelegate2).Parameters
-                    Dim codeParameter As CodeParameter2 = CType(codeElement1, CodeParameter2)
+                builder.Append("(")
+                For Each parameterElement As CodeElement In CType(Me.CodeEventElement.Type.CodeType, CodeDelegate2).Parameters
+                    Dim codeParameter As CodeParameter2 = CType(parameterElement, CodeParameter2)
                     If appendComma Then
-                        stringBuilder1.Append(",")
+                        builder.Append(",")
                     End If
-                    stringBuilder1.Append(Me.GetTypeRefFullName(codeParameter.Type, Me))
-                    stringBuilder1.Append(CodeMember2.GetParamTypeText(codeParameter, "[", "]"))
+                    builder.Append(Me.GetTypeRefFullName(codeParameter.Type, Me))
+                    builder.Append(CodeMember2.GetParamTypeText(codeParameter, "[", "]"))
                     If CodeMember2.IsByRefParameter(codeParameter) Then
                         ' "@" is the doc-ID suffix for a parameter passed by reference.
-                        stringBuilder1.Append("@")
+                        builder.Append("@")
                     End If
                     appendComma = True
-                Next codeElement1
-                stringBuilder1.Append(")")
+                Next parameterElement
+                builder.Append(")")
             Else
                 Return String.Empty
             End If
         Catch
         End Try
 exitLabel:
-        Return stringBuilder1.ToString()
+        Return builder.ToString()
     End Function
 
     ''' <summary>
@@ -505,10 +505,10 @@ exitLabel:
                     End Try
                     GoTo p1
                 End If
-                For Each codeElement1 As CodeElement In CType(Me.CodeEventElement.Type.CodeType, CodeDelegate2).Parameters
-                    Dim param As New ParamInfo(CType(codeElement1, CodeParameter), Me)
+                For Each parameterElement As CodeElement In CType(Me.CodeEventElement.Type.CodeType, CodeDelegate2).Parameters
+                    Dim param As New ParamInfo(CType(parameterElement, CodeParameter), Me)
                     paramList.Add(param)
-                Next codeElement1
+                Next parameterElement
             Catch
             End Try
 p1:
@@ -552,9 +552,9 @@ p1:
                     End If
                     stringType = Me.ResolveFullName(stringType)
                     If stringType IsNot Nothing Then
-                        Dim cref1 As New DocReference(Me.Repository)
-                        cref1.CrefName = stringType
-                        types.AddWithKey(cref1, stringType)
+                        Dim reference As New DocReference(Me.Repository)
+                        reference.CrefName = stringType
+                        types.AddWithKey(reference, stringType)
                     End If
                 Catch
                 End Try
@@ -563,9 +563,9 @@ p1:
                 stringType = Me.GetTypeName(Me.RealMemberType)
                 stringType = Me.ResolveFullName(stringType)
                 If stringType IsNot Nothing Then
-                    Dim cref1 As New DocReference(Me.Repository)
-                    cref1.CrefName = stringType
-                    types.AddWithKey(cref1, stringType)
+                    Dim reference As New DocReference(Me.Repository)
+                    reference.CrefName = stringType
+                    types.AddWithKey(reference, stringType)
                 End If
             Catch
             End Try
