@@ -155,11 +155,11 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
                         If pos > 0 Then declarationWithoutParamsValue = Mid(declarationWithoutParamsValue, pos + 1)
                     End If
 
-                    Dim pos2 As Integer = declarationWithoutParamsValue.IndexOf("("c)
+                    Dim parenIndex As Integer = declarationWithoutParamsValue.IndexOf("("c)
                     ' Everything from the first "(" on is dropped. For example, Public Declare
                     ' Function Foo Lib "user32" (ByVal x As Integer) becomes Public Declare
                     ' Function Foo Lib "user32".
-                    If pos2 > 0 Then declarationWithoutParamsValue = declarationWithoutParamsValue.Substring(0, pos2).Trim
+                    If parenIndex > 0 Then declarationWithoutParamsValue = declarationWithoutParamsValue.Substring(0, parenIndex).Trim
                 End If
 
                 Return declarationWithoutParamsValue
@@ -481,9 +481,9 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
                     typeName = ResolveFullName(typeName)
                     ' Names that ResolveFullName returns as Nothing produce no reference.
                     If Not typeName Is Nothing Then
-                        Dim t2 As New DocReference(Repository)
-                        t2.CrefName = typeName
-                        types.AddWithKey(t2, typeName)
+                        Dim typeReference As New DocReference(Repository)
+                        typeReference.CrefName = typeName
+                        types.AddWithKey(typeReference, typeName)
                     End If
                 Catch
                 End Try
@@ -495,9 +495,9 @@ Friend Class MethodDocumentation : Inherits CodeMember2   ' Visual Basic method
                 typeName = GetTypeName(CodeFunctionElement.Type)
                 typeName = ResolveFullName(typeName)
                 If Not typeName Is Nothing Then
-                    Dim t2 As New DocReference(Repository)
-                    t2.CrefName = typeName
-                    types.AddWithKey(t2, typeName)
+                    Dim typeReference As New DocReference(Repository)
+                    typeReference.CrefName = typeName
+                    types.AddWithKey(typeReference, typeName)
                 End If
             Catch
             End Try

@@ -169,8 +169,8 @@ Friend Class OperatorNames
     ''' OperatorKind.
     ''' </summary>
     Friend Shared Function ParseOperatorName(ByVal name As String) As OperatorKind
-        Dim name2 As String = name.ToLower()
-        Select Case name2
+        Dim lowerName As String = name.ToLower()
+        Select Case lowerName
             Case ("op_addition")
                 Return OperatorKind.Addition
             Case ("op_bitwiseand")
