@@ -92,17 +92,17 @@ Friend Class ButtonFaceHelper
 
             ' The face gets the masked-out pixels in the shell background color. The mask is
             ' applied separately below.
-            Dim res2 As Drawing.Bitmap = ConvertToTransparent2008Style(bitmap, mask)
+            Dim transparentBitmap As Drawing.Bitmap = ConvertToTransparent2008Style(bitmap, mask)
 
             CType(button, Microsoft.VisualStudio.CommandBars._CommandBarButton).Picture = _
-                CType(Support.ImageToIPictureDisp(res2), stdole.StdPicture)
+                CType(Support.ImageToIPictureDisp(transparentBitmap), stdole.StdPicture)
 
             ' Separate Try, so a failure setting the mask keeps the picture already set.
             Try
                 CType(button, Microsoft.VisualStudio.CommandBars._CommandBarButton).Mask = _
                     CType(Support.ImageToIPictureDisp(mask), stdole.StdPicture)
             Catch : End Try
-            res2.Dispose()
+            transparentBitmap.Dispose()
 
         Catch : Finally
             Try
@@ -331,8 +331,8 @@ Friend Class ButtonFaceHelper
             bitmap = CType(res.GetObject(bitmapResourceName), Drawing.Bitmap)
             mask = CType(res.GetObject(maskResourceName), Drawing.Bitmap)
 
-            Dim res2 As Drawing.Bitmap = ConvertToTransparent(bitmap, mask)
-            Dim hBmp As IntPtr = res2.GetHbitmap()
+            Dim transparentBitmap As Drawing.Bitmap = ConvertToTransparent(bitmap, mask)
+            Dim hBmp As IntPtr = transparentBitmap.GetHbitmap()
 
             Try
                 ' SetTabPicture takes an Object. If the IntPtr handle is rejected, the same handle
@@ -341,7 +341,7 @@ Friend Class ButtonFaceHelper
             Catch
                 window.SetTabPicture(hBmp.ToInt32)
             Finally
-                res2.Dispose()
+                transparentBitmap.Dispose()
             End Try
 
         Catch : Finally

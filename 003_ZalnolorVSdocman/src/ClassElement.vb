@@ -332,20 +332,20 @@ Friend Class ClassElement
 
   Protected Friend Overrides ReadOnly Property BaseTypeCodeMembers() As CodeMemberCollection
     Get
-      Dim temp As CodeMemberCollection = Nothing
+      Dim baseMembers As CodeMemberCollection = Nothing
       Try
         If myBaseTypeCodeMembers Is Nothing Then
-          temp = New CodeMemberCollection
+          baseMembers = New CodeMemberCollection
           ' The base is looked up by the same metadata name that SuperClassCrefId uses. If the
           ' lookup throws, Nothing is returned and nothing is cached.
-          temp.Add(Repository._modules(TypeReference.ToMetadataName(BaseFullName, True)))
-          myBaseTypeCodeMembers = temp
+          baseMembers.Add(Repository._modules(TypeReference.ToMetadataName(BaseFullName, True)))
+          myBaseTypeCodeMembers = baseMembers
         Else
-          temp = myBaseTypeCodeMembers
+          baseMembers = myBaseTypeCodeMembers
         End If
       Catch
       End Try
-      Return temp
+      Return baseMembers
     End Get
   End Property
 

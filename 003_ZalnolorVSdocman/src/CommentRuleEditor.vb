@@ -75,9 +75,9 @@ Friend Class CommentRuleEditor
         ' Label text comes from the rule and the labels auto-size, so both boxes start at the
         ' wider label's right edge.
         Dim dWidth As Integer = LabelNameCond.Left + LabelNameCond.Width
-        Dim dWidth2 As Integer = LabelTypeCond.Left + LabelTypeCond.Width
-        If dWidth2 > dWidth Then
-            dWidth = dWidth2
+        Dim dTypeWidth As Integer = LabelTypeCond.Left + LabelTypeCond.Width
+        If dTypeWidth > dWidth Then
+            dWidth = dTypeWidth
         End If
         ' Width is set before Left because it uses the old Left to keep the right edge fixed.
         ' Example: labels ending at 107 and a box at 224 with width 224 give Left 107 and width

@@ -616,11 +616,11 @@ Friend Class ProjectTypeCollector
                 Dim name As String = sourceType.Name
                 Dim elementType As Type = sourceType.GetElementType
                 If elementType.IsGenericParameter Then
-                    Dim index1 As Integer = name.IndexOf("&"c)
-                    If index1 < 0 Then index1 = name.Length
-                    Dim index2 As Integer = name.IndexOf("["c)
-                    If index2 < 0 Then index2 = name.Length
-                    name = name.Substring(Math.Min(index1, index2))
+                    Dim ampersandIndex As Integer = name.IndexOf("&"c)
+                    If ampersandIndex < 0 Then ampersandIndex = name.Length
+                    Dim bracketIndex As Integer = name.IndexOf("["c)
+                    If bracketIndex < 0 Then bracketIndex = name.Length
+                    name = name.Substring(Math.Min(ampersandIndex, bracketIndex))
                     result += GetTypeDocName(elementType) & name
                 End If
             Else
@@ -630,8 +630,8 @@ Friend Class ProjectTypeCollector
             ' The arity suffix is dropped and the arguments are listed in braces. For example,
             ' List`1 of Int32 becomes "System.Collections.Generic.List{System.Int32}".
             Dim genericName As String = sourceType.GetGenericTypeDefinition().FullName
-            Dim index2 As Integer = genericName.IndexOf("`"c)
-            If index2 >= 0 Then genericName = genericName.Substring(0, index2)
+            Dim backtickIndex As Integer = genericName.IndexOf("`"c)
+            If backtickIndex >= 0 Then genericName = genericName.Substring(0, backtickIndex)
             result += genericName + "{"
             Dim isFirst As Boolean = True
             For Each argumentType As Type In sourceType.GetGenericArguments

@@ -168,9 +168,9 @@ Friend Class TopicMemberInfoReader
          MemberInfo.Returns = ParseNewlineValues(xmlConvert.GetReturns())
 
          ' A non-empty value here overrides the Returns text taken from GetReturns.
-         Dim tmp As String = xmlConvert.GetValue()
-         If tmp.Length() <> 0 Then
-            MemberInfo.Returns = ParseNewlineValues(tmp)
+         Dim valueText As String = xmlConvert.GetValue()
+         If valueText.Length() <> 0 Then
+            MemberInfo.Returns = ParseNewlineValues(valueText)
          End If
 
          MemberInfo.Includesource = ""
