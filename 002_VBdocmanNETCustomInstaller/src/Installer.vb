@@ -85,6 +85,9 @@ Public Class Installer
             ' The help link is a URL, so backslashes become slashes, e.g. "C:\Tools\VSdocman"
             ' becomes "C:/Tools/VSdocman".
             replaceInFile(Path.Combine(installPath, "VSdocman Help.url"), "%INSTALL_PATH%", installPath.Replace("\", "/"))
+        Catch ex As InstallException
+            ' Aborts the setup.
+            Throw
         Catch ex As Exception
         End Try
     End Sub

@@ -46,6 +46,9 @@ Public Class InstallerTests
 
         Assert.Equal("<Assembly>" & installFolder & "\ZalnolorVSdocman.dll</Assembly>", File.ReadAllText(addinFile))
         Assert.Equal("URL=file:///" & installFolder & "/vsdocman.chm", File.ReadAllText(helpFile))
+
+        ' Without a folder the setup is stopped.
+        Assert.Throws(Of InstallException)(Sub() CreateInstaller("").Install(New Hashtable()))
     End Sub
 
     <Fact>
