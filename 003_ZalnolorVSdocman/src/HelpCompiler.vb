@@ -915,7 +915,7 @@ Friend Class HelpCompiler
                 ' Custom topics are the roots: their Level starts at 0, and each child gets its
                 ' parent's Level plus one.
                 topic.Level = 0
-                AppendTopicTree(topic, projectName, memberFileExt)
+                AppendTopicTree(topic, projectName, Template.GetValue("PROJECT-EXT", False))
             Next
 
             If FileSaver._errorReported = True Then
@@ -927,7 +927,7 @@ Friend Class HelpCompiler
             ' output file.
             HelpSettings.ProgressDialog.SetStatus("index...")
             Template.SetObjectValue("INDEX-LINK-LIST", BuildIndexLinks(_topics, repository))
-            AppendOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & projectName & memberFileExt, Template.GetValue("vbdoc-index-body", False))
+            AppendOutputFile(Me.CurrentProfile.ResolvedOutputPath & "\" & projectName & Template.GetValue("PROJECT-EXT", False), Template.GetValue("vbdoc-index-body", False))
             If FileSaver._errorReported = True Then
                 Abort()
                 Exit Sub

@@ -321,4 +321,33 @@ Public Class CompileTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A solution compiled into one file, as a template without SPLIT gives it, with another
+    ''' extension for that file than for the pages.
+    ''' </summary>
+    <Fact>
+    Public Sub ASolutionInOneFileKeepsItsTopicsAndIndexInTheProjectFile()
+        Dim dte As EnvDTE.DTE = OpenSample()
+        Try
+            Dim solutionProfile As SolutionProfile = SolutionProfileStore.LoadNamedProfile(dte, "default")
+            Dim profiles As New List(Of ProjectProfile)
+            For Each p As EnvDTE.Project In solutionProfile.GetIncludedProjects(dte.Solution)
+                Dim profile As New ProjectProfile()
+                ProjectSettings2.LoadProfileForProject(p, solutionProfile.GetProjectInfo(p).ProfileName, profile)
+                profiles.Add(profile)
+            Next
+            Dim common As CommonProfile = solutionProfile.CommonProjectProfile
+            Dim template As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".vbdt")
+            IO.File.WriteAllText(template, IO.File.ReadAllText(common.templatePath.Replace("\", "/")).Replace("$SPLIT$ 1", "$SPLIT$ 0").Replace("$PROJECT-EXT$ .htm", "$PROJECT-EXT$ .html"))
+            common.templatePath = template
+            HelpSettings.ProgressDialog = New ProgressDlg()
+            Call New HelpCompiler(New Preferences()).CompileSolution(dte, profiles, common)
+            Dim output As String() = Directory.GetFiles(common.ResolvedOutputPath.Replace("\", "/"))
+            Assert.Equal({"SOLUTION-WIDE PROPERTIES.html"}, output.Select(Function(f) Path.GetFileName(f)))
+            Assert.Contains("<h1>Circle ", IO.File.ReadAllText(output(0)))
+        Finally
+            dte.Quit()
+        End Try
+    End Sub
+
 End Class
