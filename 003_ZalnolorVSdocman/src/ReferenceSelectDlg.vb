@@ -524,13 +524,16 @@ Friend Class ReferenceSelectDlg
                 positionDot = InStr(selected_, ".")
             Loop
 
+            ' An id that matches no node at the reached level selects none.
+            Dim matchingNode As TreeNode = Nothing
             For Each foundNode In levelNodes
                 If DirectCast(foundNode.Tag, SymbolNode).GetDocCommentId() = searchedValue Then
+                    matchingNode = foundNode
                     Exit For
                 End If
             Next foundNode
 
-            TreeView1.SelectedNode = foundNode
+            TreeView1.SelectedNode = matchingNode
             TreeView1.Select()
         Catch
         End Try
@@ -855,7 +858,9 @@ Friend Class ReferenceSelectDlg
 
             Select Case symbol.Kind
                 Case SymbolKind.KindClass, SymbolKind.KindEnum, SymbolKind.KindInterface, SymbolKind.KindModule, SymbolKind.KindStructure
-                    If Not symbol.IsPopulated Then
+                    ' A node restored from the search snapshot can still hold the placeholder
+                    ' child after its symbol was loaded, so its children are rebuilt then too.
+                    If Not symbol.IsPopulated OrElse Not symbol.Children.Contains(DirectCast(e.Node.Nodes(0).Tag, SymbolNode)) Then
                         symbol.LoadMembers(Me.referencedSymbols)
                         ' The placeholder children are cleared before the loaded members are
                         ' added.

@@ -192,14 +192,26 @@ Public Class EditingTests
         summary.Select(summary.TextLength, 0)
         Dim roots As String() = Nothing
         WhenShown(Of ReferenceSelectDlg)(Sub(dialog)
+                                             ' A reference that names no type in the tree selects none of its nodes; the
+                                             ' focused tree may mark its first root.
+                                             dialog.Selected = "T:Sample.VbLib.Shapes.Missing"
                                              GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {EventArgs.Empty})
                                              Dim tree As TreeView = CType(Find(dialog, "TreeView1"), TreeView)
+                                             Assert.Null(tree.SelectedNode?.Parent)
                                              ' The search box spans the dialog, so a click reaches it.
                                              Assert.True(dialog.TextBoxFilter.TextBox.Width > 200)
                                              roots = tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
                                              Assert.Contains("Circle", tree.Nodes(0).Nodes(0).Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
                                              Assert.Contains("VbLib Reference", tree.Nodes(2).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
-                                             tree.SelectedNode = tree.Nodes(1).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "System").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "String")
+                                             ' A referenced type expanded before a search and again after it is cleared still lists its members.
+                                             Dim stringNode As Func(Of TreeNode) = Function() tree.Nodes(1).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "System").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "String")
+                                             stringNode().Expand()
+                                             dialog.TextBoxFilter.Text = "Circle"
+                                             dialog.ButtonSearch.PerformClick()
+                                             dialog.ButtonClearSearch.PerformClick()
+                                             stringNode().Expand()
+                                             Assert.Contains("Substring", stringNode().Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+                                             tree.SelectedNode = stringNode()
                                              CType(Find(dialog, "cmdOK"), Button).PerformClick()
                                          End Sub)
         buttons(2).PerformClick()
