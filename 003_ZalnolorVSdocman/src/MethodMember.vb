@@ -72,8 +72,8 @@ Friend Class MethodMember
                     ' 0-based, hence the i - 1.
                     For i As Integer = 1 To GetParamCollection().Count
                         Dim suffix As String = GetParamCollection()(i).TypeRef.ArraySuffix
-                        suffix.Replace("("c, "["c)
-                        suffix.Replace(")"c, "]"c)
+                        suffix = suffix.Replace("("c, "["c)
+                        suffix = suffix.Replace(")"c, "]"c)
                         m_paramTypeNames(i - 1) = GetParamCollection()(i).TypeRef.FullName & suffix
                     Next
                 End If
