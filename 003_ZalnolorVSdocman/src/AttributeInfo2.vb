@@ -111,10 +111,19 @@ Friend Class AttributeInfo2
 				Dim attributeName, attributeArgs As String
 
 				Dim openBracketPosition As Integer = attributeText.IndexOf("("c)
-				If (openBracketPosition < 0) Then
+				Dim commaPosition As Integer = attributeText.IndexOf(","c)
+				If (commaPosition >= 0 AndAlso (openBracketPosition < 0 OrElse commaPosition < openBracketPosition)) Then
+
+					' The first attribute has no argument list, so the list goes on at its comma.
+					attributeName = attributeText.Substring(0, commaPosition)
+					attributeArgs = ""
+					closeBracketPosition = commaPosition - 1
+
+				ElseIf (openBracketPosition < 0) Then
 
 					attributeName = attributeText
 					attributeArgs = ""
+					closeBracketPosition = attributeText.Length - 1
 
 				Else
 

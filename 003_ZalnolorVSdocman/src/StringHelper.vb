@@ -280,9 +280,9 @@ EndOfQuotePart:
           Case OpeningBrace
             nestingDepth += 1
           Case ControlChars.Quote
-            ' s is indexed from 0 here, but FindClosingQuote counts from 1. Its result minus 1
-            ' is the 0-based index of the closing quote.
-            Dim IndexOfTheQuoteEnd As Integer = FindClosingQuote(s, charIndex + 2)
+            ' s is indexed from 0 here, but FindClosingQuote counts from 1, so the opening quote
+            ' is at charIndex + 1. Its result minus 1 is the 0-based index of the closing quote.
+            Dim IndexOfTheQuoteEnd As Integer = FindClosingQuote(s, charIndex + 1)
             If IndexOfTheQuoteEnd > 0 Then
               charIndex = IndexOfTheQuoteEnd - 1
             End If
