@@ -101,18 +101,19 @@ Friend Class CaretTracker
 
         AddHandler(ByVal value As CaretChangedEventHandler)
             ' Adding a handler recounts the subscribers of both events, so the first handler
-            ' of either event starts monitoring.
+            ' of either event starts monitoring. The recount takes each event's lock in turn,
+            ' so it runs after this one is released.
             SyncLock CaretChangedEventKey
                 EventHandlers.AddHandler(CaretChangedEventKey, value)
-                OnHandlerAdded(value)
             End SyncLock
+            OnHandlerAdded(value)
         End AddHandler
 
         RemoveHandler(ByVal value As CaretChangedEventHandler)
             SyncLock CaretChangedEventKey
                 EventHandlers.RemoveHandler(CaretChangedEventKey, value)
-                OnHandlerRemoved(value)
             End SyncLock
+            OnHandlerRemoved(value)
         End RemoveHandler
 
         RaiseEvent(ByVal sender As Object, ByVal e As CaretChangedEventArgs)
@@ -151,15 +152,15 @@ Friend Class CaretTracker
         AddHandler(ByVal value As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
             SyncLock BeforeKeyPressEventKey
                 EventHandlers.AddHandler(BeforeKeyPressEventKey, value)
-                OnHandlerAdded(value)
             End SyncLock
+            OnHandlerAdded(value)
         End AddHandler
 
         RemoveHandler(ByVal value As EnvDTE80._dispTextDocumentKeyPressEvents_BeforeKeyPressEventHandler)
             SyncLock BeforeKeyPressEventKey
                 EventHandlers.RemoveHandler(BeforeKeyPressEventKey, value)
-                OnHandlerRemoved(value)
             End SyncLock
+            OnHandlerRemoved(value)
         End RemoveHandler
 
         RaiseEvent(ByVal keypress As String, ByVal selection As EnvDTE.TextSelection, ByVal inStatementCompletion As Boolean, ByRef cancelKeypress As Boolean)
