@@ -9,7 +9,11 @@ Friend Class ProgressDlg
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        ' These offsets are measured from the designer layout. Resize keeps each control the
+        ' This runs before the offsets are taken, so they are measured on the scaled layout.
+        FormFontAndScaleFixer.FixFont(Me)
+        FormFontAndScaleFixer.FixDpiScale(Me)
+
+        ' These offsets are measured from the scaled layout. Resize keeps each control the
         ' same distance from the right or bottom edge. For example, with Width 458 and
         ' OKButton.Left 352, the offset is 106, so at Width 600 the button moves to 494.
         m_okRightOffset = Me.Width - OKButton.Left
@@ -19,11 +23,6 @@ Friend Class ProgressDlg
         m_showBottomOffset = Me.Height - ShowButton.Top
         m_textWidthMargin = Me.Width - Text1.Width
         m_textHeightMargin = Me.Height - Text1.Height
-
-        ' This runs after the offsets are taken, so any resizing it causes goes through
-        ' ProgressDlg_Resize with the offsets already set.
-        FormFontAndScaleFixer.FixFont(Me)
-        FormFontAndScaleFixer.FixDpiScale(Me)
 
         'Add any initialization after the InitializeComponent() call
 
@@ -344,8 +343,8 @@ Friend Class ProgressDlg
     End Sub
 
     ''' <summary>
-    ''' The value -1 keeps ProgressDlg_Resize from moving controls during InitializeComponent,
-    ''' before the constructor has measured the offsets.
+    ''' The value -1 keeps ProgressDlg_Resize from moving controls during InitializeComponent and
+    ''' the scaling, before the constructor has measured the offsets.
     ''' </summary>
     Dim m_okRightOffset As Integer = -1
     Dim m_cancelRightOffset As Integer
