@@ -37,9 +37,9 @@ Partial Friend Class VSdocmanMainForm
       projectNames.Add(DteProjectHelper.GetFolderName(projectSettings.Project.Name))
     Next
     projectNames.Sort()
-    ' The main project is inserted by its Name as is, while the others go through GetFolderName.
+    ' The main project goes through GetFolderName too, as the click handler compares that form.
     ' It always comes first, whatever its sort order.
-    projectNames.Insert(0, SettingsState.SolutionFolderSettings.Project.Name)
+    projectNames.Insert(0, DteProjectHelper.GetFolderName(SettingsState.SolutionFolderSettings.Project.Name))
 
     ' Items have AutoSize off, so sizes are set by hand. Each item takes the menu width, and the
     ' menu height is the sum of the item heights plus padding. For example, five 22-pixel items
@@ -60,7 +60,7 @@ Partial Friend Class VSdocmanMainForm
         mi.Select()
       End If
       ' change the fore color of main project
-      If projectToAdd = SettingsState.SolutionFolderSettings.Project.Name Then
+      If projectToAdd = DteProjectHelper.GetFolderName(SettingsState.SolutionFolderSettings.Project.Name) Then
         mi.ForeColor = Color.DarkGreen
       End If
     Next
