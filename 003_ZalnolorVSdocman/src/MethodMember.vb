@@ -824,11 +824,14 @@ Friend Class MethodMember
             End Try
 
             Dim typeFullName As String = TopicNameResolver.NormalizeElementName(typeName, IsVisualBasic)
-            typeElement = Repository.AllItems(typeFullName)
             Try
+                typeElement = Repository.AllItems(typeFullName)
                 baseType = CType(CType(typeElement.MemberElement, CodeType).Bases.Item(1), CodeType)
             Catch
             End Try
+            ' A type that is not in the repository or has no base gives an empty comment, so the
+            ' caller goes on to its next implemented member.
+            If baseType Is Nothing Then Return ret
 
             baseMethod = Nothing
             Try

@@ -150,6 +150,20 @@ Public Class CompileTests
             "        Public Sub Dispose() Implements IDisposable.Dispose" & vbCrLf &
             "        End Sub" & vbCrLf &
             "    End Class" & vbCrLf &
+            "End Namespace" & vbCrLf,
+            "Namespace Shapes" & vbCrLf &
+            "    ''' <summary>A step.</summary>" & vbCrLf &
+            "    Public Interface IStep" & vbCrLf &
+            "        ''' <summary>Steps once.</summary>" & vbCrLf &
+            "        Function Increment() As Integer" & vbCrLf &
+            "    End Interface" & vbCrLf &
+            "    ''' <summary>A stepper.</summary>" & vbCrLf &
+            "    Public Class Stepper" & vbCrLf &
+            "        Implements Sample.CsLib.ICounter, IStep" & vbCrLf &
+            "        Public Function Increment() As Integer Implements Sample.CsLib.ICounter.Increment, IStep.Increment" & vbCrLf &
+            "            Return 1" & vbCrLf &
+            "        End Function" & vbCrLf &
+            "    End Class" & vbCrLf &
             "End Namespace" & vbCrLf)
         Try
             Dim pages = Compile(dte, "VbLib", Sub(p) Return)
@@ -161,6 +175,9 @@ Public Class CompileTests
             Dim interfaceSummary As String = Regex.Match(pages("IShape.Area Method"), "<h1>.*?</h1>\s*<p>(.*?)</p>").Groups(1).Value
             Assert.NotEmpty(interfaceSummary)
             Assert.Contains("<p>" & interfaceSummary & "</p>", pages("Square.Area Method"))
+            ' An implemented member of another project's interface has no comment here, and the
+            ' next one is taken.
+            Assert.Contains("<p>Steps once.</p>", pages("Stepper.Increment Method"))
         Finally
             dte.Quit()
         End Try
