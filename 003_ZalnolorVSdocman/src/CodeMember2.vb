@@ -380,12 +380,13 @@ Friend MustInherit Class CodeMember2
     Protected Friend Overridable ReadOnly Property IsShadows() As Boolean
         Get
             Try
-                ' Shadowing is found by a plain substring search of the one-line declaration:
-                ' "new " for C# and "Shadows " for VB. An exception returns False and leaves
-                ' the field unchanged, so the next read tries again.
+                ' Shadowing is found by a search of the one-line declaration: the word "new"
+                ' before any initializer "=" for C#, and the text "Shadows " for VB. An
+                ' exception returns False and leaves the field unchanged, so the next read tries
+                ' again.
                 If (Me._isShadows = TriState.True) Then
                     If (Me.IsVisualBasic = False) Then
-                        Me._isShadows = CType(Me.GetOneLineDeclaration.IndexOf("new ") >= 0, TriState)
+                        Me._isShadows = CType(Regex.IsMatch(Me.GetOneLineDeclaration.Split("="c)(0), "\bnew\s"), TriState)
                     Else
                         Me._isShadows = CType(Me.GetOneLineDeclaration.IndexOf("Shadows ") >= 0, TriState)
                     End If

@@ -83,7 +83,12 @@ Public Class CompileTests
             Assert.Contains("<pre>public double Area()", vb("Circle.Area Method"))
             Assert.Contains("Public Class Circle", vb("Circle Class"))
 
+            ' A field made with new does not hide an inherited one.
+            Dim counter As String = Path.Combine(Path.GetDirectoryName(dte.Solution.FullName), "CsLib", "Counter.cs")
+            IO.File.WriteAllText(counter, IO.File.ReadAllText(counter).Replace("Direction.Up;", "Direction.Up;" & vbCrLf & "        /// <summary>The log.</summary>" & vbCrLf & "        public System.Text.StringBuilder Log = new System.Text.StringBuilder();"))
+            dte.Solution.Open(dte.Solution.FullName)
             Dim cs = Compile(dte, "CsLib", Sub(p) Return)
+            Assert.Contains("<pre>Public Log As StringBuilder", cs("Log Field"))
             Assert.Contains("<p>Adds one to the count.</p>", cs("Counter.Increment Method"))
             Assert.Contains("<pre>public int Increment()", cs("Counter.Increment Method"))
             Assert.Contains("<pre>Public Function Increment() As Integer", cs("Counter.Increment Method"))
