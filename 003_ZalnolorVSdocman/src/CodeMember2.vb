@@ -1133,13 +1133,19 @@ Friend MustInherit Class CodeMember2
             member.CommentLines = CommentBlockReader.StripCommentPrefixes(member.ParseExistingComment, member.XmlCommentLinePrefix, member.CommentFormat)
             content = member.ReadSummary(Nothing)
             ' One trailing CR is dropped, other CRs and $EOL$ markers become spaces, and each
-            ' double quote is doubled. For example, He said "hi" becomes He said ""hi"".
+            ' double quote is escaped for the string literal of the member's language. For
+            ' example, He said "hi" becomes He said ""hi"" in VB and He said \"hi\" in C#,
+            ' where a backslash is doubled too.
             If content.EndsWith(vbCr) Then
                 content = Left(content, Len(content) - 1)
             End If
             content = content.Replace(vbCr, " ")
             content = content.Replace("$EOL$", " ")
-            content = content.Replace("""", """""")
+            If member.IsVisualBasic Then
+                content = content.Replace("""", """""")
+            Else
+                content = content.Replace("\", "\\").Replace("""", "\""")
+            End If
         Catch exception As Exception
         End Try
         If member.IsVisualBasic = False Then

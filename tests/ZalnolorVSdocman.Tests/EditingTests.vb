@@ -130,13 +130,14 @@ Public Class EditingTests
         Dim memberLine As Integer = point.Line
         point.StartOfDocument()
         point.FindPattern(" to the count.")
-        point.Insert(vbCrLf & "        ///")
+        point.Insert(" ""up\down""" & vbCrLf & "        ///")
         Caret(dte).GotoLine(memberLine + 1)
         dte.ExecuteCommand("Zalnolor.VSdocman.Connect.AddDescriptionAttribute")
+        ' A quote and a backslash are escaped as C# escapes them.
         Assert.Contains("        /// to the count." & vbLf & _
                         "        /// </summary>" & vbLf & _
                         "        /// <returns>The new count.</returns>" & vbLf & _
-                        "        [System.ComponentModel.Description(""Adds one to the count."")]" & vbLf & _
+                        "        [System.ComponentModel.Description(""Adds one \""up\\down\"" to the count."")]" & vbLf & _
                         "        public int Increment()", SaveAndQuit(dte))
     End Sub
 
