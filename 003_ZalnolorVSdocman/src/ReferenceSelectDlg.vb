@@ -782,19 +782,21 @@ Friend Class ReferenceSelectDlg
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing when either path is not absolute, because the Uri constructor throws.
+    ''' Returns filePath as given when either path is not absolute, because the Uri constructor
+    ''' throws, or when the file is on another drive, which has no relative path.
     ''' The trailing backslash makes the base path count as a folder. For example,
     ''' "C:\Docs\out\img\a.htm" against "C:\Docs\out" gives "img\a.htm".
     ''' </summary>
     Private Function MakeRelativePath(ByVal filePath As String, ByVal basePath As String) As String
         Dim fileUri As Uri
-        Dim result As String = Nothing
+        Dim result As String = filePath
         Try
             fileUri = New Uri(filePath)
             If Not (basePath.EndsWith("\")) Then
                 basePath = basePath + "\"
             End If
             Dim baseUri As Uri = New Uri(basePath)
+            If baseUri.MakeRelativeUri(fileUri).IsAbsoluteUri Then Return filePath
             result = baseUri.MakeRelativeUri(fileUri).ToString
             ' basePath always contains a backslash here. So separators are always turned back
             ' to backslashes, and escapes such as "%20" are always decoded.

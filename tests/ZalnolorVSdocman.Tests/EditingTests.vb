@@ -217,6 +217,14 @@ Public Class EditingTests
                                          End Sub)
         buttons(2).PerformClick()
         Assert.Equal({"<Current Project>", "Referenced Assemblies", "Custom Topics"}, roots)
+        ' A relative path typed for a file relative to the output folder is kept.
+        WhenShown(Of ReferenceSelectDlg)(Sub(dialog)
+                                             dialog.RadioButton2.Checked = True
+                                             dialog.AbsolutePathCheck.Checked = False
+                                             dialog.FileText.Text = "img\a.htm"
+                                             CType(Find(dialog, "cmdOK"), Button).PerformClick()
+                                         End Sub)
+        buttons(2).PerformClick()
 
         Dim links As String() = Nothing
         WhenShown(Of InterestLinks)(Sub(dialog)
@@ -228,7 +236,7 @@ Public Class EditingTests
         Assert.Equal({"Area [implemented]"}, links)
         editor.Apply(False)
         ' The links dialog's picks are written by their full ids, with the "T:" it gives them.
-        Assert.Contains("        ''' The area of the circle.<see cref=""T:System.String""/>" & vbLf & _
+        Assert.Contains("        ''' The area of the circle.<see cref=""T:System.String""/><see href=""img\a.htm""/>" & vbLf & _
                         "        ''' </summary>" & vbLf & _
                         "        ''' <seealso cref=""T:Sample.VbLib.Shapes.IShape.Area"">IShape.Area</seealso>", SaveAndQuit(dte))
     End Sub
