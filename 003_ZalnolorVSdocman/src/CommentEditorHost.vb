@@ -198,6 +198,8 @@ Friend Class CommentEditorHost
                 ' The window is made visible only when a member was found at the caret.
                 comEditorWnd.Visible = True
             End If
+
+            Me.editor.UpdateEditor()
             'Create a new non-modal window and initialize it with a comment data.
         Else
             comEditorWnd = itoolWindowProvider.GetToolWindow(toolWindowGuid, param)

@@ -173,6 +173,10 @@ Public Class EditingTests
         dte.ActiveDocument.Activate()
         Application.DoEvents()
         Assert.Equal("Which way the count goes.", summary.Text)
+        ' The command run again on another member shows that member's comment.
+        MoveCaret(dte, "CsLib/Counter.cs", "public int Value")
+        VSdocmanDispatcher.GetDispatcher(dte).ShowCommentEditor()
+        Assert.Equal("The count so far.", summary.Text)
         Assert.Contains("        /// <summary>" & vbLf & "        /// Counts one more." & vbLf & "        /// </summary>" & vbLf & _
                         "        /// <returns>" & vbLf & "        /// The new count." & vbLf & "        /// </returns>" & vbLf & _
                         "        public int Increment()", SaveAndQuit(dte))
