@@ -220,12 +220,12 @@ Namespace Settings
                     newProjectInfoList.Item(projectName) = GetProjectInfo(project)
                 Next
 
+                ' After an exception the stored list stays as it was, so no project loses its
+                ' settings.
+                Me.ProjectInfoList = newProjectInfoList
             Catch
                 'no project inside - do nothing
             End Try
-
-            ' After an exception, projects gathered before it are kept and the rest are dropped.
-            Me.ProjectInfoList = newProjectInfoList
         End Sub
 
         ''' <summary>
