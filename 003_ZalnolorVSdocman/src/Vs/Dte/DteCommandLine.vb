@@ -72,7 +72,8 @@ Namespace Vs.Dte
 #Region " Command line interface methods "
 
         ''' <summary>
-        ''' Every exception is swallowed; callers get no failure signal and must rely on the log.
+        ''' Every exception is logged and swallowed; callers get no failure signal and must rely
+        ''' on the log.
         ''' </summary>
         Public Sub CompileProjectCommandLine(ByVal projectName As String, ByVal projectProfileName As String) Implements ICommandLineConnector.CompileProjectCommandLine
             '---------------------------------------------------------------
@@ -114,8 +115,8 @@ Namespace Vs.Dte
                     HelpSettings.Logger.WriteWarning(String.Format("Documentation for the {0} project couldn't be compiled. The project was probably not found or supported.", projectName))
                 End If
 
-            Catch
-                'Do Nothing
+            Catch ex As Exception
+                HelpSettings.Logger.Write("ERROR:" & vbCrLf & ex.ToString)
             End Try
 
         End Sub
@@ -194,8 +195,8 @@ Namespace Vs.Dte
                 FileSaver._errorReported = False
                 Dim singleDocCompiler As New HelpCompiler(Me.Preferences)
                 singleDocCompiler.CompileSolution(_dte, projectProfileList, commonProfile)
-            Catch
-                'Do nothing
+            Catch ex As Exception
+                HelpSettings.Logger.Write("ERROR:" & vbCrLf & ex.ToString)
             End Try
 
 
@@ -208,7 +209,7 @@ Namespace Vs.Dte
 
         ''' <summary>
         ''' One Try wraps the loop, so an exception in one project stops all later ones and is
-        ''' swallowed.
+        ''' logged.
         ''' </summary>
         Private Sub CompileProject(ByVal projectProfileList As List(Of Settings.ProjectProfile))
             '-------------------------------------------------
@@ -249,8 +250,8 @@ Namespace Vs.Dte
                     FileSaver._errorReported = False
                     compiler.CompileProject(_dte, projectProfile, projectProfileList)
                 Next
-            Catch
-                'Do nothing
+            Catch ex As Exception
+                HelpSettings.Logger.Write("ERROR:" & vbCrLf & ex.ToString)
             End Try
         End Sub
 
