@@ -174,10 +174,11 @@ Namespace Settings
             ' The profile name is always copied, even when only some properties are.
             profile.ProfileName = Me.ProfileName
             For Each prop As SettingsProperty In propsToCopy
-                ' Values go through the target's indexer. A read-only or unknown property on the
-                ' target throws and leaves the copy partly done. Reading each source value also
-                ' creates its entry with the default if it was missing.
-                profile.Item(prop.Name) = Me.Item(prop.Name)
+                ' Values go through the target's indexer, and read-only properties are skipped.
+                ' An unknown property on the target throws and leaves the copy partly done.
+                ' Reading each source value also creates its entry with the default if it was
+                ' missing.
+                If Not prop.IsReadOnly Then profile.Item(prop.Name) = Me.Item(prop.Name)
             Next
         End Sub
 
