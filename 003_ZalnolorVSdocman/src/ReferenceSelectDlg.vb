@@ -796,8 +796,9 @@ Friend Class ReferenceSelectDlg
                 basePath = basePath + "\"
             End If
             Dim baseUri As Uri = New Uri(basePath)
-            If baseUri.MakeRelativeUri(fileUri).IsAbsoluteUri Then Return filePath
-            result = baseUri.MakeRelativeUri(fileUri).ToString
+            Dim relativeUri As Uri = baseUri.MakeRelativeUri(fileUri)
+            If relativeUri.IsAbsoluteUri Then Return filePath
+            result = relativeUri.ToString
             ' basePath always contains a backslash here. So separators are always turned back
             ' to backslashes, and escapes such as "%20" are always decoded.
             If (basePath.Contains("\")) Then
